@@ -1,0 +1,42 @@
+using System.IO;
+using System.Xml;
+using PanelForm.Com.Obsaza.CloudAPI.Response;
+
+namespace PanelForm.Com.Obsaza.CloudAPI.Sax
+{
+    public class RequestServiceGateway : BaseXmlReader
+    {
+        private RequestServiceGatewayResponse response = new RequestServiceGatewayResponse();
+
+        public override PanelForm.Com.Obsaza.CloudAPI.Response.ApiResponse getResponse(Stream s)
+        {
+            this.reader = XmlReader.Create(s);
+            while (reader.Read())
+            {
+                switch (reader.NodeType)
+                {
+                    case XmlNodeType.Element:
+                        string name = reader.Name;
+                        switch (name)
+                        {
+                            case "status":
+                                if (reader.Read() && reader.NodeType == XmlNodeType.Text)
+                                {
+                                    response.Status = reader.Value.ToString();
+                                }
+                                break;
+                            case "servicegateway":
+                                if (reader.Read() && reader.NodeType == XmlNodeType.Text)
+                                {
+                                    response.Servicegateway = reader.Value.ToString();
+                                }
+                                break;
+                        }
+                        break;
+
+                }
+            }
+            return response;
+        }
+    }
+}

@@ -1,0 +1,71 @@
+Imports System.IO
+Imports System.Management
+Imports SqliteShared
+
+Partial Public Class PublicFunction
+    Public Structure ReturnId
+        Dim ID As Integer
+        Dim PID As Integer
+    End Structure
+
+    ''' <summary>
+    ''' Handler for log events, carrying the source, the message text and the level.
+    ''' </summary>
+    Public Delegate Sub LogEventREventHandler(ByVal LogFrom As String, ByVal LogMsg As String, ByVal LogLevel As LogLevel)
+    ''' <summary>
+    ''' Members take values 0 to 6 in declaration order, so DoNotLog is 0 and TooManyMsg is 6.
+    ''' </summary>
+    Public Enum LogLevel
+        DoNotLog
+        isError
+        LogLevel_1
+        LogLevel_2
+        LogLevel_3
+        Msg
+        TooManyMsg
+    End Enum
+#Region "ReBuild_NewDBFIle"
+
+    Public Function ReBuild_NewDBFIle(NewDBPath As String) As Boolean
+        Dim mySqlite As ISqlite = Nothing
+        Dim MainSqlite As SqliteS = Nothing
+        Dim result As Boolean = False
+
+        Try
+            If MainSqlite Is Nothing Or mySqlite Is Nothing Then
+                MainSqlite = New SqliteS
+                mySqlite = MainSqlite
+                ' Any existing file is deleted first, so the rebuilt database never keeps earlier
+                ' rows or schema.
+                If File.Exists(NewDBPath) Then
+                    File.Delete(NewDBPath)
+                End If
+                mySqlite.OpenAndCreateDB(NewDBPath)
+                mySqlite = Nothing
+                MainSqlite = Nothing
+            End If
+        Catch ex As Exception
+        End Try
+
+        ReBuildExcludeRuleTable(mySqlite, True)
+        ReBuildMonitorFileChecksumTable(mySqlite, True)
+        ReBuildMonitorListTable(mySqlite, True)
+        ReBuildPropertyTable(mySqlite, True)
+        ReBuildRuleTable(mySqlite, True)
+        ReBuildTempFileEventTable(mySqlite, True)
+        ReBuildWorkinglistTable(mySqlite, True)
+        ' Errors while closing are swallowed; the Finally block clears both references either way.
+        Try
+            mySqlite.CloseDB()
+            MainSqlite.CloseDB()
+        Catch ex As Exception
+        Finally
+            mySqlite = Nothing
+            MainSqlite = Nothing
+        End Try
+        Return result
+    End Function
+
+#End Region
+
+End Class

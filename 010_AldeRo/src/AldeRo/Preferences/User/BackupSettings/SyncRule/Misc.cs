@@ -1,0 +1,22 @@
+using System;
+
+namespace AldeRo.Preferences.User.BackupSettings.SyncRule
+{
+    /// <summary>
+    /// Registry location for miscellaneous sync rules under the user's BackupSetting subkey.
+    /// </summary>
+    public class Misc : BaseReg
+    {
+        protected static string _RegStr
+        {
+            get
+            {
+                if (!String.IsNullOrEmpty(Yostore.CurrentUser))
+                {
+                    return @"Software\ECAREME\OmniStore\YoStore\" + Yostore.CurrentUser + @"\BackupSetting\SyncRule\Misc";
+                }
+                return null;
+            }
+        }
+    }
+}

@@ -1,0 +1,9 @@
+namespace AldeRo.Preferences.User
+{
+    /// <summary>
+    /// Has no members.
+    /// </summary>
+    class DownloadTransaction
+    {
+    }
+}

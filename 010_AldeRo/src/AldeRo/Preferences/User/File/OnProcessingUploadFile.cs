@@ -1,0 +1,9 @@
+namespace AldeRo.Preferences.User.File
+{
+    /// <summary>
+    /// Has no members.
+    /// </summary>
+    class OnProcessingUploadFile
+    {
+    }
+}

@@ -1,0 +1,9 @@
+namespace AldeRo.Preferences.User.RecentSyncFiles
+{
+    /// <summary>
+    /// Has no members.
+    /// </summary>
+    class Files
+    {
+    }
+}
