@@ -1,9 +1,6 @@
 using System;
-using Yostore.Utility;
-using YSutility;
 using Microsoft.Win32;
 using Obsaza.Utility;
-using ASUSWSActService;
 using System.Runtime.CompilerServices;
 using AldeRo.Preferences.User;
 using System.Windows.Forms;
@@ -98,19 +95,29 @@ namespace AldeRo.Preferences
             }
         }
 
-        protected static String getval(String key)
+        /// <summary>
+        /// The subkey regStr under HKEY_CURRENT_USER, created when missing; null while regStr is
+        /// empty. Static members are not virtual, so each derived class passes its own _RegStr.
+        /// </summary>
+        protected static RegistryKey RegKey(String regStr)
         {
-            if (regKeyAppRoot != null)
+            return String.IsNullOrEmpty(regStr) ? null : Registry.CurrentUser.CreateSubKey(regStr);
+        }
+        protected static String getval(String regStr, String key)
+        {
+            RegistryKey key_ = RegKey(regStr);
+            if (key_ != null)
             {
-                return (String)regKeyAppRoot.GetValue(key);
+                return (String)key_.GetValue(key);
             }
             return null;
         }
-        protected static void setval(string key, string value)
+        protected static void setval(String regStr, string key, string value)
         {
-            if (regKeyAppRoot != null)
+            RegistryKey key_ = RegKey(regStr);
+            if (key_ != null)
             {
-                regKeyAppRoot.SetValue(key, value);               
+                key_.SetValue(key, value);               
             }
         }
         /// <summary>

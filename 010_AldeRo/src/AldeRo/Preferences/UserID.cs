@@ -29,12 +29,12 @@ namespace AldeRo.Preferences
         {
             get
             {
-                return getval("LTINFO");
+                return getval(_RegStr, "LTINFO");
             }
             set
             {
                 // Drops the cached decoded token so the next read decodes the new value.
-                setval("LTINFO", value);
+                setval(_RegStr, "LTINFO", value);
                 _LastTokenString = null; // for get_LastTokenString
             }
         }

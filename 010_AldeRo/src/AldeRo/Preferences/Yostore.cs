@@ -197,14 +197,14 @@ namespace AldeRo.Preferences
                 // read again on every access.
                 if (String.IsNullOrEmpty(_CurrentUser))
                 {
-                    _CurrentUser = getval("CurrentUser");
+                    _CurrentUser = getval(_RegStr, "CurrentUser");
                 }
                 return _CurrentUser;
             }
             set
             {
                 _CurrentUser = value;
-                setval("CurrentUser", value);
+                setval(_RegStr, "CurrentUser", value);
             }
         }
 
@@ -214,7 +214,7 @@ namespace AldeRo.Preferences
             {
                 if (String.IsNullOrEmpty(_servicePortalURL))
                 {
-                    _servicePortalURL = (string)regKeyAppRoot.GetValue("servicePortalURL", "https://sp.portal.example");
+                    _servicePortalURL = (string)RegKey(_RegStr).GetValue("servicePortalURL", "https://sp.portal.example");
                     if (_servicePortalURL.StartsWith("http://"))
                     {
                         _servicePortalURL = _servicePortalURL.Replace("http://", "https://");
@@ -230,7 +230,7 @@ namespace AldeRo.Preferences
             {
                 if (String.IsNullOrEmpty(_serviceGatewayURL))
                 {
-                    _serviceGatewayURL = (string)regKeyAppRoot.GetValue("serviceGatewayURL", "https://sp.portal.example");
+                    _serviceGatewayURL = (string)RegKey(_RegStr).GetValue("serviceGatewayURL", "https://sp.portal.example");
                     if (_serviceGatewayURL.StartsWith("http://"))
                     {
                         _serviceGatewayURL = _serviceGatewayURL.Replace("http://", "https://");
@@ -249,7 +249,7 @@ namespace AldeRo.Preferences
                     value = "https://" + value;
                 }
                 _serviceGatewayURL = value;
-                regKeyAppRoot.SetValue("serviceGatewayURL", value);
+                RegKey(_RegStr).SetValue("serviceGatewayURL", value);
             }
         }
 
@@ -262,7 +262,7 @@ namespace AldeRo.Preferences
             {
                 if (String.IsNullOrEmpty(_PATH))
                 {
-                    _PATH = (string)regKeyAppRoot.GetValue("PATH");
+                    _PATH = (string)RegKey(_RegStr).GetValue("PATH");
                 }
                 return _PATH;
             }
@@ -277,7 +277,7 @@ namespace AldeRo.Preferences
             {
                 if (String.IsNullOrEmpty(_Version))
                 {
-                    _Version = (string)regKeyAppRoot.GetValue("Version");
+                    _Version = (string)RegKey(_RegStr).GetValue("Version");
                 }
                 return _Version;
             }
@@ -287,7 +287,7 @@ namespace AldeRo.Preferences
         {
             set
             {
-                setval("ComponentVersion", value);
+                setval(_RegStr, "ComponentVersion", value);
             }
         }
 
@@ -300,14 +300,14 @@ namespace AldeRo.Preferences
             {
                 if (String.IsNullOrEmpty(_USERID))
                 {
-                    _USERID = (string)regKeyAppRoot.GetValue(__USERID);
+                    _USERID = (string)RegKey(_RegStr).GetValue(__USERID);
                 }
                 return _USERID;
             }
             set
             {
                 _USERID = value;
-                regKeyAppRoot.SetValue(__USERID, value);
+                RegKey(_RegStr).SetValue(__USERID, value);
             }
         }
 
@@ -318,11 +318,11 @@ namespace AldeRo.Preferences
         {
             get
             {
-                return getval(__REMIDPWD);
+                return getval(_RegStr, __REMIDPWD);
             }
             set
             {
-                setval(__REMIDPWD, value);
+                setval(_RegStr, __REMIDPWD, value);
             }
         }
 
@@ -333,11 +333,11 @@ namespace AldeRo.Preferences
         {
             get
             {
-                return getval(__Ext);
+                return getval(_RegStr, __Ext);
             }
             set
             {
-                setval(__Ext, value);
+                setval(_RegStr, __Ext, value);
             }
         }
 
@@ -350,14 +350,14 @@ namespace AldeRo.Preferences
             {
                 if (String.IsNullOrEmpty(_USERPASSWORD))
                 {
-                    _USERPASSWORD = getval(__USERPASSWORD);
+                    _USERPASSWORD = getval(_RegStr, __USERPASSWORD);
                 }
                 return _USERPASSWORD;
             }
             set
             {
                 _USERPASSWORD = value;
-                setval(__USERPASSWORD, value);
+                setval(_RegStr, __USERPASSWORD, value);
             }
         }
 
@@ -423,11 +423,11 @@ namespace AldeRo.Preferences
         {
             get
             {
-                return (string)regKeyAppRoot.GetValue(__SystemTrayStatus);
+                return (string)RegKey(_RegStr).GetValue(__SystemTrayStatus);
             }
             set
             {
-                regKeyAppRoot.SetValue(__SystemTrayStatus, value);
+                RegKey(_RegStr).SetValue(__SystemTrayStatus, value);
             }
         }
 
@@ -438,11 +438,11 @@ namespace AldeRo.Preferences
         {
             get
             {
-                return (string)regKeyAppRoot.GetValue(__UploadSpeedInKbps);
+                return (string)RegKey(_RegStr).GetValue(__UploadSpeedInKbps);
             }
             set
             {
-                regKeyAppRoot.SetValue(__UploadSpeedInKbps, value);
+                RegKey(_RegStr).SetValue(__UploadSpeedInKbps, value);
             }
         }
 
@@ -454,11 +454,11 @@ namespace AldeRo.Preferences
         {
             get
             {
-                return (string)regKeyAppRoot.GetValue(__UseProxy);
+                return (string)RegKey(_RegStr).GetValue(__UseProxy);
             }
             set
             {
-                regKeyAppRoot.SetValue(__UseProxy, value);
+                RegKey(_RegStr).SetValue(__UseProxy, value);
             }
         }
 
@@ -469,11 +469,11 @@ namespace AldeRo.Preferences
         {
             get
             {
-                return (string)regKeyAppRoot.GetValue(__ProxyUID);
+                return (string)RegKey(_RegStr).GetValue(__ProxyUID);
             }
             set
             {
-                regKeyAppRoot.SetValue(__ProxyUID, value);
+                RegKey(_RegStr).SetValue(__ProxyUID, value);
             }
         }
 
@@ -485,11 +485,11 @@ namespace AldeRo.Preferences
         {
             get
             {
-                return (string)regKeyAppRoot.GetValue(__ProxyPassword);
+                return (string)RegKey(_RegStr).GetValue(__ProxyPassword);
             }
             set
             {
-                regKeyAppRoot.SetValue(__ProxyPassword, value);
+                RegKey(_RegStr).SetValue(__ProxyPassword, value);
             }
         }
 
@@ -500,11 +500,11 @@ namespace AldeRo.Preferences
         {
             get
             {
-                return (string)regKeyAppRoot.GetValue(__ProxyUrl);
+                return (string)RegKey(_RegStr).GetValue(__ProxyUrl);
             }
             set
             {
-                regKeyAppRoot.SetValue(__ProxyUrl, value);
+                RegKey(_RegStr).SetValue(__ProxyUrl, value);
             }
         }
 
@@ -515,11 +515,11 @@ namespace AldeRo.Preferences
         {
             get
             {
-                return (string)regKeyAppRoot.GetValue(__ProxyPort);
+                return (string)RegKey(_RegStr).GetValue(__ProxyPort);
             }
             set
             {
-                regKeyAppRoot.SetValue(__ProxyPort, value);
+                RegKey(_RegStr).SetValue(__ProxyPort, value);
             }
         }
 
@@ -527,11 +527,11 @@ namespace AldeRo.Preferences
         {
             get
             {
-                return getval("NewPop"); ;
+                return getval(_RegStr, "NewPop"); ;
             }
             set
             {
-                setval("NewPop", value);
+                setval(_RegStr, "NewPop", value);
             }
         }
         /// <summary>
@@ -541,11 +541,11 @@ namespace AldeRo.Preferences
         {
             get
             {
-                return getval("PC221"); ;
+                return getval(_RegStr, "PC221"); ;
             }
             set
             {
-                setval("PC221", value);
+                setval(_RegStr, "PC221", value);
             }
         }
 
@@ -553,11 +553,11 @@ namespace AldeRo.Preferences
         {
             get
             {
-                return getval("SyncOnly");
+                return getval(_RegStr, "SyncOnly");
             }
             set
             {
-                setval("SyncOnly", value);
+                setval(_RegStr, "SyncOnly", value);
             }
         }
 
@@ -565,11 +565,11 @@ namespace AldeRo.Preferences
         {
             get
             {
-                return getval("PRODUCT_NAME");
+                return getval(_RegStr, "PRODUCT_NAME");
             }
             set
             {
-                setval("PRODUCT_NAME", value);
+                setval(_RegStr, "PRODUCT_NAME", value);
             }
         }
 

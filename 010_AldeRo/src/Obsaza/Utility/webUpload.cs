@@ -7,7 +7,7 @@ using System.IO;
 using System.IO.Compression;
 using System.Text.RegularExpressions;
 using System.Xml;
-using weldeBex;
+using WeldeBex;
 using Microsoft.VisualBasic;
 using System.Collections.Specialized;
 using Microsoft.Win32;
@@ -52,7 +52,7 @@ namespace Obsaza.Utility
         DateTime unix_start_time = new DateTime(1970, 1, 1);
         public RalvoRio.Yostore.LastCommandOP inlastCommand;
 
-        public webUpload(ref weldeBex.PublicFunction inPF, ref RalvoRio.LogHandler inlogger)
+        public webUpload(ref WeldeBex.PublicFunction inPF, ref RalvoRio.LogHandler inlogger)
         {
             PF = inPF;
             logger = inlogger;
@@ -204,7 +204,7 @@ namespace Obsaza.Utility
         /// The device name is cut to 20 characters before base64 encoding, so longer machine names
         /// are truncated.
         /// </summary>
-        private string GetMachineName()
+        internal string GetMachineName()
         {
             String machineName = System.Environment.MachineName.ToString();
             if (machineName.Length > 20)
@@ -606,7 +606,7 @@ namespace Obsaza.Utility
         /// the saved OIDRR and password are wiped. Otherwise only this user's backup token is
         /// cleared.
         /// </summary>
-        private void CallApiStatus2OP()
+        internal void CallApiStatus2OP()
         {
             String tpw = "";
             Microsoft.Win32.RegistryKey regkeyrr = null;
@@ -647,7 +647,7 @@ namespace Obsaza.Utility
         /// NeedResetPassword. Credentials and the token are always cleared and the app exits.
         /// Registry errors are ignored so that the exit still happens.
         /// </summary>
-        private void CallApiStatusNeedResetPwd(String inType)
+        internal void CallApiStatusNeedResetPwd(String inType)
         {
             try
             {
@@ -1252,7 +1252,7 @@ namespace Obsaza.Utility
 
         }
 
-        private bool IsNumeric(object Expression)
+        internal static bool IsNumeric(object Expression)
         {
             double num; bool isNum; isNum = double.TryParse(Convert.ToString(Expression), System.Globalization.NumberStyles.Any, System.Globalization.NumberFormatInfo.InvariantInfo, out num); return isNum;
         }

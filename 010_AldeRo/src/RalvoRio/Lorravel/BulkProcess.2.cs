@@ -11,7 +11,7 @@ using System.Windows.Forms;
 using System.Xml;
 using System.Xml.Schema;
 
-namespace RalvoRio.Lorravel
+namespace RalvoRio.Yostore
 {
     partial class BulkProcess
     {

@@ -10,11 +10,8 @@ using System.Web.UI;
 using System.Windows.Forms;
 using System.Xml;
 using WebStorage;
-using LorraVelIndexDB;
-using static RalvoRio.Lorravel.ModConfig;
-using static RalvoRio.Lorravel.ModGeneral;
 
-namespace RalvoRio.Lorravel
+namespace RalvoRio.Yostore
 {
     partial class BulkProcess
     {

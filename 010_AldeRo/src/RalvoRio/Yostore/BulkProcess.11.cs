@@ -6,9 +6,7 @@ using System.IO;
 using System.Windows.Forms;
 using System.Text.RegularExpressions;
 using Obsaza.Utility;
-using YoStore;
 using System.Management;
-using YoStore.CloudStore.API;
 using System.Globalization;
 using System.Web;
 
@@ -581,22 +579,6 @@ namespace RalvoRio.Yostore
             SHCNE_DISKEVENTS = 145439,
             SHCNE_GLOBALEVENTS = 201687520,
             SHCNE_ALLEVENTS = 2147483647
-        }
-
-        /// <summary>
-        /// The low values select one data type and are not bits. FLUSH and FLUSHNOWAIT are OR-ed
-        /// onto them, e.g. PATHW|FLUSH = 4101.
-        /// </summary>
-        public enum HChangeNotifyFlags
-        {
-            SHCNF_DWORD = 3,
-            SHCNF_IDLIST = 0,
-            SHCNF_PATHA = 1,
-            SHCNF_PATHW = 5,
-            SHCNF_PRINTERA = 2,
-            SHCNF_PRINTERW = 6,
-            SHCNF_FLUSH = 4096,
-            SHCNF_FLUSHNOWAIT = 8192
         }
 
         public struct downloadFileFromWeb_Return

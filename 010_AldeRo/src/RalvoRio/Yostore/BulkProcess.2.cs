@@ -532,20 +532,6 @@ namespace RalvoRio.Yostore
 			}
 		}
 
-		public enum downloadFile_status
-			{
-				net_error,
-				download_ok,
-				unknown_Err,
-				op_stop_by_user,
-				wr_error
-			}
-		public struct downloadFileFromWeb_Return
-			{
-				public long receibeByte;
-				public downloadFile_status status;
-				public string wr_err;
-			}
 		/// <summary>
 		/// A non-zero offset appends to the existing local file, and receivedBytes starts at
 		/// offset, so the progress and the returned count include the bytes already on disk.
@@ -598,7 +584,7 @@ namespace RalvoRio.Yostore
 				string proxyUrl = "";
 				string proxyPort = "";
 				string proxyDomain = "";
-				RegistryKey registryKey = Reg_GetCurrentUser(@this.GetRealProductCurrentUserRegPath(@"Software\ECAREME\OmniStore\YoStore"));
+				RegistryKey registryKey = Reg_GetCurrentUser(this.GetRealProductCurrentUserRegPath(@"Software\ECAREME\OmniStore\YoStore"));
 				try
 				{
 					// The parsed number is discarded. A non-numeric UploadSpeedInKbps throws and
@@ -891,7 +877,7 @@ namespace RalvoRio.Yostore
 				{
 					// LCTWS is cleared after a completed download and set to "1" on a
 					// WebException. Failures to write it are ignored.
-					Reg_GetCurrentUser(@this.GetRealProductCurrentUserRegPath(@"Software\ECAREME\OmniStore\YoStore"), RegistryKeyPermissionCheck.ReadWriteSubTree).SetValue("LCTWS", "");
+					Reg_GetCurrentUser(this.GetRealProductCurrentUserRegPath(@"Software\ECAREME\OmniStore\YoStore"), RegistryKeyPermissionCheck.ReadWriteSubTree).SetValue("LCTWS", "");
 				}
 				catch
 				{

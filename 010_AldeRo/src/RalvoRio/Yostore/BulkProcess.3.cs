@@ -151,7 +151,7 @@ namespace RalvoRio.Yostore
                     {
                         tempValue = downloadFileFromWeb(SURL1.webRelayURL + "/webrelay/directdownload/" + tokenString + "/?fi=" + stringID + ofstr, downloadTempPath + "\\" + tempFileName, downloadPath, ofval);
                     }
-                    if (tempValue.status == downloadFile_status.ok)
+                    if (tempValue.status == downloadFile_status.download_ok)
                     {
                         // A response with ok status still counts as a failure unless the received
                         // byte count equals the expected fileSize. A short or long transfer is
@@ -1054,7 +1054,7 @@ namespace RalvoRio.Yostore
             {
                 logger.debugLog("INFO", "downloadFolder downloadFolder_downloadFile End:" + download_status);
             }
-            if (download_status.status != downloadFile_status.ok) 
+            if (download_status.status != download_F_status.download_ok) 
             {
                 if (ShowAllLog)
                 {
@@ -1089,7 +1089,7 @@ namespace RalvoRio.Yostore
             }
 
             // 看起來沒有異常 下載成功
-            if (restr3 == "0" && download_status.status == downloadFile_status.ok)
+            if (restr3 == "0" && download_status.status == download_F_status.download_ok)
             {
                 setMirrorValue("FOLDER_ID", downloadPath, stringID);
                 setMirrorValue("PRESENTATION", downloadPath, "1");

@@ -1,5 +1,5 @@
 using Obsaza.Utility;
-using weldeBex;
+using WeldeBex;
 using Microsoft.Win32;
 using System;
 using System.Collections.Generic;

@@ -60,12 +60,6 @@ namespace RalvoRio.Yostore
             return OK;
         }
 
-        public struct uploadFile_Return
-        {
-            public int Status;
-            public bool UpoadOK;
-        }
-
         public uploadFile_Return uploadFile(string fileFullPath, string parentFolderID, bool isBackup, bool computeStat, bool lastFile, bool isTriggered)
         {
             uploadFile_Return r = new uploadFile_Return();

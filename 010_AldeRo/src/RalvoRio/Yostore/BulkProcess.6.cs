@@ -11,15 +11,8 @@ using System.Xml.Serialization;
 using Microsoft.VisualBasic;
 using Microsoft.Win32;
 
-using RalvoRio.Obsaza.Client.Utility;
 
-using weldeBex.Encryption;
-using RalvoRio.Obsaza.Generalkits;
-using weldeBex.Converter;
-using weldeBex.Console;
 
-using weldeBex.Debug;
-using RalvoRio.Obsaza;
 
 namespace RalvoRio.Yostore
 {

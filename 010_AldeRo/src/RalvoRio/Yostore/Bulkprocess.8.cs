@@ -67,13 +67,6 @@ namespace RalvoRio.Yostore
             reg = null;
         }
 
-        enum ProblemFilesType
-        {
-            backup = 0,
-            sync_from_server = 1,
-            sync = 2
-        }
-
         /// <summary>
         /// Clears the recorded problem files for one category. Unknown values return without doing
         /// anything, and all errors are ignored.
@@ -87,7 +80,7 @@ namespace RalvoRio.Yostore
                 {
                     reg = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\ProblemFiles\\Backup"), RegistryKeyPermissionCheck.ReadWriteSubTree);
                 }
-                else if (inProblemFilesType == ProblemFilesType.sync)
+                else if (inProblemFilesType == ProblemFilesType.sync_scan_local)
                 {
                     reg = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\ProblemFiles\\Sync"), RegistryKeyPermissionCheck.ReadWriteSubTree);
                 }

@@ -30,7 +30,7 @@ namespace AldeRo.Preferences.User
         public static void setRegistryExcluRules(string type, string key)
         {
             // The rule is the value name, so adding the same rule again only replaces its type.
-            setval(key, type);
+            setval(_RegStr, key, type);
         }
 
         /// <summary>
@@ -38,9 +38,9 @@ namespace AldeRo.Preferences.User
         /// </summary>
         public static void clearRegistryExcluRules()
         {
-            foreach (String name in regKeyAppRoot.GetValueNames())
+            foreach (String name in RegKey(_RegStr).GetValueNames())
             {
-                regKeyAppRoot.DeleteValue(name);
+                RegKey(_RegStr).DeleteValue(name);
             }
         }
     }

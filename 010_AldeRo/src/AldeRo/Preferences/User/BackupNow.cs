@@ -24,10 +24,10 @@ namespace AldeRo.Preferences.User
         /// </summary>
         public static void clearAllItems()
         {
-            String[] listValue = regKeyAppRoot.GetValueNames();
+            String[] listValue = RegKey(_RegStr).GetValueNames();
             foreach (String value in listValue)
             {
-                regKeyAppRoot.DeleteValue(value);
+                RegKey(_RegStr).DeleteValue(value);
             }
         }
     }

@@ -24,11 +24,11 @@ namespace AldeRo.Preferences.User
         /// </summary>
         public static void addSyncRule(string rule)
         {
-            setval(rule, "1");
+            setval(_RegStr, rule, "1");
         }
         public static void addBackupRule(string rule)
         {
-            setval(rule, "0");
+            setval(_RegStr, rule, "0");
         }
 
         /// <summary>
@@ -40,11 +40,11 @@ namespace AldeRo.Preferences.User
         public static void clearRegistryRules(String type)
         {
             // Compares the stored data with type exactly; values of any other type stay.
-            foreach (String name in regKeyAppRoot.GetValueNames())
+            foreach (String name in RegKey(_RegStr).GetValueNames())
             {
-                if (getval(name) == type)
+                if (getval(_RegStr, name) == type)
                 {
-                    regKeyAppRoot.DeleteValue(name);
+                    RegKey(_RegStr).DeleteValue(name);
                 }
             }
         }

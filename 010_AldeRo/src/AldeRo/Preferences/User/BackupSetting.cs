@@ -36,11 +36,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("AWSEnable");
+                return getval(_RegStr, "AWSEnable");
             }
             set
             {
-                setval("AWSEnable", value);
+                setval(_RegStr, "AWSEnable", value);
             }
         }
 
@@ -52,11 +52,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("BackupEnable");
+                return getval(_RegStr, "BackupEnable");
             }
             set
             {
-                setval("BackupEnable", value);
+                setval(_RegStr, "BackupEnable", value);
             }
         }
 
@@ -68,11 +68,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("HideBackupOverlayIcon");
+                return getval(_RegStr, "HideBackupOverlayIcon");
             }
             set
             {
-                setval("HideBackupOverlayIcon", value);
+                setval(_RegStr, "HideBackupOverlayIcon", value);
             }
         }
 
@@ -84,11 +84,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("HideSyncOverlayIcon");
+                return getval(_RegStr, "HideSyncOverlayIcon");
             }
             set
             {
-                setval("HideSyncOverlayIcon", value);
+                setval(_RegStr, "HideSyncOverlayIcon", value);
             }
         }
 
@@ -101,11 +101,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("DisableSystemTrayIcon");
+                return getval(_RegStr, "DisableSystemTrayIcon");
             }
             set
             {
-                setval("DisableSystemTrayIcon", value);
+                setval(_RegStr, "DisableSystemTrayIcon", value);
             }
         }
         /// <summary>
@@ -115,11 +115,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("PCFolderID");
+                return getval(_RegStr, "PCFolderID");
             }
             set
             {
-                setval("PCFolderID", value);
+                setval(_RegStr, "PCFolderID", value);
             }
         }
         /// <summary>
@@ -129,11 +129,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("MainSyncFolder");
+                return getval(_RegStr, "MainSyncFolder");
             }
             set
             {
-                setval("MainSyncFolder", value);
+                setval(_RegStr, "MainSyncFolder", value);
             }
         }
 
@@ -142,11 +142,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("PCOverLimit");
+                return getval(_RegStr, "PCOverLimit");
             }
             set
             {
-                setval("PCOverLimit", value);
+                setval(_RegStr, "PCOverLimit", value);
             }
         }
         // CreateMySyncFolderShortcut
@@ -154,11 +154,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("CreateMySyncFolderShortcut");
+                return getval(_RegStr, "CreateMySyncFolderShortcut");
             }
             set
             {
-                setval("CreateMySyncFolderShortcut", value);
+                setval(_RegStr, "CreateMySyncFolderShortcut", value);
             }
         }
         /// <summary>
@@ -168,11 +168,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("BackupDay");
+                return getval(_RegStr, "BackupDay");
             }
             set
             {
-                setval("BackupDay", value);
+                setval(_RegStr, "BackupDay", value);
             }
         }
         /// <summary>
@@ -182,11 +182,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("BackupStartTime");
+                return getval(_RegStr, "BackupStartTime");
             }
             set
             {
-                setval("BackupStartTime", value);
+                setval(_RegStr, "BackupStartTime", value);
             }
         }
         /// <summary>
@@ -196,11 +196,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("BackupStopTime");
+                return getval(_RegStr, "BackupStopTime");
             }
             set
             {
-                setval("BackupStopTime", value);
+                setval(_RegStr, "BackupStopTime", value);
             }
         }
         /// <summary>
@@ -210,11 +210,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("GetStat");
+                return getval(_RegStr, "GetStat");
             }
             set
             {
-                setval("GetStat", value);
+                setval(_RegStr, "GetStat", value);
             }
         }
         /// <summary>
@@ -224,11 +224,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("TrayOK");
+                return getval(_RegStr, "TrayOK");
             }
             set
             {
-                setval("TrayOK", value);
+                setval(_RegStr, "TrayOK", value);
             }
         }
         /// <summary>
@@ -238,11 +238,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("LastDownloadFile");
+                return getval(_RegStr, "LastDownloadFile");
             }
             set
             {
-                setval("LastDownloadFile", value);
+                setval(_RegStr, "LastDownloadFile", value);
             }
         }
         /// <summary>
@@ -252,11 +252,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("DBNeedReload");
+                return getval(_RegStr, "DBNeedReload");
             }
             set
             {
-                setval("DBNeedReload", value);
+                setval(_RegStr, "DBNeedReload", value);
             }
         }
         /// <summary>
@@ -266,11 +266,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("Token");
+                return getval(_RegStr, "Token");
             }
             set
             {
-                setval("Token", value);
+                setval(_RegStr, "Token", value);
             }
         }
         /// <summary>
@@ -280,11 +280,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("HasBackupNowItem");
+                return getval(_RegStr, "HasBackupNowItem");
             }
             set
             {
-                setval("HasBackupNowItem", value);
+                setval(_RegStr, "HasBackupNowItem", value);
             }
         }
         /// <summary>
@@ -294,11 +294,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("DisableSync");
+                return getval(_RegStr, "DisableSync");
             }
             set
             {
-                setval("DisableSync", value);
+                setval(_RegStr, "DisableSync", value);
             }
         }
 
@@ -309,11 +309,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("DisableSyncAutomation");
+                return getval(_RegStr, "DisableSyncAutomation");
             }
             set
             {
-                setval("DisableSyncAutomation", value);
+                setval(_RegStr, "DisableSyncAutomation", value);
             }
         }
         /// <summary>
@@ -323,11 +323,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("DisableBackupAutomation");
+                return getval(_RegStr, "DisableBackupAutomation");
             }
             set
             {
-                setval("DisableBackupAutomation", value);
+                setval(_RegStr, "DisableBackupAutomation", value);
             }
         }
         /// <summary>
@@ -337,11 +337,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("SyncScanInterval");
+                return getval(_RegStr, "SyncScanInterval");
             }
             set
             {
-                setval("SyncScanInterval", value);
+                setval(_RegStr, "SyncScanInterval", value);
             }
         }
         /// <summary>
@@ -351,11 +351,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("NoNeedWin7ShortCut");
+                return getval(_RegStr, "NoNeedWin7ShortCut");
             }
             set
             {
-                setval("NoNeedWin7ShortCut", value);
+                setval(_RegStr, "NoNeedWin7ShortCut", value);
             }
         }
         /// <summary>
@@ -365,11 +365,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("ComputerSeq");
+                return getval(_RegStr, "ComputerSeq");
             }
             set
             {
-                setval("ComputerSeq", value);
+                setval(_RegStr, "ComputerSeq", value);
             }
         }
         /// <summary>
@@ -379,11 +379,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("BackupFolderName");
+                return getval(_RegStr, "BackupFolderName");
             }
             set
             {
-                setval("BackupFolderName", value);
+                setval(_RegStr, "BackupFolderName", value);
             }
         }
         /// <summary>
@@ -393,11 +393,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("HideMySyncFolderPopUP");
+                return getval(_RegStr, "HideMySyncFolderPopUP");
             }
             set
             {
-                setval("HideMySyncFolderPopUP", value);
+                setval(_RegStr, "HideMySyncFolderPopUP", value);
             }
         }
         /// <summary>
@@ -407,11 +407,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("ShowBackupPopUP_NoBackupInterval");
+                return getval(_RegStr, "ShowBackupPopUP_NoBackupInterval");
             }
             set
             {
-                setval("ShowBackupPopUP_NoBackupInterval", value);
+                setval(_RegStr, "ShowBackupPopUP_NoBackupInterval", value);
             }
         }
         /// <summary>
@@ -421,11 +421,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("HideBackupPopUP_NoBackup");
+                return getval(_RegStr, "HideBackupPopUP_NoBackup");
             }
             set
             {
-                setval("HideBackupPopUP_NoBackup", value);
+                setval(_RegStr, "HideBackupPopUP_NoBackup", value);
             }
         }
         /// <summary>
@@ -435,11 +435,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("NeedBackup");
+                return getval(_RegStr, "NeedBackup");
             }
             set
             {
-                setval("NeedBackup", value);
+                setval(_RegStr, "NeedBackup", value);
             }
         }
         /// <summary>
@@ -449,11 +449,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("HideBackupPopUP_Schedule");
+                return getval(_RegStr, "HideBackupPopUP_Schedule");
             }
             set
             {
-                setval("HideBackupPopUP_Schedule", value);
+                setval(_RegStr, "HideBackupPopUP_Schedule", value);
             }
         }
 
@@ -468,7 +468,7 @@ namespace AldeRo.Preferences.User
             {
                 if (String.IsNullOrEmpty(_MySyncFolderPath))
                 {
-                    _MySyncFolderPath = getval("MySyncFolderPath");
+                    _MySyncFolderPath = getval(_RegStr, "MySyncFolderPath");
                     if (_MySyncFolderPath != null && _MySyncFolderPath.EndsWith(@"\"))
                     {
                         _MySyncFolderPath = _MySyncFolderPath.Substring(0, _MySyncFolderPath.Length - 1);
@@ -488,7 +488,7 @@ namespace AldeRo.Preferences.User
             {
                 if (String.IsNullOrEmpty(_ComputerNickname))
                 {
-                    _ComputerNickname = getval("ComputerNickname");
+                    _ComputerNickname = getval(_RegStr, "ComputerNickname");
                 }
                 if (String.IsNullOrEmpty(_ComputerNickname))
                 {
@@ -498,7 +498,7 @@ namespace AldeRo.Preferences.User
             }
             set
             {
-                setval("ComputerNickname", value);
+                setval(_RegStr, "ComputerNickname", value);
             }
         }
 

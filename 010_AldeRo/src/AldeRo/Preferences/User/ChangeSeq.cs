@@ -26,11 +26,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("MySyncFolder");
+                return getval(_RegStr, "MySyncFolder");
             }
             set
             {
-                setval("MySyncFolder", value);
+                setval(_RegStr, "MySyncFolder", value);
             }
         }
     }

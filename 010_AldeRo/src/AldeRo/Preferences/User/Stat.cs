@@ -26,11 +26,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("NoBackupCountDown");
+                return getval(_RegStr, "NoBackupCountDown");
             }
             set
             {
-                setval("NoBackupCountDown", value);
+                setval(_RegStr, "NoBackupCountDown", value);
             }
         }
 
@@ -41,11 +41,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("BackupScanStatus");
+                return getval(_RegStr, "BackupScanStatus");
             }
             set
             {
-                setval("BackupScanStatus", value);
+                setval(_RegStr, "BackupScanStatus", value);
             }
         }
 
@@ -56,11 +56,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("SyncScanStatus");
+                return getval(_RegStr, "SyncScanStatus");
             }
             set
             {
-                setval("SyncScanStatus", value);
+                setval(_RegStr, "SyncScanStatus", value);
             }
         }
 
@@ -71,11 +71,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("BackupEventStatus");
+                return getval(_RegStr, "BackupEventStatus");
             }
             set
             {
-                setval("BackupEventStatus", value);
+                setval(_RegStr, "BackupEventStatus", value);
             }
         }
 
@@ -86,11 +86,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("SyncEventStatus");
+                return getval(_RegStr, "SyncEventStatus");
             }
             set
             {
-                setval("SyncEventStatus", value);
+                setval(_RegStr, "SyncEventStatus", value);
             }
         }
 
@@ -101,11 +101,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("ProcessedFiles");
+                return getval(_RegStr, "ProcessedFiles");
             }
             set
             {
-                setval("ProcessedFiles", value);
+                setval(_RegStr, "ProcessedFiles", value);
             }
         }
 
@@ -116,11 +116,11 @@ namespace AldeRo.Preferences.User
         {
             get
             {
-                return getval("TotalFiles");
+                return getval(_RegStr, "TotalFiles");
             }
             set
             {
-                setval("TotalFiles", value);
+                setval(_RegStr, "TotalFiles", value);
             }
         }
     }

@@ -9,7 +9,6 @@ using log4net;
 using Obsaza.Utility;
 
 using WebStorage.OmniStore.CloudApi.Request;
-using WebStorage.OmniStore.CloudApi.Response;
 using WebStorage.OmniStore.CloudException;
 
 
