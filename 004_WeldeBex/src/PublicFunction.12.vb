@@ -320,6 +320,7 @@ Partial Public Class PublicFunction
         Dim PProxyUID As String = ""
         Dim ProxyPassword As String = ""
         Dim IsUseProxy As Boolean = False
+        Dim UseProxy As String = ""
         Dim getGUID As String = ""
         Try
             UseProxy = OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore", False).GetValue("UseProxy", "N")

@@ -11,10 +11,8 @@ Imports System.Web.HttpUtility
 Imports System.Math
 Imports System.Version
 Imports System.TimeZone
-Imports Interop.IWshRuntimeLibrary
 
 Imports SimpleAES64Lib.SimpleAES64Class
-Imports Interop.SIMPLEAESLib
 Imports System.Security.Cryptography.X509Certificates
 Imports Newtonsoft.Json
 Imports System.Security.Cryptography.Pkcs
@@ -29,17 +27,10 @@ Imports SIMPLEAESLib.VerifierClass
 Partial Public Class PublicFunction
 
     ''' <summary>
-    ''' When True, EncryptString returns Nothing.
-    ''' </summary>
-    Private NotCallByObsazaAP As Boolean
-
-    ''' <summary>
     ''' Decrypted activation info, shared across calls once loaded or built.
     ''' </summary>
     Private SelfActivation_Info As String
 
-    Private BRIVETIX_MANU As String
-    Private BRIVETIX_PROD As String
 #Region "Yoga"
 
 

@@ -51,17 +51,6 @@ Partial Public Class PublicFunction
 #Region "DashBoard"
 
 
-    Public Enum DashBoardShowFormType
-        Show_None = 0
-        Show_BackupSetting = 1
-        Show_AccountInfo = 2
-        Show_UploadList = 3
-        Show_UpdateLogin = 4
-        Show_Login = 5
-        Show_Config = 6
-        Show_Login_NeedShowNS = 7
-        Show_Config_Backup = 8
-    End Enum
 
     Public Sub RunBrivetixStorage()
         Dim q2 As String = ""
@@ -364,12 +353,6 @@ Partial Public Class PublicFunction
         End Try
     End Function
 
-    Public Enum ActionLogType
-        Sync = 2
-        Backup = 3
-        Upload = 4
-        Download = 5
-    End Enum
 
     Public Function ActionLog(ByVal ActionLog_Type As ActionLogType, ByVal Action As String, ByVal Status As String) As Boolean
         Dim LogPath As String = TempFolder + "ActionLog.txt"

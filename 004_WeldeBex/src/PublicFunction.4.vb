@@ -93,21 +93,6 @@ Partial Public Class PublicFunction
             End If
         End Get
     End Property
-    Public Property Backup_FirstRun() As Boolean
-        Get
-            Return GetSettingValue("BackupFirstRun", "0") = "1"
-        End Get
-        Set(ByVal value As Boolean)
-            ' The assigned value is not used. Every assignment increments the stored count, so the
-            ' getter is True only after exactly one assignment, when the count is "1".
-            Dim iCount = GetSettingValue("BackupFirstRun", "")
-            If IsNumeric(iCount) Then
-                SetSettingValue("BackupFirstRun", CLng(iCount) + 1)
-            Else
-                SetSettingValue("BackupFirstRun", "1")
-            End If
-        End Set
-    End Property
     Public Property Backup_ErrorCount() As Integer
         Get
             Return BackupErrorCount

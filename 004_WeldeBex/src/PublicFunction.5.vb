@@ -281,25 +281,31 @@ Partial Public Class PublicFunction
 
     End Property
 
-    Public ReadOnly Property UseProxy() As Boolean
+    ''' <summary>"A" automatic, "Y" the proxy below, "N" none.</summary>
+    Public Property UseProxy() As String
         Get
-            If GetSettingValue("UseProxy", "N") = "Y" Then
-                Return True
-            Else
-                Return False
-            End If
+            Return GetSettingValue("UseProxy", "N")
         End Get
+        Set(ByVal value As String)
+            SetSettingValue("UseProxy", value)
+        End Set
     End Property
-    Public ReadOnly Property ProxyUrl() As String
+    Public Property ProxyUrl() As String
         Get
             Return GetSettingValue("ProxyUrl", "")
 
         End Get
+        Set(ByVal value As String)
+            SetSettingValue("ProxyUrl", value)
+        End Set
     End Property
-    Public ReadOnly Property ProxyPort() As String
+    Public Property ProxyPort() As String
         Get
             Return GetSettingValue("ProxyPort", "")
         End Get
+        Set(ByVal value As String)
+            SetSettingValue("ProxyPort", value)
+        End Set
 
     End Property
 
@@ -319,15 +325,21 @@ Partial Public Class PublicFunction
             End If
         End Set
     End Property
-    Public ReadOnly Property ProxyUID() As String
+    Public Property ProxyUID() As String
         Get
             Return GetSettingValue("ProxyUID", "")
         End Get
+        Set(ByVal value As String)
+            SetSettingValue("ProxyUID", value)
+        End Set
     End Property
-    Public ReadOnly Property ProxyPassword() As String
+    Public Property ProxyPassword() As String
         Get
             Return GetSettingValue("ProxyPassword", "")
         End Get
+        Set(ByVal value As String)
+            SetSettingValue("ProxyPassword", value)
+        End Set
 
     End Property
 
@@ -402,7 +414,7 @@ Partial Public Class PublicFunction
     End Property
 
 #Region "--multi-language supporting --"
-    Public Function GetWording(ByVal WordingName As String) As String
+    Public Function GetWording(ByVal WordingName As String, Optional ByVal Flag As Boolean = True) As String
 
         '/* Return the Language string from the Language table
         CheckAndLoadLanguage(False)

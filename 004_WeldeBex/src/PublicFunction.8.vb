@@ -12,18 +12,6 @@ Partial Public Class PublicFunction
     ''' Handler for log events, carrying the source, the message text and the level.
     ''' </summary>
     Public Delegate Sub LogEventREventHandler(ByVal LogFrom As String, ByVal LogMsg As String, ByVal LogLevel As LogLevel)
-    ''' <summary>
-    ''' Members take values 0 to 6 in declaration order, so DoNotLog is 0 and TooManyMsg is 6.
-    ''' </summary>
-    Public Enum LogLevel
-        DoNotLog
-        isError
-        LogLevel_1
-        LogLevel_2
-        LogLevel_3
-        Msg
-        TooManyMsg
-    End Enum
 #Region "ReBuild_NewDBFIle"
 
     Public Function ReBuild_NewDBFIle(NewDBPath As String) As Boolean
