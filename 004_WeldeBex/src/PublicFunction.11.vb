@@ -950,5 +950,15 @@ Partial Public Class PublicFunction
         Return tmpStr
     End Function
 
+    ''' <summary>The older name of ObsazaAES_StringDecrypt, under which the other parts call it.</summary>
+    Public Function EcaremeAES_StringDecrypt(ByVal inStr As String, Optional ByVal inKey As String = "") As String
+        Return ObsazaAES_StringDecrypt(inStr, inKey)
+    End Function
+
+    ''' <summary>The older name of ObsazaAES_StringEncrypt, under which the other parts call it.</summary>
+    Public Function EcaremeAES_StringEncrypt(ByVal inStr As String, Optional ByVal inKey As String = "") As String
+        Return ObsazaAES_StringEncrypt(inStr, inKey)
+    End Function
+
 
 End Class

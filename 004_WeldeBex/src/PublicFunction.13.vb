@@ -14,6 +14,12 @@ Partial Public Class PublicFunction
         LogLevel_3 = 4
         Msg = 5
         TooManyMsg = 6
+        ' The names the other parts log with: errors go to the error log, Info and Debug to the
+        ' info log (see debugLog2).
+        [Error] = isError
+        Error2 = isError
+        Info = Msg
+        Debug = TooManyMsg
     End Enum
     Public Enum DashBoardShowFormType
         Show_None = 0

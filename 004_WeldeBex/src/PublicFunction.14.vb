@@ -555,7 +555,7 @@ Partial Public Class PublicFunction
                     algo.Key = System.Text.Encoding.ASCII.GetBytes(sKey16)
                     algo.IV = System.Text.Encoding.ASCII.GetBytes(sKey16)
                 ElseIf sKey.Length < 16 Then
-                    While sKey16.Length < 16
+                    While sKey16.Length < 16 AndAlso sKey16 <> ""
                         sKey16 = sKey16 & sKey16
                     End While
                     sKey16 = sKey16.Substring(sKey16.Length - 16)

@@ -516,10 +516,10 @@ Partial Public Class PublicFunction
                         rijndael.Key = Encoding.ASCII.GetBytes(keyStr)
                         rijndael.IV = Encoding.ASCII.GetBytes(keyStr)
                     ElseIf sKey.Length < 16 Then
-                        While keyStr.Length < 16
+                        While keyStr.Length < 16 AndAlso keyStr <> ""
                             keyStr += keyStr
                         End While
-                        keyStr = sKey.Substring(sKey.Length - 16)
+                        keyStr = keyStr.Substring(keyStr.Length - 16)
                         rijndael.Key = Encoding.ASCII.GetBytes(keyStr)
                         rijndael.IV = Encoding.ASCII.GetBytes(keyStr)
                     End If

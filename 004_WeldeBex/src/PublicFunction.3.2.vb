@@ -452,7 +452,7 @@ Partial Public Class PublicFunction
     ''' <summary>
     ''' Levels above 4 go to the info log; 4 and below go to the error log.
     ''' </summary>
-    Public Overloads Sub debugLog2(ByVal LogFrom As String, ByVal LogMsg As String, ByVal LogLevel As LogLevel)
+    Public Overloads Sub debugLog2(ByVal LogFrom As String, ByVal LogMsg As String, Optional ByVal LogLevel As LogLevel = LogLevel.Msg)
         If LogLevel > 4 Then
             debugLog(PublicFunction.debugType.Log_Info, LogFrom & "-" & LogMsg)
         Else

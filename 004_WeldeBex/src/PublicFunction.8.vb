@@ -29,19 +29,17 @@ Partial Public Class PublicFunction
                     File.Delete(NewDBPath)
                 End If
                 mySqlite.OpenAndCreateDB(NewDBPath)
-                mySqlite = Nothing
-                MainSqlite = Nothing
             End If
         Catch ex As Exception
         End Try
 
-        ReBuildExcludeRuleTable(mySqlite, True)
-        ReBuildMonitorFileChecksumTable(mySqlite, True)
-        ReBuildMonitorListTable(mySqlite, True)
-        ReBuildPropertyTable(mySqlite, True)
-        ReBuildRuleTable(mySqlite, True)
-        ReBuildTempFileEventTable(mySqlite, True)
-        ReBuildWorkinglistTable(mySqlite, True)
+        result = ReBuildExcludeRuleTable(mySqlite, True)
+        result = ReBuildMonitorFileChecksumTable(mySqlite, True) And result
+        result = ReBuildMonitorListTable(mySqlite, True) And result
+        result = ReBuildPropertyTable(mySqlite, True) And result
+        result = ReBuildRuleTable(mySqlite, True) And result
+        result = ReBuildTempFileEventTable(mySqlite, True) And result
+        result = ReBuildWorkinglistTable(mySqlite, True) And result
         ' Errors while closing are swallowed; the Finally block clears both references either way.
         Try
             mySqlite.CloseDB()
