@@ -17,7 +17,7 @@ namespace AldeRo.Preferences
         /// </summary>
         private static string _CurrentUser;
 
-        private static string _servicePortalURL = "https://sp.portal.example";
+        private static string _servicePortalURL;
 
         private static string _serviceGatewayURL;
 
@@ -244,7 +244,7 @@ namespace AldeRo.Preferences
                 {
                     value = value.Replace("http://", "https://");
                 }
-                else if (!value.StartsWith("https://"))
+                else if (value != "" && !value.StartsWith("https://"))
                 {
                     value = "https://" + value;
                 }
@@ -370,7 +370,7 @@ namespace AldeRo.Preferences
             {
                 if (String.IsNullOrEmpty(_username))
                 {
-                    _username = RegistryDecode(_USERID);
+                    _username = RegistryDecode(USERID);
                 }
                 return _username;
             }
@@ -395,11 +395,9 @@ namespace AldeRo.Preferences
         {
             get
             {
-                // Decodes the cached _USERPASSWORD field, not the USERPASSWORD property, so this
-                // is empty until that property has been read or written.
                 if (String.IsNullOrEmpty(_password))
                 {
-                    _password = RegistryDecode(_USERPASSWORD);
+                    _password = RegistryDecode(USERPASSWORD);
                 }
                 return _password;
             }

@@ -74,7 +74,7 @@ namespace RalvoRio.Yostore
         /// missing and create is set. Returns "system.notfund" when it is missing and not created,
         /// "NETWORK_ERROR" on a network failure and "" on any other failure.
         /// </summary>
-        private string getCurrentFolderID(string folderName, string parentFolderID, bool create, string inUserId)
+        internal string getCurrentFolderID(string folderName, string parentFolderID, bool create, string inUserId)
         {
             bool shared = !string.IsNullOrEmpty(inUserId) && inUserId != userID;
             string owner = shared ? inUserId : userID;

@@ -1,0 +1,158 @@
+using System;
+using System.IO;
+using System.Threading;
+using System.Windows.Forms;
+using Microsoft.Win32;
+using AldeRo.Preferences;
+using AldeRo.Preferences.User;
+using RalvoRio;
+using RalvoRio.Yostore;
+using WeldeBex;
+
+namespace TorviNia
+{
+    /// <summary>
+    /// The background sync/backup program. It signs in with the stored credentials, hands the
+    /// session to BulkProcess, then syncs from the server and scans the sync and backup folders on
+    /// their intervals, and passes the sync folder's file events on to the engine. It runs until
+    /// the client kills it or the engine exits on a rejected session.
+    /// </summary>
+    static class Program
+    {
+        private const int SignInRetrySeconds = 30;
+        private const int DefaultSyncScanSeconds = 60;
+
+        private static BulkProcess bp;
+
+        [STAThread]
+        static void Main()
+        {
+            PublicFunction pf = new PublicFunction("0", true);
+            LogHandler logger = new LogHandler(pf.ProductFullName);
+            OverBulkProcessData obpd = new OverBulkProcessData();
+            ServerURL surl = new ServerURL();
+
+            AAA aaa = AAA.getInstance();
+            while (aaa.requestToken() != "0")
+            {
+                logger.debugLog("ERROR", "TorviNia sign-in failed, status " + aaa.status);
+                if (aaa.status == "2")
+                {
+                    return;
+                }
+                Thread.Sleep(SignInRetrySeconds * 1000);
+            }
+
+            bp = new BulkProcess(ref obpd, ref surl, ref pf, ref logger);
+            surl.ServiceGatewayURL = Yostore.serviceGatewayURL;
+            surl.ininfoRelayURL.Add(aaa.infoRelayURL);
+            surl.inwebRelayURL.Add(aaa.webRelayURL);
+            bp.servicePortalURL = Yostore.servicePortalURL;
+            bp.serviceGatewayURL = Yostore.serviceGatewayURL;
+            bp.userID = Yostore.CurrentUser;
+            bp.userPassword = Yostore.password;
+            bp.userLanguage = aaa.userLanguage;
+            bp.tokenString = aaa.tokenString;
+            bp.etagString = aaa.etagString;
+            bp.packageDisplay = aaa.packageDisplay;
+            bp.maxfilesize = aaa.maxfilesize;
+            bp.stringProgKey = aaa.stringProgKey;
+            BackupSetting.tokenString = aaa.tokenString;
+            bp.getAccountInfo();
+
+            bp.mainSyncFolder = BackupSetting.MainSyncFolder ?? "";
+            bp.mainSyncFolderPath = BackupSetting.MySyncFolderPath ?? "";
+            bp.ComputerSeq = BackupSetting.ComputerSeq ?? "";
+            bp.BackupFolderName = BackupSetting.BackupFolderName ?? BackupSetting.ComputerNickname ?? Environment.MachineName;
+            bp.PCFolderID = BackupSetting.PCFolderID ?? "";
+            LoadBackupRules();
+
+            int seconds;
+            if (!int.TryParse(BackupSetting.SyncScanInterval, out seconds) || seconds <= 0)
+            {
+                seconds = DefaultSyncScanSeconds;
+            }
+            System.Threading.Timer syncTimer = new System.Threading.Timer(SyncTick, null, 0, seconds * 1000);
+            FileSystemWatcher watcher = WatchSyncFolder(bp.mainSyncFolderPath);
+            Application.Run();
+            GC.KeepAlive(syncTimer);
+            GC.KeepAlive(watcher);
+        }
+
+        /// <summary>
+        /// The backup rules: each value name under BackupSetting\BackupRule is a local folder or
+        /// file; the engine finds or creates its server folder under the PC's backup folder.
+        /// </summary>
+        private static void LoadBackupRules()
+        {
+            RegistryKey rules = Registry.CurrentUser.CreateSubKey(@"Software\ECAREME\OmniStore\YoStore\" + bp.userID + @"\BackupSetting\BackupRule");
+            foreach (string path in rules.GetValueNames())
+            {
+                if (bp.backupFolderListCount < bp.backupFolderLocalPathList.Length)
+                {
+                    bp.backupFolderLocalPathList[bp.backupFolderListCount] = path;
+                    bp.backupFolderDisplayList[bp.backupFolderListCount] = Path.GetFileName(path);
+                    bp.backupFolderIDList[bp.backupFolderListCount] = "";
+                    bp.backupFolderListCount++;
+                }
+            }
+        }
+
+        private static int ticking;
+
+        /// <summary>One pass: sync from the server, then scan the sync folders and the backup rules.</summary>
+        private static void SyncTick(object state)
+        {
+            if (Interlocked.Exchange(ref ticking, 1) == 1)
+            {
+                return;
+            }
+            try
+            {
+                bp.syncFromServer(false);
+                bp.scanSyncFolders(false);
+                if (bp.backupFolderListCount > 0)
+                {
+                    if (string.IsNullOrEmpty(bp.PCFolderID))
+                    {
+                        bp.PCFolderID = bp.getCurrentFolderID(bp.BackupFolderName, "-3", true, bp.userID);
+                    }
+                    bp.scanBackupRuleExist();
+                    bp.scanBackupFolders();
+                }
+            }
+            finally
+            {
+                Interlocked.Exchange(ref ticking, 0);
+            }
+        }
+
+        /// <summary>Hands creations, changes, deletions and renames in the sync folder to the engine.</summary>
+        private static FileSystemWatcher WatchSyncFolder(string path)
+        {
+            if (string.IsNullOrEmpty(path) || !Directory.Exists(path))
+            {
+                return null;
+            }
+            FileSystemWatcher watcher = new FileSystemWatcher(path);
+            watcher.IncludeSubdirectories = true;
+            watcher.Created += (s, e) => Trigger(e.FullPath);
+            watcher.Changed += (s, e) => Trigger(e.FullPath);
+            watcher.Deleted += (s, e) => { lock (bp) { bp.deleteProcess(e.FullPath, false); } };
+            watcher.Renamed += (s, e) => { lock (bp) { bp.renameProcess(e.FullPath, e.OldFullPath, false); } };
+            watcher.EnableRaisingEvents = true;
+            return watcher;
+        }
+
+        private static void Trigger(string fullPath)
+        {
+            lock (bp)
+            {
+                bp.triggerfullPath = fullPath;
+                bp.triggerParentFolderID = "";
+                bp.triggerBackupStatus = false;
+                bp.triggerProcess();
+            }
+        }
+    }
+}
