@@ -38,7 +38,7 @@ Partial Public Class PublicFunction
         If S.Length > 16 Then
             S = S.Substring(S.Length - 16, 16)
         Else
-            If S.Length < 16 Then
+            If S.Length < 16 AndAlso S <> "" Then
                 Do Until S.Length >= 16
                     S = S + S
                 Loop

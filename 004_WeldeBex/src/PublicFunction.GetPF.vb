@@ -26,6 +26,7 @@ Partial Public Class PublicFunction
         If inCrc32 Is Nothing Then inCrc32 = New crc32
         nPF.PassSslErrUrl = New ArrayList
         nPF.SelfActivation_Info = ""
+        nPF.TempUID = ""
         nPF.inIsPrivateClient = -1
         nPF.inHomeCloud_IsHomeCloud = -1
         nPF.PrivateClient_IsOpenIDLogin = -1
@@ -60,7 +61,9 @@ Partial Public Class PublicFunction
     Private Sub GetWorkIDInfo()
         Dim strProduct As String = ""
         If String.IsNullOrEmpty(WorkFolder.Trim) = False Then
-            Dim AllProducts As String() = OpenLocalMachineReg("SOFTWARE\OBSAZA\OmniStore\Product").GetValueNames()
+            Dim ProductKey As RegistryKey = OpenLocalMachineReg("SOFTWARE\OBSAZA\OmniStore\Product")
+            If ProductKey Is Nothing Then Exit Sub
+            Dim AllProducts As String() = ProductKey.GetValueNames()
             If AllProducts IsNot Nothing Then
                 If AllProducts.Length > 0 Then
                     Dim tmpCWorkFolder As String = WorkFolder.ToLower(System.Globalization.CultureInfo.CurrentCulture)

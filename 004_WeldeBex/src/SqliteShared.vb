@@ -37,9 +37,8 @@ Namespace Global.SqliteShared
                     If Not ReOpen Then Return
                     CloseDB()
                 End If
+                DBPath = LocalPath(DBPath)
                 If Not File.Exists(DBPath) Then Throw New FileNotFoundException("Database file not found", DBPath)
-                ' The callers join paths with ""; SQLite opens the file itself, outside any path mapping.
-                If Path.DirectorySeparatorChar = "/"c Then DBPath = DBPath.Replace("", "/")
                 Dim c As New SqliteConnection("Data Source=" & DBPath & ";Version=3;FailIfMissing=True")
                 c.Open()
                 Conn = c
@@ -49,10 +48,17 @@ Namespace Global.SqliteShared
         ''' <summary>Creates the file when it is missing, then opens it.</summary>
         Public Sub OpenAndCreateDB(ByVal DBPath As String) Implements ISqlite.OpenAndCreateDB
             SyncLock Lock
+                DBPath = LocalPath(DBPath)
                 If Not File.Exists(DBPath) Then File.WriteAllBytes(DBPath, New Byte() {})
                 OpenDB(DBPath, True)
             End SyncLock
         End Sub
+
+        ''' <summary>The callers join paths with "\"; SQLite opens the file itself, outside any path mapping.</summary>
+        Private Shared Function LocalPath(ByVal DBPath As String) As String
+            If Path.DirectorySeparatorChar = "/"c Then Return DBPath.Replace("\", "/")
+            Return DBPath
+        End Function
 
         Public Sub CloseDB() Implements ISqlite.CloseDB
             SyncLock Lock

@@ -1,0 +1,116 @@
+Imports System.IO
+Imports System.Resources
+Imports Microsoft.Win32
+Imports WeldeBex
+Imports SqliteShared
+Imports Xunit
+
+''' <summary>One work folder (program folder) for the PF tests, with an English wording file.</summary>
+Public Class PFFixture
+    Implements IDisposable
+
+    Public ReadOnly Folder As String
+    Public ReadOnly PF As PublicFunction
+
+    Public Sub New()
+        Folder = Path.Combine(Path.GetTempPath(), "pftest-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(Folder, "Language"))
+        Using w As New ResXResourceWriter(Path.Combine(Folder, "Language", "en-us.resx"))
+            w.AddResource("BrivetixStorageNewName", "Cloud Box")
+            w.AddResource("PFTest_Hello", "Welcome to Brivetix Storage")
+        End Using
+        PF = PublicFunction.GetPF(CStr(200809170900L), Folder)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            Directory.Delete(Folder, True)
+        Catch ex As Exception
+        End Try
+    End Sub
+End Class
+
+<CollectionDefinition("PF")>
+Public Class PFCollection
+    Implements ICollectionFixture(Of PFFixture)
+End Class
+
+<Collection("PF")>
+Public Class PFTests
+    Private ReadOnly F As PFFixture
+
+    Public Sub New(ByVal f As PFFixture)
+        Me.F = f
+    End Sub
+
+    <Fact>
+    Public Sub GetPF_SettingGoesToTheRegistryAndComesBack()
+        Dim name As String = "PFTest_" & Guid.NewGuid().ToString("N")
+        Try
+            Assert.True(F.PF.SetSettingValue(name, "v1"))
+            Assert.Equal("v1", CStr(Registry.CurrentUser.OpenSubKey("SOFTWARE\OBSAZA\OmniStore\YoStore").GetValue(name)))
+            Assert.Equal("v1", PublicFunction.GetPF(CStr(200809170900L), F.Folder).GetSettingValue(name, ""))
+        Finally
+            F.PF.DelSettingValue(name)
+        End Try
+        Assert.Equal("gone", F.PF.GetSettingValue(name, "gone"))
+    End Sub
+
+    <Fact>
+    Public Sub GetPF_EncryptedUserIdDecryptsThroughGetUID()
+        Dim saved As String = F.PF.USERID
+        Try
+            F.PF.USERID = "Encrypt:" & F.PF.ObsazaAES_StringEncrypt(F.PF.ObsazaAES_StringEncrypt("alice@example.org", ""), F.PF.GetPC_ID)
+            Assert.Equal("alice@example.org", F.PF.GetUID)
+        Finally
+            F.PF.USERID = saved
+        End Try
+    End Sub
+
+    <Theory>
+    <InlineData("short-key")>
+    <InlineData("a key longer than sixteen")>
+    Public Sub EncryptString_DecryptsToTheInput(ByVal key As String)
+        Dim enc As String = F.PF.EncryptString("secret text é", key, False)
+        Assert.NotEqual("secret text é", enc)
+        Assert.Equal("secret text é", F.PF.DecryptString(enc, key, False))
+    End Sub
+
+    <Fact>
+    Public Sub WrongKeysFailAsTheCodeSays()
+        Dim enc As String = F.PF.EncryptString("secret text", "right-key-123456", False)
+        ' A wrong AES key: the padding check fails and DecryptString gives its initial value.
+        Assert.NotEqual("secret text", F.PF.DecryptString(enc, "wrong-key-6543210", False))
+        ' A wrong caller key leaves the crypto members locked: they return Nothing.
+        Dim locked As PublicFunction = PublicFunction.GetPF("200809170901", F.Folder)
+        Assert.Null(locked.EncryptString("secret text", "right-key-123456", False))
+        Assert.Null(locked.DecryptString(enc, "right-key-123456", False))
+        ' An empty key fails instead of looping for ever.
+        Assert.Null(F.PF.EncryptString("secret text", "", False))
+    End Sub
+
+    <Fact>
+    Public Sub GetWording_MissingKeyGivesEmptyAndProductNameIsReplaced()
+        Assert.Equal("", F.PF.GetWording("PFTest_NoSuchKey", True))
+        Assert.Equal("", F.PF.GetWording("PFTest_NoSuchKey"))
+        Assert.Equal("Welcome to Cloud Box", F.PF.GetWording("PFTest_Hello", False))
+    End Sub
+
+    <Fact>
+    Public Sub LocalDatabase_StoresRulesAndMirrorsThemToTheBackupFile()
+        Dim rules As New SortedList
+        rules.Add(1, "C:\PFTest\Docs")
+        F.PF.Backup_SetRule(rules)
+        Assert.Contains("C:\PFTEST\DOCS", F.PF.Backup_GetRuleListFromRuletable().GetValueList().Cast(Of String)().Select(Function(x) x.ToUpper))
+
+        Dim back As New SqliteS
+        back.OpenDB(F.PF.Backup_DBBack_Path)
+        Try
+            Assert.Equal(1L, CLng(back.ExecuteScalar("Select Count(*) From RuleTable Where upper(FullPath) = 'C:\PFTEST\DOCS'")))
+            Assert.Equal(-1, back.ExecuteNonQuery("Insert Into NoSuchTable(x) Values(1)"))
+            Assert.Null(back.ExecuteQuery("Select * From NoSuchTable"))
+        Finally
+            back.CloseDB()
+        End Try
+    End Sub
+End Class
