@@ -14,6 +14,7 @@ using System.Text;
 using System.Windows.Forms;
 using Microsoft.Win32;
 using InstallAction.My;
+using WeldeBex;
 
 namespace InstallAction
 {
@@ -97,7 +98,15 @@ public class InstallAction : Form
     [STAThread]
     public static void Main()
     {
-        Application.Run(MyProject.Forms.InstallAction);
+        try
+        {
+            Application.Run(MyProject.Forms.InstallAction);
+        }
+        catch (ObjectDisposedException)
+        {
+            // Under Mono, Application.Exit in Load disposes the form before Run has shown it, and
+            // Run then throws; the action has already run by then.
+        }
     }
 
     private void InstallAction_Load(object sender, EventArgs e)
@@ -934,15 +943,15 @@ public class InstallAction : Form
             ProjectData.ClearProjectError();
         }
 
-        // The ID is always forced to exactly 16 characters. A longer ID keeps its last 16
-        // characters. A shorter one is doubled until it reaches at least 16, then cut. For
-        // example, "ABC" becomes "ABCABC", then a 12-character string, then a 24-character string,
-        // and is cut to "ABCABCABCABCABCA".
+        // The ID is forced to exactly 16 characters. A longer ID keeps its last 16 characters.
+        // A shorter one is doubled until it reaches at least 16, then cut. For example, "ABC"
+        // becomes "ABCABC", then a 12-character string, then a 24-character string, and is cut
+        // to "ABCABCABCABCABCA". An empty ID stays empty.
         if (GetPC_IDRet.Length > 16)
         {
             GetPC_IDRet = GetPC_IDRet.Substring(GetPC_IDRet.Length - 16, 16);
         }
-        else if (GetPC_IDRet.Length < 16)
+        else if (GetPC_IDRet.Length > 0 && GetPC_IDRet.Length < 16)
         {
             while (GetPC_IDRet.Length < 16)
                 GetPC_IDRet += GetPC_IDRet;
@@ -1492,7 +1501,7 @@ public class InstallAction : Form
                 try
                 {
                     var ri = new FileInfo(TmpPath).Name.ToLower();
-                    if (!TmpPath.Contains(ri))
+                    if (!inNameArray.Contains(ri))
                     {
                         inNameArray.Add(ri);
                     }
@@ -1552,7 +1561,7 @@ public class InstallAction : Form
                     var tf = new FileInfo(TmpPath);
                     // This strips the 4-character ".exe" to get the process name.
                     var ri = tf.Name.ToLower().Substring(0, tf.Name.Length - 4);
-                    if (!TmpPath.Contains(ri))
+                    if (!inNameArray.Contains(ri))
                     {
                         inNameArray.Add(ri);
                     }
@@ -1605,10 +1614,12 @@ public class InstallAction : Form
     {
         try
         {
-            // The value names are copied, so deleting entries below does not affect the lists
-            // being walked.
-            var SubKeys = (string[])OpenLocalMachineReg(@"SOFTWARE\OBSAZA\OmniStore\Product\WORKID", false)
-                .GetValueNames().Clone();
+            // The registered work IDs and the overlay value names are copied, so deleting entries
+            // below does not affect the lists being walked. Under Product\WORKID the value names
+            // are the products and the values their work IDs.
+            var WorkIDKey = OpenLocalMachineReg(@"SOFTWARE\OBSAZA\OmniStore\Product\WORKID", false);
+            var SubKeys = Array.ConvertAll(WorkIDKey.GetValueNames(),
+                n => Conversions.ToString(WorkIDKey.GetValue(n, "")));
             var OverlayIconKey = OpenCurrentUserReg(@"SOFTWARE\OBSAZA\OverlayIcon\", true);
             var SubOverlayIconKeys = (string[])OverlayIconKey.GetValueNames().Clone();
             foreach (var localSubOverlayIconKey in SubOverlayIconKeys)
@@ -1909,17 +1920,19 @@ public class InstallAction : Form
             @"SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\ShellIconOverlayIdentifiers", true);
         var bTest = false;
         var iCount = 0;
-        // The loop repeats until a "BriveriaWSShellExt_" key is the first subkey returned. Every
-        // pass moves each matching key that is not first.
+        // The loop repeats until a "BriveriaWSShellExt_" key is the first subkey returned, or
+        // until a pass finds no such key. Every pass moves each matching key that is not first.
         while (!bTest)
         {
             var t_names = p_Key.GetSubKeyNames();
             iCount = 0;
+            var bFound = false;
             foreach (var Name in t_names)
             {
                 iCount = iCount + 1;
-                if (Name.IndexOf(@"BriveriaWSShellExt_") >= 0)
+                if (Name.IndexOf(@"BriveriaWSShellExt_", StringComparison.OrdinalIgnoreCase) >= 0)
                 {
+                    bFound = true;
                     if (iCount == 1)
                     {
                         bTest = true;
@@ -1937,6 +1950,11 @@ public class InstallAction : Form
                         p_Key.DeleteSubKeyTree(Name);
                     }
                 }
+            }
+
+            if (!bFound)
+            {
+                break;
             }
         }
     }
@@ -2269,10 +2287,10 @@ public class InstallAction : Form
 
                     try
                     {
-                        in_PS_Key = Registry.CurrentUser.OpenSubKey(
+                        var in_NSP_Key = Registry.CurrentUser.OpenSubKey(
                             @"SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\HideDesktopIcons\NewStartPanel",
                             RegistryKeyPermissionCheck.ReadWriteSubTree);
-                        in_PS_Key.DeleteValue(in_Subkey);
+                        in_NSP_Key.DeleteValue(in_Subkey);
                     }
                     catch (Exception ex)
                     {
@@ -2305,7 +2323,7 @@ public class InstallAction : Form
         for (I = 0; I < SubRegKeys.Length; I++)
         {
             TmpSTr = SubRegKeys[I];
-            if (TmpSTr.IndexOf(@"BriveriaWSShellExt_") >= 0)
+            if (TmpSTr.IndexOf(@"BriveriaWSShellExt_", StringComparison.OrdinalIgnoreCase) >= 0)
             {
                 TmpRegKey.DeleteSubKeyTree(TmpSTr);
             }
@@ -2317,7 +2335,7 @@ public class InstallAction : Form
         var SubRegKeys_32 = (string[])TmpRegKey.GetSubKeyNames().Clone();
         foreach (var CheckKey in SubRegKeys_32)
         {
-            if (CheckKey.IndexOf(@"BriveriaWSShellExt_") >= 0)
+            if (CheckKey.IndexOf(@"BriveriaWSShellExt_", StringComparison.OrdinalIgnoreCase) >= 0)
             {
                 TmpRegKey.DeleteSubKeyTree(CheckKey);
             }
