@@ -10,13 +10,13 @@ Imports System.Security.Cryptography.X509Certificates
 Imports System.IO
 
 ''' <summary>
-''' Drives the home-cloud tunnel through AsusNatReflection from three polling timers. One mirrors
+''' Drives the home-cloud tunnel through BriveriaNatReflection from three polling timers. One mirrors
 ''' profile fields and connection state, one applies reset requests, and one runs token requests.
 ''' reset and API_RequestToken_HomeCloudAPI only set flags, and the timer threads do the work.
 ''' </summary>
 Public Class AsusNatThread
     Public PF As PublicFunction
-    Friend AsusHomeCloudAPI As AsusNatReflection
+    Friend AsusHomeCloudAPI As BriveriaNatReflection
     Public LastHomeCloudAPILoginUser As String = ""
     Public LastHomeCloudAPILoginPwd As String = ""
     Public ServiceGatewayURL As String = ""
@@ -276,7 +276,7 @@ Public Class AsusNatThread
                             '第一次建立物件後執行
                             LastHomeCloudAPILoginUser = inNowUserID
                             LastHomeCloudAPILoginPwd = inNowUserPassword
-                            AsusHomeCloudAPI = New AsusNatReflection(inNowUserID, inNowUserPassword, Not PF.HomeCloud_IsShowCommandLine, True, PF.SID, PF.ProductKey)
+                            AsusHomeCloudAPI = New BriveriaNatReflection(inNowUserID, inNowUserPassword, Not PF.HomeCloud_IsShowCommandLine, True, PF.SID, PF.ProductKey, PF)
                             PF.debugLog(PublicFunction.debugType.Log_Info, "AsusHomeCloudAPI new! (nothing)")
                         Else
                             ' The status is read first to decide whether the existing object needs

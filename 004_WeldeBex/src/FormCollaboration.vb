@@ -429,7 +429,7 @@ Public Class FormCollaboration
         If RuleSync Then
             If Directory.Exists(speString) Then
                 If PF.Backup_IsInRule(speString, False) Then
-                    If PF.Backup_IsInExcludeRule(speString, False) Then
+                    If PF.Backup_IsInExcludeRule(speString) Then
                     Else
                         folderok = True
                     End If
@@ -437,7 +437,7 @@ Public Class FormCollaboration
             End If
         Else
             If PF.Backup_IsInRule(speString, False) Then
-                If PF.Backup_IsInExcludeRule(speString, False) Then
+                If PF.Backup_IsInExcludeRule(speString) Then
                 Else
                     folderok = True
                 End If

@@ -31,7 +31,7 @@ Public Class Form_ReSendEmail
 
 
     Private Sub Button_ReSendEmail_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_ReSendEmail.Click
-        Dim api_result As String = SAPI.API_ResendRegistrationEmail(Email)
+        Dim api_result As String = SAPI.API_ResendRegistrationEmail(Email, ServerAPI.RestMember_authType_Type.Webstorage, "", "")
         ' Only the reply "0" counts as sent; any other reply is reported as failure. The dialog
         ' stays open either way.
         If (api_result = "0") Then

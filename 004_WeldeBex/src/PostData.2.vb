@@ -230,7 +230,7 @@ Public Class PostData
       Dim MeProxy As WebProxy = Nothing
       Dim UseProxy As String
       Dim strContent As StringBuilder
-      UseProxy = Registry.CurrentUser.OpenSubKey(GetRealProductCurrentUserRegPath("SOFTWARE\OBSAZA\OmniStore\YoStore")).GetValue("UseProxy", "A")
+      UseProxy = If(Registry.CurrentUser.OpenSubKey(GetRealProductCurrentUserRegPath("SOFTWARE\OBSAZA\OmniStore\YoStore"))?.GetValue("UseProxy", "A"), "A")
       UseProxy = UseProxy.ToUpper(Globalization.CultureInfo.CurrentCulture)
       If UseProxy = "N" = True Then
         MeProxy = Nothing
@@ -539,17 +539,15 @@ Public Class PostData
         End If
       Else
         Dim subPath As String = strUri.Split("/").GetValue(strUri.Split("/").Length - 2).ToLower
-        If str_Get.IndexOf("<" & subPath & ">") < 0 Then
-          If str_Get.ToLower.IndexOf("<?xml") <> 0 Then
-            If str_Get.Substring(str_Get.IndexOf("<") + 1, str_Get.IndexOf(">") - str_Get.IndexOf("<") - 1) = str_Get.Substring(str_Get.LastIndexOf("/") + 1, str_Get.LastIndexOf(">") - str_Get.LastIndexOf("/") - 1) Then
-              If str_Get.Substring(str_Get.IndexOf("<") + 1, str_Get.IndexOf(">") - str_Get.IndexOf("<") - 1) = "status" Then
-                strContent = New StringBuilder("")
-                strContent.Append("<" & subPath & ">")
-                strContent.Append(str_Get)
-                strContent.Append("</" & subPath & ">")
-                str_Get = strContent.ToString
-                strContent = Nothing
-              End If
+        If str_Get.IndexOf("<" & subPath & ">") < 0 AndAlso str_Get.ToLower.IndexOf("<?xml") <> 0 Then
+          If str_Get.Substring(str_Get.IndexOf("<") + 1, str_Get.IndexOf(">") - str_Get.IndexOf("<") - 1) = str_Get.Substring(str_Get.LastIndexOf("/") + 1, str_Get.LastIndexOf(">") - str_Get.LastIndexOf("/") - 1) Then
+            If str_Get.Substring(str_Get.IndexOf("<") + 1, str_Get.IndexOf(">") - str_Get.IndexOf("<") - 1) = "status" Then
+              strContent = New StringBuilder("")
+              strContent.Append("<" & subPath & ">")
+              strContent.Append(str_Get)
+              strContent.Append("</" & subPath & ">")
+              str_Get = strContent.ToString
+              strContent = Nothing
             End If
           Else
             strContent = New StringBuilder("")

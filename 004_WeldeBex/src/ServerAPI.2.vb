@@ -37,12 +37,12 @@ Partial Public Class ServerAPI
         Dim request_LastAAAReturn As String = ""
         If String.IsNullOrEmpty(inRequestTokenXML) Then
             Dim checkuri As String = ""
-            If GetPrivateClientSG_Url_InputByUser() Then
-                checkuri = PrivateClientUserInputSG_Url
+            If PF.GetPrivateClientSG_Url_InputByUser() Then
+                checkuri = PF.PrivateClientUserInputSG_Url
             End If
             If PF.IsPrivateClient Then
-                If GetPrivateClientSG_Url_InputByResx.Length > 0 Then
-                    checkuri = GetPrivateClientSG_Url_InputByResx()
+                If PF.GetPrivateClientSG_Url_InputByResx.Length > 0 Then
+                    checkuri = PF.GetPrivateClientSG_Url_InputByResx()
                 Else
                     If PF.GetPrivateClientSG_Url.Length > 0 Then
                         checkuri = PF.GetPrivateClientSG_Url
@@ -56,7 +56,7 @@ Partial Public Class ServerAPI
             If CheckNet(checkuri, isLocalAccessLogin) = True Then
                 PF.debugLog(PublicFunction.debugType.Log_Info, "RequestToken_4 - network ok!")
             Else
-                PF.debugLog(debugType.Log_Error, "RequestToken_4 - No network!")
+                PF.debugLog(PublicFunction.debugType.Log_Error, "RequestToken_4 - No network!")
                 current.RequestToken_Status = RequestTokenStatus.No_Network
                 Return current
             End If
@@ -67,13 +67,13 @@ Partial Public Class ServerAPI
                 ServiceGatewayURL = PF.GetPrivateClientSG_Url
             Else
                 If PF.GetPrivateClientSG_Url_InputByResx.Length > 0 Then
-                    ServiceGatewayURL = GetPrivateClientSG_Url_InputByResx()
+                    ServiceGatewayURL = PF.GetPrivateClientSG_Url_InputByResx()
                 Else
                     If PF.HomeCloud_IsHomeCloud Then
                         ServiceGatewayURL = PF.PrivateClientUserInputSG_Url
-                        debugLog2("ServerAPI", "IsHomeCloud User Input ServiceGatewayURL:" & ServiceGatewayURL, LogLevel.Msg)
+                        PF.debugLog2("ServerAPI", "IsHomeCloud User Input ServiceGatewayURL:" & ServiceGatewayURL, PublicFunction.LogLevel.Msg)
                     Else
-                        If Not GetPrivateClientSG_Url_InputByUser() Or PrivateClientUserInputSG_Url.IndexOf("www.asuswebstorage.com") > 0 Then
+                        If Not PF.GetPrivateClientSG_Url_InputByUser() Or PF.PrivateClientUserInputSG_Url.IndexOf("www.asuswebstorage.com") > 0 Then
                             Dim requestservicegatewayRS As RequestServicegateway_Return = API_servicegateway()
                             If IsNumeric(requestservicegatewayRS.Status) Then
                                 If requestservicegatewayRS.Status <> "0" Then
@@ -89,7 +89,7 @@ Partial Public Class ServerAPI
                                             Return current
                                         End If
                                     End If
-                                    debugLog2("ServerAPI", "API_RequestToken4_ReTry LastRequestservicegatewayRS status " & requestservicegatewayRS.Status, LogLevel.Msg)
+                                    PF.debugLog2("ServerAPI", "API_RequestToken4_ReTry LastRequestservicegatewayRS status " & requestservicegatewayRS.Status, PublicFunction.LogLevel.Msg)
                                     If requestservicegatewayRS.Status = "2" Then
                                         If PF.HomeCloud_IsHomeCloud And LocalAccess_CheckIsRightLocalServer And isLocalAccessLogin Then
                                             'do nothing,not reset ls password
@@ -129,11 +129,11 @@ Partial Public Class ServerAPI
                                             Return current
                                             'wait check email
                                         ElseIf requestservicegatewayRS.Status = "284" Then
-                                            debugLog2("ServerAPI", "API_RequestToken4_ReTry LastRequestservicegatewayRS status 284,Consent Terms Not Updated", LogLevel.Msg)
+                                            PF.debugLog2("ServerAPI", "API_RequestToken4_ReTry LastRequestservicegatewayRS status 284,Consent Terms Not Updated", PublicFunction.LogLevel.Msg)
                                             current.RequestToken_Status = RequestTokenStatus.ConsentTermsNotUpdated
                                             Return current
                                         ElseIf requestservicegatewayRS.Status = "285" Then
-                                            debugLog2("ServerAPI", "API_RequestToken4_ReTry LastRequestservicegatewayRS status 285,PrivacyPolicy Not Updated", LogLevel.Msg)
+                                            PF.debugLog2("ServerAPI", "API_RequestToken4_ReTry LastRequestservicegatewayRS status 285,PrivacyPolicy Not Updated", PublicFunction.LogLevel.Msg)
                                             current.RequestToken_Status = RequestTokenStatus.PrivacyPolicyNotUpdated
                                             Return current
                                         Else
@@ -147,7 +147,7 @@ Partial Public Class ServerAPI
                                 End If
                             Else
                                 If requestservicegatewayRS.Status = "" Then
-                                    debugLog2("ServerAPI", "API_RequestToken4_ReTry LastRequestservicegatewayRS is null!", LogLevel.Msg)
+                                    PF.debugLog2("ServerAPI", "API_RequestToken4_ReTry LastRequestservicegatewayRS is null!", PublicFunction.LogLevel.Msg)
                                     current.RequestToken_Status = RequestTokenStatus.GetServicegateway_null
                                     Return current
                                 Else
@@ -157,10 +157,10 @@ Partial Public Class ServerAPI
                                     Return current
                                 End If
                             End If
-                            debugLog2("ServerAPI", "ServiceGatewayURL:" & ServiceGatewayURL, LogLevel.Msg)
+                            PF.debugLog2("ServerAPI", "ServiceGatewayURL:" & ServiceGatewayURL, PublicFunction.LogLevel.Msg)
                         Else
                             ServiceGatewayURL = PF.PrivateClientUserInputSG_Url
-                            debugLog2("ServerAPI", "User Input ServiceGatewayURL:" & ServiceGatewayURL, LogLevel.Msg)
+                            PF.debugLog2("ServerAPI", "User Input ServiceGatewayURL:" & ServiceGatewayURL, PublicFunction.LogLevel.Msg)
                         End If
                     End If
                 End If
@@ -171,24 +171,24 @@ Partial Public Class ServerAPI
                 Dim canRequestToken As Boolean = True
                 If String.IsNullOrEmpty(NowUserID) Then
                     If String.IsNullOrEmpty(inUID) Then
-                        debugLog2("ServerAPI", "API_RequestToken4_ReTry AAA inUID is null 1", LogLevel.Msg)
+                        PF.debugLog2("ServerAPI", "API_RequestToken4_ReTry AAA inUID is null 1", PublicFunction.LogLevel.Msg)
                         Return current
                     End If
                 Else
                     If String.IsNullOrEmpty(inUID) Then
                         inUID = NowUserID
-                        debugLog2("ServerAPI", "API_RequestToken4_ReTry AAA inUID is null ,inUID=NowUserID", LogLevel.Msg)
+                        PF.debugLog2("ServerAPI", "API_RequestToken4_ReTry AAA inUID is null ,inUID=NowUserID", PublicFunction.LogLevel.Msg)
                     End If
                 End If
                 If String.IsNullOrEmpty(NowUserPassword) Then
                     If String.IsNullOrEmpty(inPWD) Then
-                        debugLog2("ServerAPI", "API_RequestToken4_ReTry AAA inPWD is null 1", LogLevel.Msg)
+                        PF.debugLog2("ServerAPI", "API_RequestToken4_ReTry AAA inPWD is null 1", PublicFunction.LogLevel.Msg)
                         Return current
                     End If
                 Else
                     If String.IsNullOrEmpty(inPWD) Then
                         inPWD = NowUserPassword
-                        debugLog2("ServerAPI", "API_RequestToken4_ReTry AAA inUID is null ,inPWD=NowUserPassword", LogLevel.Msg)
+                        PF.debugLog2("ServerAPI", "API_RequestToken4_ReTry AAA inUID is null ,inPWD=NowUserPassword", PublicFunction.LogLevel.Msg)
                     End If
                 End If
                 root_OneLine = doc.CreateElement(requesttokentRootNode)
@@ -256,14 +256,14 @@ Partial Public Class ServerAPI
                 requesttoken_OneLine.InnerText = Now
                 root_OneLine.AppendChild(requesttoken_OneLine)
 
-                If GetPrivateClientBrand.Length > 0 Then 'Privateclientbrand
+                If PF.GetPrivateClientBrand.Length > 0 Then 'Privateclientbrand
                     requesttoken_OneLine = doc.CreateElement("brand", "")
-                    requesttoken_OneLine.InnerText = GetPrivateClientBrand
+                    requesttoken_OneLine.InnerText = PF.GetPrivateClientBrand
                     root_OneLine.AppendChild(requesttoken_OneLine)
                 End If
-                If GetPrivateClientAuthdomain.Length > 0 Then
+                If PF.GetPrivateClientAuthdomain.Length > 0 Then
                     requesttoken_OneLine = doc.CreateElement("authdomain", "")
-                    requesttoken_OneLine.InnerText = GetPrivateClientAuthdomain
+                    requesttoken_OneLine.InnerText = PF.GetPrivateClientAuthdomain
                     root_OneLine.AppendChild(requesttoken_OneLine)
                 End If
 
@@ -273,16 +273,16 @@ Partial Public Class ServerAPI
                 root_OneLine = Nothing
                 doc = Nothing
             Catch objException As Exception
-                debugLog2("ServerAPI", "RequestToken_4 Create requesttoken XML Err:" & objException.Message, LogLevel.isError)
+                PF.debugLog2("ServerAPI", "RequestToken_4 Create requesttoken XML Err:" & objException.Message, PublicFunction.LogLevel.isError)
             End Try
-            If Not GetPrivateClientSG_Url_InputByUser() Then
+            If Not PF.GetPrivateClientSG_Url_InputByUser() Then
                 If ServiceGatewayURL.ToLower.StartsWith("http") Then
                     PF.RegkeyServiceGatewayURL = ServiceGatewayURL
                 End If
             Else
                 PF.RegkeyServiceGatewayURL = ServiceGatewayURL
-                If PrivateClientUserInputSG_Url.IndexOf("www.asuswebstorage.com") > 0 Then 'Private client will use asuswebstorage.com
-                    PrivateClientUserInputSG_Url = ServiceGatewayURL
+                If PF.PrivateClientUserInputSG_Url.IndexOf("www.asuswebstorage.com") > 0 Then 'Private client will use asuswebstorage.com
+                    PF.PrivateClientUserInputSG_Url = ServiceGatewayURL
                 End If
             End If
             If request_postXML = "" Then
@@ -295,7 +295,7 @@ Partial Public Class ServerAPI
                         Dim postheadstring As String = ""
                         postheadstring = makeAuthorizeString()
                         request_returnXML = postData(ServiceGatewayURL & "/member/obtaintoken/", request_postXML, 10, "", True, postheadstring, Nothing).Return_XML
-                        debugLog(debugType.Log_Info, "Requesttoken4_RT:" & ServiceGatewayURL & "/member/obtaintoken/")
+                        PF.debugLog(PublicFunction.debugType.Log_Info, "Requesttoken4_RT:" & ServiceGatewayURL & "/member/obtaintoken/")
                     Else
                         request_returnXML = postData(ServiceGatewayURL & "/member/requesttoken/", request_postXML, 10, "", True, "", Nothing).Return_XML
                     End If
@@ -305,7 +305,7 @@ Partial Public Class ServerAPI
                     End If
                     request_LastAAAReturn = request_returnXML
                 Catch ex As Exception
-                    debugLog(debugType.Log_Error, "Requesttoken Error 1:" & ex.Message)
+                    PF.debugLog(PublicFunction.debugType.Log_Error, "Requesttoken Error 1:" & ex.Message)
                     ReGW = ServiceGatewayURL
                     API_servicegateway() 'Force set New SGURL
                 End Try
@@ -328,8 +328,8 @@ Partial Public Class ServerAPI
             doc = New XmlDocument
             doc.XmlResolver = Nothing
             If inRequestTokenXML.Length > 0 Then
-                If DebugShowAll Then
-                    debugLog2("ServerAPI", "RequestToken_4 inRequestTokenXML length:" & inRequestTokenXML.Length, LogLevel.Msg)
+                If PF.DebugShowAll Then
+                    PF.debugLog2("ServerAPI", "RequestToken_4 inRequestTokenXML length:" & inRequestTokenXML.Length, PublicFunction.LogLevel.Msg)
                 End If
                 ServiceGatewayURL = PF.GetPrivateClientSG_Url
                 checkUID = "OPENID_PWD"
@@ -350,7 +350,7 @@ Partial Public Class ServerAPI
         Catch objException As Exception
             request_returnXML = inRequestTokenXML
             request_LastAAAReturn = request_returnXML
-            debugLog2("ServerAPI", "RequestToken_4 LoadXml:" & objException.Message, LogLevel.isError)
+            PF.debugLog2("ServerAPI", "RequestToken_4 LoadXml:" & objException.Message, PublicFunction.LogLevel.isError)
         End Try
 
         If request_returnXML.Length > 0 Or inRequestTokenXML.Length > 0 Then
@@ -367,12 +367,12 @@ Partial Public Class ServerAPI
                         RequestToken_Response_Xml = doc.SelectNodes(requesttokentRootNode)
                     Catch ex As Exception
                         current.RequestToken_Status = RequestTokenStatus.RequestToken_Fail
-                        debugLog2("ServerAPI", "RequestToken_4 requesttoken return xml:" & ex.Message, LogLevel.isError)
+                        PF.debugLog2("ServerAPI", "RequestToken_4 requesttoken return xml:" & ex.Message, PublicFunction.LogLevel.isError)
                         RequestToken_Response_Xml = Nothing
                     End Try
                     If RequestToken_Response_Xml Is Nothing Then
                         Try
-                            debugLog2("ServerAPI", "RequestToken_4 requesttoken Return :" & request_returnXML.Substring(request_returnXML.IndexOf("<status>") + 8, 3).Replace("<", "").Replace("/", ""), LogLevel.isError)
+                            PF.debugLog2("ServerAPI", "RequestToken_4 requesttoken Return :" & request_returnXML.Substring(request_returnXML.IndexOf("<status>") + 8, 3).Replace("<", "").Replace("/", ""), PublicFunction.LogLevel.isError)
                         Catch ex As Exception
                         End Try
                     ElseIf RequestToken_Response_Xml.Count = 0 Then
@@ -381,7 +381,7 @@ Partial Public Class ServerAPI
                         RequestToken_Status_Xml = RequestToken_Response_Xml.Item(0).SelectNodes("status")
                     End If
                     tmpstatus = RequestToken_Status_Xml.Item(0).InnerText
-                    debugLog2("ServerAPI", "RequestToken_4:" & tmpstatus, LogLevel.Msg)
+                    PF.debugLog2("ServerAPI", "RequestToken_4:" & tmpstatus, PublicFunction.LogLevel.Msg)
                     If tmpstatus = "508" And UserOPLogin = False Then
                         doc.LoadXml(LastAAAReturn)
                         Try
@@ -404,7 +404,7 @@ Partial Public Class ServerAPI
                         LastAAAReturn = request_LastAAAReturn
                         If RegkeySG_LoginValidator = PF.RegkeyServiceGatewayURL Then
                             Dim validatorKey As String = GetPC_ID2()
-                            OpenID_RequestReturn = "Encrypt2:" & PF.ObsazaAES_StringEncrypt(PF.ObsazaAES_StringEncrypt(inRequestTokenXML, ""), validatorKey)
+                            PF.OpenID_RequestReturn = "Encrypt2:" & PF.ObsazaAES_StringEncrypt(PF.ObsazaAES_StringEncrypt(inRequestTokenXML, ""), validatorKey)
                         End If
                         current.status = RequestToken_Status_Xml.Item(0).InnerText
                         current.RequestToken_Status = RequestTokenStatus.OK
@@ -431,8 +431,8 @@ Partial Public Class ServerAPI
                             End Try
                             If IsUseClientLoadbalance Then
                                 ininfoRelayURL.Clear()
-                                If DebugShowAll Then
-                                    debugLog2("ServerAPI", "RequestToken_4 ininfoRelayURL count" & RequestToken_Response_Xml.Item(0).SelectNodes("inforelay").Count, LogLevel.Msg)
+                                If PF.DebugShowAll Then
+                                    PF.debugLog2("ServerAPI", "RequestToken_4 ininfoRelayURL count" & RequestToken_Response_Xml.Item(0).SelectNodes("inforelay").Count, PublicFunction.LogLevel.Msg)
                                 End If
                                 For i = 0 To RequestToken_Response_Xml.Item(0).SelectNodes("inforelay").Count - 1
                                     Dim tempStr As String = "https://" & RequestToken_Response_Xml.Item(0).SelectNodes("inforelay").Item(i).InnerText
@@ -443,8 +443,8 @@ Partial Public Class ServerAPI
                                             tempStr = PF.ReplacePortInUrl(tempStr, PF.HomeCloud_SSL_Port)
                                         End If
                                     End If
-                                    If DebugShowAll Then
-                                        debugLog2("ServerAPI", "RequestToken_4 ininfoRelayURL striru:" & tempStr, LogLevel.Msg)
+                                    If PF.DebugShowAll Then
+                                        PF.debugLog2("ServerAPI", "RequestToken_4 ininfoRelayURL striru:" & tempStr, PublicFunction.LogLevel.Msg)
                                     End If
 
                                     ininfoRelayURL.Add(tempStr, tempStr)
@@ -466,8 +466,8 @@ Partial Public Class ServerAPI
                             End Try
                             If IsUseClientLoadbalance Then
                                 inChameleonURL.Clear()
-                                If DebugShowAll Then
-                                    debugLog2("ServerAPI", "RequestToken_4 inChameleonURL count" & RequestToken_Response_Xml.Item(0).SelectNodes("chameleondb").Count, LogLevel.Msg)
+                                If PF.DebugShowAll Then
+                                    PF.debugLog2("ServerAPI", "RequestToken_4 inChameleonURL count" & RequestToken_Response_Xml.Item(0).SelectNodes("chameleondb").Count, PublicFunction.LogLevel.Msg)
                                 End If
                                 For i = 0 To RequestToken_Response_Xml.Item(0).SelectNodes("chameleondb").Count - 1
                                     Dim tempStr As String = "https://" & RequestToken_Response_Xml.Item(0).SelectNodes("chameleondb").Item(i).InnerText
@@ -478,8 +478,8 @@ Partial Public Class ServerAPI
                                             tempStr = PF.ReplacePortInUrl(tempStr, PF.HomeCloud_SSL_Port)
                                         End If
                                     End If
-                                    If DebugShowAll Then
-                                        debugLog2("ServerAPI", "RequestToken_4 chameleon striru:" & tempStr, LogLevel.Msg)
+                                    If PF.DebugShowAll Then
+                                        PF.debugLog2("ServerAPI", "RequestToken_4 chameleon striru:" & tempStr, PublicFunction.LogLevel.Msg)
                                     End If
 
                                     inChameleonURL.Add(tempStr, tempStr)
@@ -540,9 +540,9 @@ Partial Public Class ServerAPI
 
                         'set navigate url
                         Try
-                            PrivateClientNavigate_Url = RequestToken_Response_Xml.Item(0).SelectNodes("navigate").Item(0).InnerText
+                            PF.PrivateClientNavigate_Url = RequestToken_Response_Xml.Item(0).SelectNodes("navigate").Item(0).InnerText
                         Catch ex As Exception
-                            PrivateClientNavigate_Url = ""
+                            PF.PrivateClientNavigate_Url = ""
                         End Try
                         Try
                             userPInfo = userPInfo & ";id:" & RequestToken_Response_Xml.Item(0).SelectNodes("package").Item(0).SelectNodes("id").Item(0).InnerText
@@ -558,7 +558,7 @@ Partial Public Class ServerAPI
                             userPInfo = userPInfo & ";hasencryption:" & RequestToken_Response_Xml.Item(0).SelectNodes("package").Item(0).SelectNodes("hasencryption").Item(0).InnerText
                             userPInfo = userPInfo & ";expire:" & RequestToken_Response_Xml.Item(0).SelectNodes("package").Item(0).SelectNodes("expire").Item(0).InnerText
                         Catch ex As Exception
-                            debugLog(debugType.Log_Error, "Requesttoken Error userPInfo 1:" & ex.Message)
+                            PF.debugLog(PublicFunction.debugType.Log_Error, "Requesttoken Error userPInfo 1:" & ex.Message)
                         End Try
                         Try
                             Dim TestIsPackageattrsExist As Integer = 0
@@ -657,29 +657,29 @@ Partial Public Class ServerAPI
                             End If
                             current.Package_ExpireDate = RequestToken_Response_Xml.Item(0).SelectNodes("package").Item(0).SelectNodes("expire").Item(0).InnerText
                         Catch ex As Exception
-                            debugLog(debugType.Log_Error, "Requesttoken Error userPInfo 2:" & ex.Message)
+                            PF.debugLog(PublicFunction.debugType.Log_Error, "Requesttoken Error userPInfo 2:" & ex.Message)
                         End Try
                         Try
                             userPInfo = userPInfo & ";maxbackuppc:" & RequestToken_Response_Xml.Item(0).SelectNodes("package").Item(0).SelectNodes("maxbackuppc").Item(0).InnerText
                         Catch ex As Exception
-                            debugLog(debugType.Log_Error, "Requesttoken Error userPInfo:" & ex.Message)
+                            PF.debugLog(PublicFunction.debugType.Log_Error, "Requesttoken Error userPInfo:" & ex.Message)
                         End Try
                         'BRIVERIA_WEBSTORAGE-230
                         Try
                             Backup_MaxBackupPC = RequestToken_Response_Xml.Item(0).SelectNodes("package").Item(0).SelectNodes("maxbackuppc").Item(0).InnerText
                         Catch ex As Exception
-                            debugLog(debugType.Log_Error, "Requesttoken Error Backup_MaxBackupPC:" & ex.Message)
+                            PF.debugLog(PublicFunction.debugType.Log_Error, "Requesttoken Error Backup_MaxBackupPC:" & ex.Message)
                         End Try
                         If PF.HomeCloud_IsHomeCloud Then
                             If Get_Info_From_Obtaintoken(RequestToken_Response_Xml) Then
-                                debugLog(debugType.Log_Info, "RequestToken_4 Get_Info_From_Obtaintoken OK!")
+                                PF.debugLog(PublicFunction.debugType.Log_Info, "RequestToken_4 Get_Info_From_Obtaintoken OK!")
                                 DoGetinfo = False
                             End If
 
                         End If
                         Dim PCIDstring As String = GetPC_ID()
                         Dim encKey2 As String = GetPC_ID2()
-                        debugLog2("ServerAPI", "PID_H:" & PF.MD5(PCIDstring).ToLower, LogLevel.Msg)
+                        PF.debugLog2("ServerAPI", "PID_H:" & PF.MD5(PCIDstring).ToLower, PublicFunction.LogLevel.Msg)
 
                         Dim nowTokenString As String = ""
                         Dim nowUIDstring As String = ""
@@ -699,12 +699,12 @@ Partial Public Class ServerAPI
                                     PF.HomeCloud_AreaGuid = hcAreaguiID
                                 End If
                             Catch ex As Exception
-                                debugLog(debugType.Log_Error, "API_RequestToken4_ReTry BriveriaHomeCloudAPI BriveriaHomeCloudAPI_clientProfile_AreaGuid err:" & ex.Message)
+                                PF.debugLog(PublicFunction.debugType.Log_Error, "API_RequestToken4_ReTry BriveriaHomeCloudAPI BriveriaHomeCloudAPI_clientProfile_AreaGuid err:" & ex.Message)
                             End Try
                         End If
                         If PF.GetPrivateClient_OpenIDUrl.Length > 0 Or PF.GetPrivateClient_ShowSAML Then 'OpenID
                             PC_OpenId_Status2 = False
-                            OpenID_RequestReturn = "Encrypt2:" & PF.ObsazaAES_StringEncrypt(PF.ObsazaAES_StringEncrypt(inRequestTokenXML, ""), encKey2)
+                            PF.OpenID_RequestReturn = "Encrypt2:" & PF.ObsazaAES_StringEncrypt(PF.ObsazaAES_StringEncrypt(inRequestTokenXML, ""), encKey2)
                         End If
                         PF.TempUID = currentUserID
                         PF.TempEncryptUID = nowUIDstring
@@ -734,7 +734,7 @@ Partial Public Class ServerAPI
                         Catch ex As Exception
                         End Try
                         tokenString = ""
-                        debugLog_Error(Log_Error_Type.LoginFail, "RequestToken status -" & tmpstatus)
+                        PF.debugLog_Error(PublicFunction.Log_Error_Type.LoginFail, "RequestToken status -" & tmpstatus)
                         If tmpstatus = "2" Then
                             current.RequestToken_Status = RequestTokenStatus.RequestToken_LoginFail
                             If PF.HomeCloud_IsHomeCloud And LocalAccess_CheckIsRightLocalServer And isLocalAccessLogin Then
@@ -764,8 +764,8 @@ Partial Public Class ServerAPI
                         Else
                             If tmpstatus = "22" Then
                                 current.RequestToken_Status = RequestTokenStatus.PasswordNeedReset
-                                If Not IsPrivateClient Then
-                                    If Not OpenID2_UserLoginOpenId Then
+                                If Not PF.IsPrivateClient Then
+                                    If Not PF.OpenID2_UserLoginOpenId Then
                                         PF.RegkeyServiceGatewayURL = ""
                                     End If
                                     PF.PrivateClientUserInputSG_Url = ""
@@ -773,17 +773,17 @@ Partial Public Class ServerAPI
                                 PF.userPassword = ""
                                 PF.LastToken = ""
                                 PF.PC_Need_Reset_Password = True
-                                KillRunningAWSservice()
+                                PF.KillRunningAWSservice()
                             ElseIf tmpstatus = "20" Then
                                 current.RequestToken_Status = RequestTokenStatus.PasswordTimeout
-                                If Not IsPrivateClient Then
+                                If Not PF.IsPrivateClient Then
                                     PF.RegkeyServiceGatewayURL = ""
                                     PF.PrivateClientUserInputSG_Url = ""
                                 End If
                                 PF.userPassword = ""
                                 PF.LastToken = ""
                                 PF.PC_Password_Timeout = True
-                                KillRunningAWSservice()
+                                PF.KillRunningAWSservice()
                             ElseIf tmpstatus = "252" Then
                                 current.RequestToken_Status = RequestTokenStatus.WaitCheckEmail
                                 PF.LastToken = ""
@@ -826,7 +826,7 @@ Partial Public Class ServerAPI
                                     PF.LastToken = ""
                                 End If
                             Else
-                                If IsPrivateClient Then
+                                If PF.IsPrivateClient Then
                                     'PrivateClient
                                     If tmpstatus = "7" Then
                                         current.RequestToken_Status = RequestTokenStatus.PrivateStatus1525 'Failed(temporary)
@@ -882,7 +882,7 @@ Partial Public Class ServerAPI
 
                 Catch objException As Exception
                     current.RequestToken_Status = RequestTokenStatus.RequestToken_Error
-                    debugLog2("ServerAPI", "RequestToken_4 6: " & objException.Message, LogLevel.isError)
+                    PF.debugLog2("ServerAPI", "RequestToken_4 6: " & objException.Message, PublicFunction.LogLevel.isError)
                 End Try
             End If
         Else

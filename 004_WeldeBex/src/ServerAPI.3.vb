@@ -595,7 +595,7 @@ Partial Public Class ServerAPI
                 If IsDate(Package_expire) Then
                     ' DateDiff with Year counts calendar-year boundaries crossed, not full years
                     ' elapsed. An expiry more than 50 boundaries ahead is treated as free.
-                    If DateDiff(DateInterval.Year, Now(), Package_expire) > 50 Then
+                    If DateDiff(DateInterval.Year, Now(), CDate(Package_expire)) > 50 Then
                         i = True
                     Else
                         i = False
@@ -656,7 +656,7 @@ Partial Public Class ServerAPI
         End If
         If String.IsNullOrEmpty(Package_attrs) Then
             ' An expiry that cannot be converted to a date throws to the caller here.
-            If DateDiff(DateInterval.Year, Now(), Package_expire) > 50 Then
+            If DateDiff(DateInterval.Year, Now(), CDate(Package_expire)) > 50 Then
                 i = True
             End If
         Else

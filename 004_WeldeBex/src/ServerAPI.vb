@@ -21,7 +21,7 @@ Partial Public Class ServerAPI
     ''' a slow reconnect or network check cannot overlap the next tick. It is restarted only when no
     ''' reset happened. If the outer condition is false, the timer stays stopped.
     ''' </summary>
-    Private Sub HomeBoxCheckNet_Timer_Elapsed(sender As Object, e As Timers.ElapsedEventArgs)
+    Private Sub HomeBoxCheckNet_Timer_Elapsed(sender As Object, e As Timers.ElapsedEventArgs) Handles HomeBoxCheckNet_Timer.Elapsed
         HomeBoxCheckNet_Timer.Enabled = False
         HomeBoxCheckNet_Timer.Stop()
         Dim needBreak As Boolean = False

@@ -1,6 +1,6 @@
 Namespace My.Resources
 
-    ''' <summary>The project's resources: the two button backgrounds (blank placeholders).</summary>
+    ''' <summary>The project's resources: the two button backgrounds and FormCollaboration's page background (blank placeholders).</summary>
     Friend Module Resources
 
         Private resourceMan As Global.System.Resources.ResourceManager
@@ -23,6 +23,11 @@ Namespace My.Resources
         Friend ReadOnly Property bg_not() As Global.System.Drawing.Bitmap
             Get
                 Return CType(ResourceManager.GetObject("bg_not"), Global.System.Drawing.Bitmap)
+            End Get
+        End Property
+        Friend ReadOnly Property bg_login() As Global.System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("bg_login"), Global.System.Drawing.Bitmap)
             End Get
         End Property
     End Module
