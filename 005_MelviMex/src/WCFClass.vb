@@ -27,12 +27,21 @@ Public Class WCFClass
         serviceHost = New ServiceHost(GetType(WCFModule.TorviNia), baseAdress)
         smb = New ServiceMetadataBehavior()
         smb.HttpGetEnabled = True
-        ' Metadata is served over HTTP GET at the base address, with policy in WS-Policy 1.5 form.
-        smb.MetadataExporter.PolicyVersion = PolicyVersion.Policy15
+        ' Metadata is served over HTTP GET at the base address, with policy in WS-Policy 1.5 form
+        ' where the runtime has that setting (Mono's exporter has none and keeps its default).
+        Try
+            SetPolicy15(smb)
+        Catch ex As MissingMethodException
+        End Try
         serviceHost.Description.Behaviors.Add(smb)
 
         ' If Open throws, serviceHost stays assigned but not open.
         serviceHost.Open()
+    End Sub
+
+
+    Private Shared Sub SetPolicy15(ByVal behavior As ServiceMetadataBehavior)
+        behavior.MetadataExporter.PolicyVersion = PolicyVersion.Policy15
     End Sub
 
 

@@ -71,6 +71,7 @@ Module WCFModule
         ''' </summary>
         Private HomeCloud_BriveriaID As String = ""
         Private HomeCloud_DevID As String = ""
+        Private HomeCloud_reNew As Boolean = False
         Private isWowSupport As Boolean = False
         Private ps As PowerStates
         Private WithEvents ActionTimer As New Timers.Timer
@@ -1895,15 +1896,16 @@ Module WCFModule
         Private Sub TimerAction(ByVal source As Object, ByVal e As Timers.ElapsedEventArgs)
             ActionTimer.Stop()
             ActionTimer.Enabled = False
-            WowOP(HomeCloud_BriveriaID, HomeCloud_DevID, True)
+            WowOP(HomeCloud_BriveriaID, HomeCloud_DevID, HomeCloud_reNew)
 
         End Sub
 
         ''' <summary>
-        ''' Returns at once. WowOP runs about 100 ms later on the timer's thread. Empty IDs keep the
-        ''' previously stored values.
+        ''' Returns at once. WowOP runs about 100 ms later on the timer's thread, with this reNew.
+        ''' Empty IDs keep the previously stored values.
         ''' </summary>
         Private Sub RunWow(ByVal BriveriaID As String, ByVal DevID As String, ByVal reNew As Boolean) Implements ITorviNia.RunWow
+            HomeCloud_reNew = reNew
             Try
                 If String.IsNullOrEmpty(BriveriaID) = False Then
                     HomeCloud_BriveriaID = BriveriaID
@@ -1943,7 +1945,8 @@ Module WCFModule
                 If objWow Is Nothing Then objWow = New LibraryWow.Wow
                 ' The support result is kept on disk as Wow.Support or Wow.NoSupport, with exactly
                 ' one present afterwards. PowerStateChange reads Wow.Support.
-                If objWow.Wow_Support("203.0.113.10", "8888").isSupport Then
+                ' The wake-on-WAN server is taken from the settings, with the fixed address as default.
+                If objWow.Wow_Support(GetSettingValue("WowServerIP", "203.0.113.10"), GetSettingValue("WowServerPort", "8888")).isSupport Then
                     isWowSupport = True
                     System.IO.File.Create(OMNISTORE_WowSupport_File).Dispose()
                     System.IO.File.Delete(OMNISTORE_WowNoSupport_File)
@@ -1964,6 +1967,7 @@ Module WCFModule
                         If isWowSupport Then
                             objWow.Wow_Enable(HomeCloud_BriveriaID, HomeCloud_DevID)
                             objWow.Wow_Register(HomeCloud_BriveriaID, HomeCloud_DevID)
+                            isWowInit = True
                         End If
                     End If
                 Else
