@@ -83,6 +83,9 @@ Public Class AskUpdate
 
         End Try
 
+        Me.StartTime = Now
+        Me.CountTimer = New Timer With {.Interval = 500}
+        Me.CountTimer.Start()
 
     End Sub
 

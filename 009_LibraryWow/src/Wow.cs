@@ -91,7 +91,7 @@ namespace LibraryWow
                 type = CWoWFuncInterface.getInstance().CheckSupportWoW();
 
                 ret_point = 3;
-                if (type == WoWSupportedNICType.SUPPORT_ONLY_INTEL)
+                if (type == WoWSupportedNICType.INTEL)
                 {
 
                     ret_point = 4;
@@ -99,27 +99,27 @@ namespace LibraryWow
                     ret.SupportType = "INTEL";
                     myLog.WriteEntry("Wow Support Intel");
                 }
-                else if (type == WoWSupportedNICType.SUPPORT_ONLY_REALTEK)
+                else if (type == WoWSupportedNICType.REALTEK)
                 {
                     ret_point = 5;
                     ret.isSupport = true;
                     ret.SupportType = "REALTEK";
                     myLog.WriteEntry("Wow Support Realtek");
                 }
-                else if (type == WoWSupportedNICType.SUPPORT_BOTH)
+                else if (type == WoWSupportedNICType.ALL_SUPPORT)
                 {
                     ret_point = 6;
                     ret.isSupport = true;
                     ret.SupportType = "ALL_SUPPORT";
                     myLog.WriteEntry("Wow All Support");
                 }
-                else if (type == WoWSupportedNICType.SUPPORT_WOW_BUT_ISCT_ENABLE)
+                else if (type == WoWSupportedNICType.SUPPORT_REALTEK_AND_INTEL_BUT_ISCT_EXIST)
                 {
                     ret_point = 7;
                     ret.isSupport = false;
                     myLog.WriteEntry("Wow Support Realtek and Intel, but ISCT exist");
                 }
-                else if (type == WoWSupportedNICType.SUPPORT_INTEL_WOW_BUT_ISCT_ENABLE)
+                else if (type == WoWSupportedNICType.SUPPORT_INTEL_BUT_ISCT_EXIST)
                 {
                     ret_point = 8;
                     ret.isSupport = false;
@@ -151,13 +151,13 @@ namespace LibraryWow
         }
 
         /// <summary>
-        /// Only SUPPORT_NOT is turned away here; ISCT-blocked types pass this check but set neither
+        /// Only NONE is turned away here; ISCT-blocked types pass this check but set neither
         /// flag, so nothing is registered for them.
         /// </summary>
         public void Wow_Register(string UserID, string DevID)
         {
             int ret_point = 0;
-            if (type == WoWSupportedNICType.SUPPORT_NOT)
+            if (type == WoWSupportedNICType.NONE)
             {
                 ret_point = 1;
                 myLog.WriteEntry("Wow No Support,Wow_Register exit!");
@@ -175,17 +175,17 @@ namespace LibraryWow
             ret_point = 5;
             bool isIntel = false;
             bool isRealtek = false;
-            if (type == WoWSupportedNICType.SUPPORT_ONLY_INTEL)
+            if (type == WoWSupportedNICType.INTEL)
             {
                 ret_point = 6;
                 isIntel = true;
             }
-            else if (type == WoWSupportedNICType.SUPPORT_ONLY_REALTEK)
+            else if (type == WoWSupportedNICType.REALTEK)
             {
                 ret_point = 7;
                 isRealtek = true;
             }
-            else if (type == WoWSupportedNICType.SUPPORT_BOTH)
+            else if (type == WoWSupportedNICType.ALL_SUPPORT)
             {
                 ret_point = 8;
                 isIntel = true;
@@ -208,7 +208,7 @@ namespace LibraryWow
                     WoWServerReturnCode wowRet = CWoWFuncInterface.getInstance().RegisterWoWServer(strUrl);
 
                     ret_point = 13;
-                    if (wowRet == WoWServerReturnCode.SRV_RET_OK)
+                    if (wowRet == WoWServerReturnCode.Return_OK)
                     {
                         myLog.WriteEntry("Regist WoW OK!");    
                     }
@@ -247,7 +247,7 @@ namespace LibraryWow
                     // both the server and the adapter call to return OK.
                     BriveriaWoWReturnCode briveriaRet = CWoWFuncInterface.getInstance().SetWoWInfoToNiC();
                     ret_point = 18;
-                    if (wowRet == WoWServerReturnCode.SRV_RET_OK && briveriaRet == BriveriaWoWReturnCode.BRIVERIA_RET_OK)
+                    if (wowRet == WoWServerReturnCode.Return_OK && briveriaRet == BriveriaWoWReturnCode.WoW_OK)
                     {
                         myLog.WriteEntry("Regist WoW OK!");
                     }
@@ -279,7 +279,7 @@ namespace LibraryWow
         public bool Wow_Enable(string UserID, string DevID)
         {
             int ret_point = 0;
-            if (type == WoWSupportedNICType.SUPPORT_NOT)
+            if (type == WoWSupportedNICType.NONE)
             {
                 ret_point = 1;
                 myLog.WriteEntry("Wow No Support,Wow_Enable exit!");
@@ -289,7 +289,7 @@ namespace LibraryWow
             try
             {
                 ret_point = 3;
-                if (CWoWFuncInterface.getInstance().EnableWoW(type, out wakeInfo) == BriveriaWoWReturnCode.BRIVERIA_RET_OK)
+                if (CWoWFuncInterface.getInstance().EnableWoW(type, out wakeInfo) == BriveriaWoWReturnCode.WoW_OK)
                 {
                     ret_point = 4;
                     IniHelper.writeWakeInfo("Device Name", wakeInfo.deviceName);
@@ -329,12 +329,12 @@ namespace LibraryWow
         }
 
         /// <summary>
-        /// Returns true when the adapter type is SUPPORT_NOT, treating "nothing to disable" as
+        /// Returns true when the adapter type is NONE, treating "nothing to disable" as
         /// success.
         /// </summary>
         public bool Wow_Disable()
         {
-            if (type == WoWSupportedNICType.SUPPORT_NOT)
+            if (type == WoWSupportedNICType.NONE)
             {
                 myLog.WriteEntry("Wow No Support,Wow_Disable exit!");
                 return true;
@@ -342,7 +342,7 @@ namespace LibraryWow
 
             try
             {
-                if (CWoWFuncInterface.getInstance().DisableWoW() == BriveriaWoWReturnCode.BRIVERIA_RET_OK)
+                if (CWoWFuncInterface.getInstance().DisableWoW() == BriveriaWoWReturnCode.WoW_OK)
                 {
                     myLog.WriteEntry("Wow Disable OK!"); 					
                     return true;
