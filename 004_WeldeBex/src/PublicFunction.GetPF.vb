@@ -61,9 +61,9 @@ Partial Public Class PublicFunction
     Private Sub GetWorkIDInfo()
         Dim strProduct As String = ""
         If String.IsNullOrEmpty(WorkFolder.Trim) = False Then
-            Dim ProductKey As RegistryKey = OpenLocalMachineReg("SOFTWARE\OBSAZA\OmniStore\Product")
-            If ProductKey Is Nothing Then Exit Sub
-            Dim AllProducts As String() = ProductKey.GetValueNames()
+            Dim ProductsKey As RegistryKey = OpenLocalMachineReg("SOFTWARE\OBSAZA\OmniStore\Product")
+            If ProductsKey Is Nothing Then Exit Sub
+            Dim AllProducts As String() = ProductsKey.GetValueNames()
             If AllProducts IsNot Nothing Then
                 If AllProducts.Length > 0 Then
                     Dim tmpCWorkFolder As String = WorkFolder.ToLower(System.Globalization.CultureInfo.CurrentCulture)
@@ -461,7 +461,7 @@ Partial Public Class PublicFunction
 #End Region
 
 #Region "Values the other files read"
-    Public SID As String = ""
+    Public SID As String = "10001"
     Public PRODUCT_NAME As String = "BRIVERIA WebStorage"
     Public ReadOnly Property USERID_Is_Null() As Boolean
         Get
