@@ -9,9 +9,9 @@ Partial Public Class PublicFunction
 
 #Region "RSS"
 
-    Private Rss_News_LastModified_Name As String
-    Private Rss_News_ETag_Name As String
-    Private Rss_News_LastItemTag_Name As String
+    Private Rss_News_LastModified_Name As String = "Rss_News_LastModified"
+    Private Rss_News_ETag_Name As String = "Rss_News_ETag"
+    Private Rss_News_LastItemTag_Name As String = "Rss_News_LastItemTag"
 
 
     Public Property Rss_News_LastModified() As String
@@ -249,7 +249,7 @@ Partial Public Class PublicFunction
         Dim LogPath As String = Upload_GetLogFilePathByGid(Gid)
         Dim sw As IO.StreamWriter = Nothing
         Try
-            sw = New IO.StreamWriter(LogPath)
+            sw = New IO.StreamWriter(LogPath, True)
             sw.WriteLine(Format(Now, "yyyy/MM/dd HH:mm:ss") + "    " + LogString)
         Catch ex As Exception
         Finally
@@ -368,7 +368,7 @@ Partial Public Class PublicFunction
         Dim sw As IO.StreamWriter = Nothing
 
         Try
-            sw = New IO.StreamWriter(LogPath)
+            sw = New IO.StreamWriter(LogPath, True)
             sw.WriteLine(Format(Now, "yyyy/MM/dd HH:mm:ss") + Chr(2) + Action + Chr(2) + Status)
         Catch ex As Exception
         Finally

@@ -127,9 +127,8 @@ Partial Public Class PublicFunction
         NewSGDomainBuilder.Append("&x-asc-os-version=")
         NewSGDomainBuilder.Append(GetWindowsVersionName)
 
-        ' The built URL goes through UrlDecode, not UrlEncode, before it follows RelayState,
-        ' so any %xx or + in the values is turned back into characters.
-        Dim _relay As String = "?RelayState=" & HttpUtility.UrlDecode(NewSGDomainBuilder.ToString)
+        ' The built URL is URL-encoded as a whole, since it travels as the RelayState value.
+        Dim _relay As String = "?RelayState=" & UrlEncode(NewSGDomainBuilder.ToString, System.Text.Encoding.UTF8)
         Return _relay
     End Function
 
@@ -204,10 +203,8 @@ Partial Public Class PublicFunction
         wbstring = NowUserID & ControlChars.Lf
         wbstring &= PD_MD5 & ControlChars.Lf
 
-        ' DateDiff counts from its first date to its second, so with UtcNow first this is the
-        ' negative of Unix time, in whole seconds times 1000. At 1,700,000,000 s past the
-        ' epoch it yields -1,700,000,000,000.
-        Dim intLaTiCounter As Long = DateDiff(DateInterval.Second, DateTime.UtcNow, New DateTime(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc)) * 1000
+        ' Unix time in whole seconds times 1000.
+        Dim intLaTiCounter As Long = DateDiff(DateInterval.Second, New DateTime(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc), DateTime.UtcNow) * 1000
         wbstring &= intLaTiCounter.ToString
         wbstring &= ControlChars.Lf & NowUserPWd & ControlChars.Lf
         wbstring = ObsazaAES_StringEncrypt(wbstring, "")

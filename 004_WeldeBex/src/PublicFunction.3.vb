@@ -553,7 +553,7 @@ Partial Public Class PublicFunction
     Public Property Backup_StopNowUpAction() As Boolean
         Get
             Dim SetTemp As String = GetSettingValue(SetStopNowUpAction, "")
-            If SetTemp = SetStopNowUpAction Then
+            If SetTemp = CStr(True) Then
                 Backup_StopNowUpAction = True
                 SetSettingValue(SetStopNowUpAction, "")
             Else
@@ -579,7 +579,7 @@ Partial Public Class PublicFunction
             End If
         End Get
         Set(ByVal Value As Boolean)
-            SetSettingValue(SetShowUpdateLogin, "1")
+            SetSettingValue(SetShowUpdateLogin, IIf(Value, "1", ""))
         End Set
     End Property
 

@@ -56,7 +56,7 @@ Partial Public Class PublicFunction
             Search = New System.Management.ManagementObjectSearcher("SELECT SerialNumber FROM Win32_Bios")
             For Each MO In Search.Get()
                 sKey = MO.Item("SerialNumber")
-                If GetPC_ID.Length > 0 Then
+                If sKey.Length > 0 Then
                     Exit For
                 End If
             Next MO

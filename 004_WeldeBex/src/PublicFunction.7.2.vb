@@ -625,11 +625,8 @@ Partial Public Class PublicFunction
             End Try
 
         Next
-        ' A VB array bound is the upper index, so this array has one more slot than there are free
-        ' letters and the last entry stays Nothing. Example: free letters "XYZ" give {"X:", "Y:",
-        ' "Z:", Nothing}, and no free letters give {Nothing}, so callers must skip Nothing
-        ' entries.
-        Dim strDisk(FreeDisk.Length) As String
+        ' One entry per free letter: free letters "XYZ" give {"X:", "Y:", "Z:"}.
+        Dim strDisk(FreeDisk.Length - 1) As String
         For n = 0 To FreeDisk.Length - 1
             strDisk(n) = FreeDisk.Substring(n, 1) & ":"
         Next

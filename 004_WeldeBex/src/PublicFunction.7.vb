@@ -76,7 +76,7 @@ Partial Public Class PublicFunction
                 If eType = 4 Then
                     Dim Ftype As Integer
                     Ftype = Backup_GetFTypeFromLocalDB(FPath)
-                    If Ftype = -1000 Then
+                    If Ftype = -1 Then
                         NewSQL = Nothing
                         Return False
                     Else
@@ -135,7 +135,7 @@ Partial Public Class PublicFunction
                     NewSQL = Nothing
                     Return False
                 Else
-                    NewSQL.Append(rid.ID)
+                    NewSQL.Append(rid2.ID)
                 End If
             End If
         Else
