@@ -203,7 +203,7 @@ Partial Public Class PublicFunction
         For intI = 0 To rname.Length - 1
 
             Try
-                rkey.SetValue("UnSyncBusinessRule", "")
+                rkey.OpenSubKey(rname(intI), True).SetValue("UnSyncBusinessRule", "")
             Catch ex As Exception
             End Try
 

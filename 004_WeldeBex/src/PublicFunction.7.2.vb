@@ -512,12 +512,12 @@ Partial Public Class PublicFunction
 
                 If InstallSubKey Is Nothing Then Return Result
 
-                ' Rules are read from the data of each value under SelectiveSyncRule, and blank
-                ' data is dropped.
+                ' Rules are the value names under SelectiveSyncRule (the setter writes them so), and
+                ' blank names are dropped.
                 For Each ExtName In InstallSubKey.GetValueNames
                     Dim TempValue As String = ""
                     Try
-                        TempValue = InstallSubKey.GetValue(ExtName)
+                        TempValue = ExtName
                     Catch ex As Exception
 
                     End Try
