@@ -11,8 +11,10 @@ Public Class PFFixture
 
     Public ReadOnly Folder As String
     Public ReadOnly PF As PublicFunction
+    Private ReadOnly SavedPath As Object
 
     Public Sub New()
+        SavedPath = Registry.CurrentUser.CreateSubKey("SOFTWARE\OBSAZA\OmniStore\YoStore").GetValue("PATH")
         Folder = Path.Combine(Path.GetTempPath(), "pftest-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(Folder, "Language"))
         Using w As New ResXResourceWriter(Path.Combine(Folder, "Language", "en-us.resx"))
@@ -23,6 +25,9 @@ Public Class PFFixture
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' GetPF stores the work folder as PATH; the one before the tests comes back.
+        Dim k As RegistryKey = Registry.CurrentUser.CreateSubKey("SOFTWARE\OBSAZA\OmniStore\YoStore")
+        If SavedPath Is Nothing Then k.DeleteValue("PATH", False) Else k.SetValue("PATH", SavedPath)
         Try
             Directory.Delete(Folder, True)
         Catch ex As Exception
@@ -64,6 +69,8 @@ Public Class PFTests
             Assert.Equal("alice@example.org", F.PF.GetUID)
         Finally
             F.PF.USERID = saved
+            F.PF.TempUID = ""
+            Registry.CurrentUser.DeleteSubKeyTree("SOFTWARE\OBSAZA\OmniStore\YoStore\alice@example.org", False)
         End Try
     End Sub
 
