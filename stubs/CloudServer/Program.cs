@@ -1,0 +1,40 @@
+// Stand-in for the cloud storage service that the client, its sync engine and its panel talk to: the
+// service portal, the service gateway, inforelay, webrelay and the chameleon message store, with plain
+// stand-ins for the sign-in providers (SAML, OpenID/Keycloak with Google/Facebook hints, the MFA ticket
+// mail) and the update feeds. It is not part of the client. It listens on 127.0.0.1 only, over HTTPS with
+// a certificate it makes itself, and keeps accounts, tokens, folders and file contents in the data folder.
+// Start: dotnet stubs/CloudServer/bin/Debug/CloudServer.dll <port> <datafolder>
+using System.Net;
+using Microsoft.AspNetCore.Server.Kestrel.Core;
+using CloudServer;
+
+if (args.Length < 2 || !int.TryParse(args[0], out int port))
+{
+    Console.Error.WriteLine("usage: CloudServer <port> <datafolder>");
+    return 2;
+}
+string dataDir = Path.GetFullPath(args[1]);
+Directory.CreateDirectory(dataDir);
+var store = Store.Load(dataDir);
+var cert = Certificates.LoadOrCreate(Path.Combine(dataDir, "server.pfx"));
+
+var builder = WebApplication.CreateSlimBuilder();
+builder.Logging.ClearProviders();
+builder.Logging.AddSimpleConsole();
+builder.Logging.SetMinimumLevel(LogLevel.Warning);
+builder.WebHost.ConfigureKestrel(k =>
+{
+    k.Limits.MaxRequestBodySize = null;
+    k.AllowSynchronousIO = true;
+    k.Listen(IPAddress.Loopback, port, l =>
+    {
+        l.Protocols = HttpProtocols.Http1;
+        l.UseHttps(cert);
+    });
+});
+var app = builder.Build();
+var routes = new Routes(store);
+app.Run(http => routes.Handle(http));
+Console.WriteLine("CloudServer listening on https://127.0.0.1:" + port + "/ with data in " + dataDir);
+app.Run();
+return 0;

@@ -1,0 +1,31 @@
+#!/bin/sh
+# Settings step for runs against the stand-in cloud server (stubs/CloudServer); not part of the client.
+# Writes the client's own settings for the current user into Mono's registry (~/.mono/registry/CurrentUser):
+# servicePortalURL and serviceGatewayURL under HKCU\SOFTWARE\OBSAZA\OmniStore\YoStore (client and panel)
+# and HKCU\Software\ECAREME\OmniStore\YoStore (sync engine), and adds the server's self-made certificate
+# to this user's Mono trust store. The Mono-run programs then reach https://127.0.0.1:<port>; no URL in
+# the code is changed.
+# Usage: stubs/point-client-at-cloudserver.sh <port> <data folder the server was started with>
+set -e
+port="$1"
+data="$2"
+if [ -z "$port" ] || [ ! -f "$data/server.pem" ]; then
+    echo "usage: $0 <port> <server data folder>   (start the server first: it writes server.pem there)" >&2
+    exit 2
+fi
+url="https://127.0.0.1:$port"
+script=$(mktemp --suffix=.cs)
+trap 'rm -f "$script"' EXIT
+cat > "$script" <<CS
+foreach (var path in new[] { @"SOFTWARE\OBSAZA\OmniStore\YoStore", @"Software\ECAREME\OmniStore\YoStore" })
+{
+    using (var key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(path))
+    {
+        key.SetValue("servicePortalURL", "$url");
+        key.SetValue("serviceGatewayURL", "$url");
+    }
+}
+CS
+csharp "$script"
+cert-sync --user "$data/server.pem" > /dev/null
+echo "client settings point at $url"
