@@ -119,27 +119,6 @@ Partial Public Class PublicFunction
         Return OpenCurrentUserReg(RegPath, True)
     End Function
 
-    Private ReadOnly Property System_OSPlatformIsX64() As Boolean
-        Get
-            Try
-                Dim val As String = ""
-                val = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion", False).GetValue("ProgramFilesDir (x86)", "")
-                If val = "" Then
-                    val = Registry.LocalMachine.OpenSubKey("SOFTWARE\Wow6432Node\Microsoft\Windows\CurrentVersion", False).GetValue("ProgramFilesDir (x86)", "")
-                    If val = "" Then
-                        Return False
-                    Else
-                        Return True
-                    End If
-                Else
-                    Return True
-                End If
-            Catch ex As Exception
-                Return False
-            End Try
-        End Get
-    End Property
-
     Public Function OpenLocalMachineReg(ByVal RegPath As String, Optional ByVal CanWrite As Boolean = False) As Microsoft.Win32.RegistryKey
 
         RegPath = RegPath.ToUpper(System.Globalization.CultureInfo.InvariantCulture)
@@ -150,7 +129,7 @@ Partial Public Class PublicFunction
         Dim tmpRe As Microsoft.Win32.RegistryKey = Nothing
 
         Try
-            If System_OSPlatformIsX64 Then
+            If Env.Is64bitOS Then
                 If Environment.OSVersion.Version.Major = 6 AndAlso Environment.OSVersion.Version.Minor = 0 Then
                     Try
                         tmpRe = Registry.LocalMachine.OpenSubKey(RegPath, CanWrite)
