@@ -193,7 +193,6 @@ namespace PanelForm
 
                     this.Controls.Add(this.swfPanel);
                     ((System.ComponentModel.ISupportInitialize)(swfPanel)).EndInit();
-                    initSwf();
                 }
             }
             catch (Exception ex)
@@ -1723,7 +1722,7 @@ namespace PanelForm
                         string encstr = SimpleEncrypt.StringEncrypt(str);
                         string v = HttpUtility.UrlEncode(encstr);
 
-                        Process.Start("\"" + PanelConfig.pricing + "?v=" + v + "\"");
+                        Process.Start(PanelConfig.pricing + "?v=" + v);
                     }
                     else
                     {

@@ -3,7 +3,6 @@ using System.Text;
 using System.IO;
 using System.Xml;
 using System.Web;
-using PanelForm.Com.Obsaza.CloudAPI.Util;
 
 namespace PanelForm.Com.Obsaza.CloudAPI.Request
 {
@@ -38,7 +37,7 @@ namespace PanelForm.Com.Obsaza.CloudAPI.Request
 			
 			using (XmlWriter writer = XmlWriter.Create(ms, setting)) 
 			{
-				writer.WriteStartElement("setchangeseq");
+				writer.WriteStartElement("browse");
 				
 				WriteTag(writer, "token", Token);
 				// The tick count makes two requests built moments apart differ. It is an int, so

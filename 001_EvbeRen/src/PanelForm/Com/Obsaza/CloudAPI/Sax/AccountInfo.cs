@@ -4,7 +4,7 @@ using System.Xml;
 
 namespace PanelForm.Com.Obsaza.CloudAPI.Sax
 {
-    public class AccountInfo : BaseXmlReader
+    public class AccountInfoSax : BaseXmlReader
     {
         private AccountInfoResponse response = new AccountInfoResponse();
 

@@ -6,7 +6,7 @@ namespace PanelForm.Com.Obsaza.CloudAPI.Sax
 {
     public class SetChangeSeq : BaseXmlReader
     {
-        private PanelForm.Com.Obsaza.CloudAPI.Response.GetChangeSeqResponse response = new PanelForm.Com.Obsaza.CloudAPI.Response.GetChangeSeqResponse();
+        private PanelForm.Com.Obsaza.CloudAPI.Response.SetChangeSeqResponse response = new PanelForm.Com.Obsaza.CloudAPI.Response.SetChangeSeqResponse();
 
         public override PanelForm.Com.Obsaza.CloudAPI.Response.ApiResponse getResponse(Stream s)
         {

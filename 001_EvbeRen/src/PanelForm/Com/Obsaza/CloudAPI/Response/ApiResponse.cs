@@ -1,0 +1,7 @@
+namespace PanelForm.Com.Obsaza.CloudAPI.Response
+{
+    public class ApiResponse
+    {
+        public string Status = "";
+    }
+}

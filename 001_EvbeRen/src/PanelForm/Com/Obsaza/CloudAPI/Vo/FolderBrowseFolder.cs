@@ -1,0 +1,6 @@
+namespace PanelForm.Com.Obsaza.CloudAPI.Vo
+{
+    public class FolderBrowseFolder
+    {
+    }
+}
