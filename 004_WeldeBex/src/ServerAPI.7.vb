@@ -55,7 +55,7 @@ Partial Public Class ServerAPI
                     PF.debugLog2("ServerAPI", "API_Message_changeHadRead:" & e.Message, PublicFunction.LogLevel.isError)
                 End Try
                 If RetrunValue = True Then
-                    Exit For
+                    API_Message_changeHadRead = True : Exit For
                 End If
 
             Next
@@ -253,7 +253,7 @@ Partial Public Class ServerAPI
                     PF.debugLog2("ServerAPI", "API_Message_CreateSchema:" & e.Message, PublicFunction.LogLevel.isError)
                 End Try
                 If RetrunValue = True Then
-                    Exit For
+                    API_Message_CreateSchema = True : Exit For
                 End If
 
             Next
@@ -333,7 +333,7 @@ Partial Public Class ServerAPI
                     PF.debugLog2("ServerAPI", "API_Message_PutNewWebNotificationEntry:" & e.Message, PublicFunction.LogLevel.isError)
                 End Try
                 If RetrunValue = True Then
-                    Exit For
+                    API_Message_PutNewWebNotificationEntry = True : Exit For
                 End If
 
             Next
@@ -452,7 +452,7 @@ Partial Public Class ServerAPI
                     PF.debugLog2("ServerAPI", "API_Message_PutWebNotificationEntry:" & e.Message, PublicFunction.LogLevel.isError)
                 End Try
                 If RetrunValue = True Then
-                    Exit For
+                    API_Message_PutWebNotificationEntry = True : Exit For
                 End If
 
             Next
