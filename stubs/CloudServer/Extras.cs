@@ -183,15 +183,22 @@ namespace CloudServer
             return r.Send(body.ToJsonString(), "application/json");
         }
 
+        /// <summary>Mail the engine asks the service to send (big-file sharing): the sender signs in with the
+        /// symmetric password kept from its sign-in, or a token.</summary>
         static Task EnqueueMail(Req r)
         {
+            string root = r.Root("enqueuemail");
             lock (r.Store.Sync)
             {
-                if (r.Store.AccountOfToken(r.Token) == null) return r.Reply(r.Root("enqueuemail"), "2");
-                string to = string.Join(", ", r.X.Descendants("recipient").Select(x => x.Value.Trim()));
-                if (to == "") return r.Reply(r.Root("enqueuemail"), "231");
-                r.Store.Mail(to, r.V("subject"), "From: " + r.V("sender") + "\n" + (r.Has("body") ? r.V("body") : r.V("message")));
-                return r.Reply(r.Root("enqueuemail"), "0");
+                var a = r.Store.FindAccount(r.V("userid"));
+                bool ok = a != null && a.SymmetryPwd != "" && r.V("symmetrypwd") == a.SymmetryPwd;
+                if (!ok) a = r.Store.AccountOfToken(r.Token);
+                if (a == null) return r.Reply(root, "2");
+                string to = r.V("receiver");
+                if (to == "") return r.Reply(root, "231");
+                r.Store.Mail(to, "Message type " + r.V("type") + " from " + (r.V("sender") == "" ? a.UserId : r.V("sender")),
+                    string.Concat(r.X?.Element("parameters")?.Nodes().Select(n => n.ToString()) ?? Array.Empty<string>()));
+                return r.Reply(root, "0");
             }
         }
 

@@ -136,7 +136,6 @@ namespace CloudServer
             var shown = items.Skip((page - 1) * size).Take(size);
             var body = new List<object>
             {
-                Req.E("rawfoldername", f.Name), Req.E("parent", f.Parent),
                 new XElement("page", Req.E("pageno", page), Req.E("pagesize", size), Req.E("totalcount", total), Req.E("hasnextpage", page * size < total ? "1" : "0")),
             };
             body.AddRange(shown.Select(e => EntryXml(e, a)));
@@ -208,7 +207,7 @@ namespace CloudServer
             if (existing != null) return r.Reply(r.Root("create"), "214", Scrip(a), Req.E("id", existing.Id));
             var e = r.Store.AddEntry(a, parent, name, true);
             e.IsEncrypted = r.V("isencrypted") == "1";
-            e.Attribute = AttributeText(r.X.Element("attribute"));
+            e.Attribute = AttributeText(r.X?.Element("attribute"));
             r.Store.Save();
             return Ok(r, a, "create", Req.E("id", e.Id));
         }
@@ -266,7 +265,7 @@ namespace CloudServer
 
         static Task SetUnrecoverable(Req r, Account a)
         {
-            var ids = r.X.Elements("fileid").Select(x => x.Value.Trim()).ToList();
+            var ids = (r.X?.Elements("fileid") ?? Enumerable.Empty<XElement>()).Select(x => x.Value.Trim()).ToList();
             foreach (var id in ids)
             {
                 var e = r.Store.Find(a, id);
@@ -281,7 +280,7 @@ namespace CloudServer
         {
             var f = r.Store.Find(a, r.V("folder"));
             if (f == null || !f.IsFolder || f.Owner != a.UserId) return No(r, "setsharingacl", "219");
-            var named = r.X.Elements("contact").Select(c => (c.Element("userid")?.Value ?? c.Value).Trim()).Where(s => s != "").ToList();
+            var named = (r.X?.Elements("contact") ?? Enumerable.Empty<XElement>()).Select(c => (c.Element("userid")?.Value ?? c.Value).Trim()).Where(s => s != "").ToList();
             foreach (var uid in named)
             {
                 var c = r.Store.FindAccount(uid);
