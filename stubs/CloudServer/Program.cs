@@ -25,7 +25,6 @@ builder.Logging.SetMinimumLevel(LogLevel.Warning);
 builder.WebHost.ConfigureKestrel(k =>
 {
     k.Limits.MaxRequestBodySize = null;
-    k.AllowSynchronousIO = true;
     k.Listen(IPAddress.Loopback, port, l =>
     {
         l.Protocols = HttpProtocols.Http1;
