@@ -156,27 +156,36 @@ namespace CsTests.InstallAction
             }
         }
 
+        /// <summary>Runs the body with the YoStore value removed, and puts the value back after.</summary>
+        private void WithoutYoStoreValue(string name, Action body)
+        {
+            var saved = Value(Registry.LocalMachine, YoStoreKey, name);
+            try
+            {
+                Hklm(YoStoreKey).DeleteValue(name, false);
+                body();
+            }
+            finally
+            {
+                using (var k = Registry.LocalMachine.CreateSubKey(YoStoreKey))
+                {
+                    if (saved == null) k.DeleteValue(name, false); else k.SetValue(name, saved);
+                }
+            }
+        }
+
         [Fact]
         public void InstallGAGuid_WritesANewGuidOnceAndKeepsIt()
         {
-            var saved = Value(Registry.LocalMachine, YoStoreKey, "GAGUID");
-            try
+            WithoutYoStoreValue("GAGUID", () =>
             {
-                Hklm(YoStoreKey).DeleteValue("GAGUID", false);
                 RunVerb(null, "InstallGAGuid");
                 var first = (string)Value(Registry.LocalMachine, YoStoreKey, "GAGUID");
                 Assert.True(Guid.TryParse(first, out _), first);
 
                 RunVerb(null, "InstallGAGuid");
                 Assert.Equal(first, Value(Registry.LocalMachine, YoStoreKey, "GAGUID"));
-            }
-            finally
-            {
-                using (var k = Registry.LocalMachine.CreateSubKey(YoStoreKey))
-                {
-                    if (saved == null) k.DeleteValue("GAGUID", false); else k.SetValue("GAGUID", saved);
-                }
-            }
+            });
         }
 
         [Fact]
@@ -184,24 +193,15 @@ namespace CsTests.InstallAction
         {
             // Without the vendor's native helper the model check gives Error, and without WMI
             // the PC ID is empty: the verb must still finish and store the value.
-            var saved = Value(Registry.LocalMachine, YoStoreKey, "AM");
-            try
+            WithoutYoStoreValue("AM", () =>
             {
-                Hklm(YoStoreKey).DeleteValue("AM", false);
                 RunVerb(null, "CheckBRIVERIAModel");
                 var am = (string)Value(Registry.LocalMachine, YoStoreKey, "AM");
                 var form = typeof(global::InstallAction.InstallAction);
                 var pcId = (string)form.GetMethod("GetPC_ID").Invoke(Activator.CreateInstance(form), null);
                 var rj = new WeldeBex.CRijndael();
                 Assert.Equal("BRIVERIA_MODEL_Error", rj.StringDecrypt(rj.StringDecrypt(am, pcId), ""));
-            }
-            finally
-            {
-                using (var k = Registry.LocalMachine.CreateSubKey(YoStoreKey))
-                {
-                    if (saved == null) k.DeleteValue("AM", false); else k.SetValue("AM", saved);
-                }
-            }
+            });
         }
 
         [Fact]
