@@ -760,6 +760,37 @@ Partial Public Class ServerAPI
         Package_InfoHadGet = False
     End Sub
 
+    ''' <summary>The mobile-app guide's name for LOGOUT.</summary>
+    Public Sub API_ReleaseToken()
+        LOGOUT()
+    End Sub
+
+    ''' <summary>
+    ''' A token for NowUserID / NowUserPassword, with a security code when one is given; returns
+    ''' the server's status ("0" signed in, "504" security code needed, "" no reply).
+    ''' </summary>
+    Public Function API_RequestToken_New(Optional ByVal OTP As String = "") As String
+        Return If(API_RequestToken4("", "", OTP, "", True).status, "")
+    End Function
+
+    ''' <summary>
+    ''' The folder tree under FolderID, Level levels deep, as the server's XML:
+    ''' tree/entries/entry with folderid, display (Base64) and entries of its own; "" without reply.
+    ''' </summary>
+    Public Function API_FolderTree(ByVal FolderID As String, ByVal Level As Integer) As String
+        If Token(10) = "" Then Return ""
+        Dim reply As XmlNode = PostRelayXML(InfoRelayURL & "/folder/tree/", "tree", "folderid", FolderID, "level", CStr(Level))
+        Return If(reply Is Nothing, "", reply.OuterXml)
+    End Function
+
+    ''' <summary>
+    ''' Reports a security event of the user to the health service through Omniutils_Send, which
+    ''' takes the user and client version from this session and has no field for the event code.
+    ''' </summary>
+    Public Function omniutils_accesslog(ByVal UserID As String, ByVal attemptaction As String, ByVal activitystatus As String, ByVal EventCode As String, ByVal ClientVersion As String) As Boolean
+        Return Omniutils_Send(attemptaction, activitystatus, "", "")
+    End Function
+
 #End Region
 
 End Class
