@@ -1,6 +1,7 @@
 // Part of the stand-in cloud server (stubs/CloudServer): the inforelay calls on folders and files
 // (browse, find, entry information, create, rename, move, remove, change sequences, sharing).
-// Statuses: 0 done, 2 bad token, 214 name taken, 218 parent folder missing, 219 entry missing.
+// Statuses: 0 done, 2 bad token, 214 name taken, 218 parent folder missing, 219 entry missing,
+// 245 the followed folder is gone (change sequence).
 using System.Text;
 using System.Xml.Linq;
 
