@@ -794,3 +794,108 @@ Partial Public Class ServerAPI
 #End Region
 
 End Class
+
+Partial Public Class ServerAPI
+
+#Region "Member-service calls of the sign-in dialogs"
+
+    ''' <summary>
+    ''' One service-portal call: {portal}/member/ACTION/ with root element ACTION and the given
+    ''' name/value elements (a pair with value Nothing is left out); returns the reply's status, ""
+    ''' when none came back.
+    ''' </summary>
+    Private Function PortalStatus(ByVal action As String, ByVal ParamArray elements() As String) As String
+        Try
+            Dim doc As New XmlDocument
+            doc.XmlResolver = Nothing
+            Dim root As XmlElement = doc.CreateElement(action)
+            doc.AppendChild(root)
+            For i As Integer = 0 To elements.Length - 2 Step 2
+                If elements(i + 1) IsNot Nothing Then AddNode(root, elements(i), elements(i + 1))
+            Next
+            Dim rdoc As New XmlDocument
+            rdoc.XmlResolver = Nothing
+            rdoc.LoadXml(postData(PF.servicePortalURL & "/member/" & action & "/", doc.OuterXml, 30, "", True, makeAuthorizeString(), Nothing).Return_XML)
+            Return rdoc.SelectSingleNode(action & "/status").InnerText
+        Catch ex As Exception
+            PF.debugLog2("ServerAPI", action & ":" & ex.Message, PublicFunction.LogLevel.isError)
+            Return ""
+        End Try
+    End Function
+
+    ''' <summary>The user's credentials as the portal takes them: password hash, or Keycloak URL and access token.</summary>
+    Private Shared Function MemberAuth(ByVal UID As String, ByVal PWD As String, ByVal authType As RestMember_authType_Type, ByVal keycloak As String, ByVal accessToken As String) As String()
+        If authType = RestMember_authType_Type.openid_openId_authType Then
+            Return New String() {"userid", UID, "keycloak", keycloak, "accessToken", accessToken}
+        End If
+        Return New String() {"userid", UID, "hashpwd", PWD}
+    End Function
+
+    Private Shared Function StatusCode(ByVal status As String) As Integer
+        Return If(IsNumeric(status), CInt(status), -999)
+    End Function
+
+    ''' <summary>Whether the user may take the extra storage of this PC's offer: the portal's status code, -999 without reply.</summary>
+    Public Function API_hasprivilege(ByVal UID As String, ByVal PWD As String, ByVal authType As RestMember_authType_Type, ByVal keycloak As String, ByVal accessToken As String, ByVal reserved1 As String, ByVal reserved2 As String, ByVal reserved3 As String) As Integer
+        Return StatusCode(PortalStatus("hasprivilege", MemberAuth(UID, PWD, authType, keycloak, accessToken)))
+    End Function
+
+    ''' <summary>Takes the extra storage of this PC's offer: the portal's status code (0 done), -999 without reply.</summary>
+    Public Function API_AccumulatePrivilege(ByVal UID As String, ByVal PWD As String, ByVal authType As RestMember_authType_Type, ByVal keycloak As String, ByVal accessToken As String, ByVal reserved1 As String, ByVal reserved2 As String, ByVal reserved3 As String) As Integer
+        Return StatusCode(PortalStatus("accumulateprivilege", MemberAuth(UID, PWD, authType, keycloak, accessToken)))
+    End Function
+
+    ''' <summary>Checks the account the user chose, together with the automatic account of this PC when there is one.</summary>
+    Public Function API_previewaccount(ByVal UID As String, ByVal PWD As String, ByVal AutoUID As String, ByVal AutoPWD As String) As previewaccountReturn
+        Return New previewaccountReturn With {.status = PortalStatus("previewaccount", "userid", UID, "hashpwd", PWD,
+            "autouserid", If(String.IsNullOrEmpty(AutoUID), Nothing, AutoUID), "autouserpwd", If(String.IsNullOrEmpty(AutoPWD), Nothing, AutoPWD))}
+    End Function
+
+    ''' <summary>Opens a free account: the portal's status code (0 done), -999 without reply.</summary>
+    Public Function API_CreateNewFreeAccount(ByVal UID As String, ByVal PWD As String, ByVal Email As String) As Integer
+        Return StatusCode(PortalStatus("createnewfreeaccount", "userid", UID, "hashpwd", PWD, "email", Email, "language", PF.LanguageSetForServer, "service", "1"))
+    End Function
+
+    ''' <summary>
+    ''' The OpenID Connect token endpoint of the Keycloak realm the sign-in page uses: the
+    ''' authorization code is exchanged for the tokens; access_token is "" when none came back.
+    ''' </summary>
+    Public Function Keycloak_CodeToToken_AuthorizationCode_SP(ByVal Url_keycloak As String, ByVal code As String, ByVal client_id As String, ByVal client_secret As String, ByVal redirect_uri As String) As Keycloak_CodeToToken_SP_Return
+        Dim ret As New Keycloak_CodeToToken_SP_Return With {.access_token = ""}
+        Try
+            Using wc As New Net.WebClient
+                PF.AutoProxy(wc)
+                Dim form As New Specialized.NameValueCollection
+                form.Add("grant_type", "authorization_code")
+                form.Add("code", code)
+                form.Add("client_id", client_id)
+                form.Add("client_secret", client_secret)
+                form.Add("redirect_uri", redirect_uri)
+                Dim reply As String = System.Text.Encoding.UTF8.GetString(wc.UploadValues(Url_keycloak & "/auth/realms/omnistor/protocol/openid-connect/token", form))
+                ret.access_token = If(CStr(Newtonsoft.Json.Linq.JObject.Parse(reply)("access_token")), "")
+            End Using
+        Catch ex As Exception
+            PF.debugLog2("ServerAPI", "Keycloak_CodeToToken:" & ex.Message, PublicFunction.LogLevel.isError)
+        End Try
+        Return ret
+    End Function
+
+    ''' <summary>The realm's userinfo endpoint with the access token; status "0" when it answered.</summary>
+    Public Function Keycloak_GetUserInfo_SP(ByVal Url_keycloak As String, ByVal access_token As String) As Keycloak_GetUserInfo_SP_Return
+        Dim ret As New Keycloak_GetUserInfo_SP_Return With {.status = ""}
+        Try
+            Using wc As New Net.WebClient
+                PF.AutoProxy(wc)
+                wc.Headers.Add("Authorization", "Bearer " & access_token)
+                Newtonsoft.Json.Linq.JObject.Parse(wc.DownloadString(Url_keycloak & "/auth/realms/omnistor/protocol/openid-connect/userinfo"))
+                ret.status = "0"
+            End Using
+        Catch ex As Exception
+            PF.debugLog2("ServerAPI", "Keycloak_GetUserInfo:" & ex.Message, PublicFunction.LogLevel.isError)
+        End Try
+        Return ret
+    End Function
+
+#End Region
+
+End Class
