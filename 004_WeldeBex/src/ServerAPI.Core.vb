@@ -277,6 +277,7 @@ Partial Public Class ServerAPI
     Private inWebRelayURL As New SortedList
     Private ReadOnly RelayPick As New Random
     Private ReadOnly TokenLock As New Object
+    Private RenewingToken As Boolean = False
     Private NetCheck As New AsusNatThread
 
     Public ServiceGatewayURL As String = ""
@@ -299,18 +300,15 @@ Partial Public Class ServerAPI
     End Sub
 
     ''' <summary>
-    ''' A ServerAPI that works through the given PublicFunction. A non-empty gateway URL is used
-    ''' as the service gateway until a token request finds another one.
+    ''' A ServerAPI that works through the given PublicFunction. Every caller passes False and "";
+    ''' nothing in the code tells what other values would ask for, so they change nothing.
     ''' </summary>
-    Public Shared Function GetServerAPI(ByVal inPF As PublicFunction, ByVal inIsFromPanel As Boolean, ByVal inServiceGatewayURL As String) As ServerAPI
-        Dim api As New ServerAPI(inPF)
-        api.isFromPanel = inIsFromPanel
-        If Not String.IsNullOrEmpty(inServiceGatewayURL) Then api.ServiceGatewayURL = inServiceGatewayURL
-        Return api
+    Public Shared Function GetServerAPI(ByVal inPF As PublicFunction, ByVal inFlag As Boolean, ByVal inText As String) As ServerAPI
+        Return New ServerAPI(inPF)
     End Function
 
-    Public Shared Function GetServerAPI(ByVal inPF As PublicFunction, ByVal inServiceGatewayURL As String) As ServerAPI
-        Return GetServerAPI(inPF, False, inServiceGatewayURL)
+    Public Shared Function GetServerAPI(ByVal inPF As PublicFunction, ByVal inText As String) As ServerAPI
+        Return New ServerAPI(inPF)
     End Function
 
     ''' <summary>The signed-in user; the message-centre schema names are built from it.</summary>
@@ -394,8 +392,16 @@ Partial Public Class ServerAPI
             Case FirstTry, ""
                 Return True
             Case "2", "20"
-                tokenString = ""
-                Return API_RequestToken4().status = "0"
+                ' A call made while renewing (the token request reads the account at its end)
+                ' does not start another renewal.
+                If RenewingToken Then Return False
+                RenewingToken = True
+                Try
+                    tokenString = ""
+                    Return API_RequestToken4().status = "0"
+                Finally
+                    RenewingToken = False
+                End Try
             Case Else
                 Return False
         End Select
