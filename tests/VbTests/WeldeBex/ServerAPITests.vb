@@ -17,8 +17,8 @@ Imports Xunit
 
 ''' <summary>
 ''' A local HTTPS server (self-signed certificate for 127.0.0.1) that answers each path with
-''' fixed replies in turn, the last one repeating, and "ok" for any other path. It keeps every
-''' request: path, headers and body.
+''' fixed replies in turn, the last one repeating, and "ok" for any other path, with the
+''' X-Omni-Status 0 that JSON calls read. It keeps every request: path, headers and body.
 ''' </summary>
 Public Class FixedReplyServer
     Implements IDisposable
@@ -110,7 +110,7 @@ Public Class FixedReplyServer
                     End If
                 End SyncLock
                 Dim b() As Byte = Encoding.UTF8.GetBytes(body)
-                Dim head() As Byte = Encoding.ASCII.GetBytes("HTTP/1.1 200 OK" & vbCrLf & "Content-Type: text/xml" & vbCrLf & "Content-Length: " & b.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf)
+                Dim head() As Byte = Encoding.ASCII.GetBytes("HTTP/1.1 200 OK" & vbCrLf & "Content-Type: text/xml" & vbCrLf & "X-Omni-Status: 0" & vbCrLf & "Content-Length: " & b.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf)
                 s.Write(head, 0, head.Length)
                 s.Write(b, 0, b.Length)
                 s.Flush()
@@ -170,7 +170,7 @@ Public Class ServerAPITests
 
     Private Function TokenReply(ByVal status As String, Optional ByVal token As String = "", Optional ByVal more As String = "") As String
         Dim host As String = Server.Url.Substring("https://".Length)
-        Return "<aaa><status>" & status & "</status><token>" & token & "</token><inforelay>" & host & "</inforelay><webrelay>" & host & "</webrelay>" & more & "</aaa>"
+        Return "<aaa><status>" & status & "</status><token>" & token & "</token><inforelay>" & host & "</inforelay><webrelay>" & host & "</webrelay><chameleondb>" & host & "</chameleondb>" & more & "</aaa>"
     End Function
 
     <Fact>
@@ -270,5 +270,34 @@ Public Class ServerAPITests
 
         Assert.Null(r.status)
         Assert.Equal(3, Server.RequestsTo("/fsentry/sumfoldersize/").Count)
+    End Sub
+
+    <Fact>
+    Public Sub MessageCentreUpdate_IsSignedAndSentAsJson_AndSucceedsOnSuccess()
+        Server.Reply("/member/requesttoken/", TokenReply("0", "TOKEN-1"))
+        Server.Reply("/chameleon/", "{""Status"":""SUCCESS""}")
+        Dim SAPI As ServerAPI = ServerAPI.GetServerAPI(PF, False, "")
+        SAPI.API_RequestToken4("alice@example.org", "pwhash", True)
+        Dim item As New ServerAPI.API_Message_ListItemInfo With {.entryId = "e1", .isFolder = True, .type = 2}
+
+        Assert.True(SAPI.API_Message_changeHadRead("p1", item, True))
+
+        Dim sent As FixedReplyServer.Request = Server.RequestsTo("/chameleon/").Single()
+        Assert.Equal("ChameleonDB.UpdateEntry", sent.Headers("X-Omni-Target"))
+        Assert.Equal("TOKEN-1", sent.Headers("X-Omni-Token"))
+        Assert.Equal("text/x-omni-json-1.0", sent.Headers("Content-Type"))
+        Assert.Contains("message_to_alice@example.org_notify", sent.Body)
+        ' Authorization: signature_method=HMAC-SHA1,timestamp=T,nonce=T,signature=S where S is the
+        ' HMAC-SHA1 of the sorted, URL-encoded parameters under the product key.
+        Dim parts As New Dictionary(Of String, String)
+        For Each kv As String In sent.Headers("Authorization").Split(","c)
+            parts(kv.Split("="c)(0)) = kv.Substring(kv.IndexOf("=") + 1)
+        Next
+        Assert.Equal("HMAC-SHA1", parts("signature_method"))
+        Assert.Equal(parts("timestamp"), parts("nonce"))
+        Dim upper As Func(Of String, String) = Function(v) Text.RegularExpressions.Regex.Replace(Web.HttpUtility.UrlEncode(v), "%[0-9a-f]{2}", Function(m) m.Value.ToUpper())
+        Dim signed As String = upper("nonce=" & parts("nonce") & "&signature_method=HMAC-SHA1&timestamp=" & parts("timestamp"))
+        Dim mac As New HMACSHA1(Encoding.UTF8.GetBytes(PF.ProductKey))
+        Assert.Equal(upper(Convert.ToBase64String(mac.ComputeHash(Encoding.UTF8.GetBytes(signed)))), parts("signature"))
     End Sub
 End Class
