@@ -80,15 +80,16 @@ namespace TorviNia
         }
 
         /// <summary>
-        /// The backup rules: each value name under BackupSetting\BackupRule is a local folder or
-        /// file; the engine finds or creates its server folder under the PC's backup folder.
+        /// The backup rules: the client keeps them as value names under the user's BackupRule key,
+        /// "0" for a backed-up folder or file and "1" for a synced one. The engine finds or creates
+        /// the server folder of each backed-up path under the PC's backup folder.
         /// </summary>
         private static void LoadBackupRules()
         {
-            RegistryKey rules = Registry.CurrentUser.CreateSubKey(@"Software\ECAREME\OmniStore\YoStore\" + bp.userID + @"\BackupSetting\BackupRule");
+            RegistryKey rules = Registry.CurrentUser.CreateSubKey(@"Software\OBSAZA\OmniStore\YoStore\" + bp.userID + @"\BackupRule");
             foreach (string path in rules.GetValueNames())
             {
-                if (bp.backupFolderListCount < bp.backupFolderLocalPathList.Length)
+                if ((string)rules.GetValue(path) == "0" && bp.backupFolderListCount < bp.backupFolderLocalPathList.Length)
                 {
                     bp.backupFolderLocalPathList[bp.backupFolderListCount] = path;
                     bp.backupFolderDisplayList[bp.backupFolderListCount] = Path.GetFileName(path);

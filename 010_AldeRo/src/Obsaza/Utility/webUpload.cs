@@ -1724,14 +1724,14 @@ namespace Obsaza.Utility
         }
 
         /// <summary>
-        /// Transactions are stored under UploadTransaction\&lt;path with \ replaced by _, cut to
+        /// Transactions are stored under UploadTransaction\&lt;path with \ and / replaced by _, cut to
         /// 100 chars&gt;&lt;hash&gt;. Truncation means two long paths sharing the first 100
         /// characters differ only by the hash. Returns "" when nothing is stored.
         /// </summary>
         private string getTransID(string filePath, String hashValue)
         {
             string transactionID = "";
-            filePath = filePath.Replace(@"\", "_");
+            filePath = filePath.Replace(@"\", "_").Replace("/", "_");
             if (filePath.Length > 100)
             {
                 filePath = filePath.Substring(0, 100);
@@ -1777,7 +1777,7 @@ namespace Obsaza.Utility
         {
             try
             {
-                filePath = filePath.Replace(@"\", "_");
+                filePath = filePath.Replace(@"\", "_").Replace("/", "_");
                 if (filePath.Length > 100)
                 {
                     filePath = filePath.Substring(0, 100);
@@ -2166,7 +2166,9 @@ namespace Obsaza.Utility
                 }
                 catch { }
 
-                return responseReader.ReadToEnd();
+                string reply = responseReader.ReadToEnd();
+                responseReader.Close();
+                return reply;
             }
             catch (System.Net.WebException wex)
             {

@@ -270,7 +270,7 @@ namespace RalvoRio.Yostore
 
 				// Backslashes become underscores so the whole folder path forms a single subkey
 				// name, for example "C:\Sync" becomes "C:_Sync".
-				Microsoft.Win32.RegistryKey theKey1 = Reg_GetCurrentUser(@GetRealProductCurrentUserRegPath(@"Software\ECAREME\OmniStore\YoStore\" + userID + @"\Stat\" + installFolderKey.Replace(@"\", "_")));
+				Microsoft.Win32.RegistryKey theKey1 = Reg_GetCurrentUser(@GetRealProductCurrentUserRegPath(@"Software\ECAREME\OmniStore\YoStore\" + userID + @"\Stat\" + installFolderKey.Replace(@"\", "_").Replace("/", "_")));
 
 				theKey1.SetValue(key, Convert.ToString(value));
 				theKey1.Close();
@@ -334,7 +334,7 @@ namespace RalvoRio.Yostore
 				else
 					installFolderKey = "";
 
-				Microsoft.Win32.RegistryKey theKey = Reg_GetCurrentUser(@GetRealProductCurrentUserRegPath(@"Software\ECAREME\OmniStore\YoStore\" + userID + @"\Stat\" + installFolderKey.Replace(@"\", "_")));
+				Microsoft.Win32.RegistryKey theKey = Reg_GetCurrentUser(@GetRealProductCurrentUserRegPath(@"Software\ECAREME\OmniStore\YoStore\" + userID + @"\Stat\" + installFolderKey.Replace(@"\", "_").Replace("/", "_")));
 				// Convert.ToInt64(null) gives 0, so a missing counter starts from value. A
 				// non-numeric stored value throws, is logged, and leaves the counter unchanged.
 				lVal = Convert.ToInt64((string)theKey.GetValue(key)) + value;
@@ -985,7 +985,7 @@ namespace RalvoRio.Yostore
 			try
 			{
 				string val = "";
-				filePath = filePath.Replace("\\", "_");
+				filePath = filePath.Replace("\\", "_").Replace("/", "_");
 				if (filePath.Length > 200)
 				{
 					filePath = filePath.Substring(0, 200);
@@ -1042,7 +1042,7 @@ namespace RalvoRio.Yostore
 			{
 				RegistryKey theKey;
 
-				filePath = filePath.Replace("\\", "_");
+				filePath = filePath.Replace("\\", "_").Replace("/", "_");
 				if (filePath.Length > 200)
 				{
 					filePath = filePath.Substring(0, 200);

@@ -946,7 +946,7 @@ namespace RalvoRio.Yostore
         {
             try
             {
-                filePath = filePath.Replace("\\", "_");
+                filePath = filePath.Replace("\\", "_").Replace("/", "_");
                 if (filePath.Length > 100)
                 {
                     filePath = filePath.Substring(0, 100);
