@@ -126,13 +126,14 @@ End Class
 
 ''' <summary>
 ''' ServerAPI against a FixedReplyServer that stands as service portal, gateway and relay. The
-''' settings the client keeps in the registry are put back afterwards.
+''' settings the client keeps in the registry (values and per-user keys) are put back afterwards.
 ''' </summary>
 Public Class ServerAPITests
     Implements IDisposable
 
     Private Const SettingsKey As String = "SOFTWARE\OBSAZA\OmniStore\YoStore"
     Private ReadOnly Saved As New Dictionary(Of String, Object)
+    Private ReadOnly SavedKeys As New List(Of String)
     Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "sapitest-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly Server As New FixedReplyServer
     Private ReadOnly PF As PublicFunction
@@ -142,6 +143,7 @@ Public Class ServerAPITests
             For Each n As String In k.GetValueNames()
                 Saved(n) = k.GetValue(n)
             Next
+            SavedKeys.AddRange(k.GetSubKeyNames())
         End Using
         Directory.CreateDirectory(Folder)
         PF = PublicFunction.GetPF(CStr(200809170900L), Folder)
@@ -160,6 +162,9 @@ Public Class ServerAPITests
             Next
             For Each kv In Saved
                 k.SetValue(kv.Key, kv.Value)
+            Next
+            For Each n As String In k.GetSubKeyNames()
+                If Not SavedKeys.Contains(n) Then k.DeleteSubKeyTree(n)
             Next
         End Using
         Try
@@ -299,5 +304,17 @@ Public Class ServerAPITests
         Dim signed As String = upper("nonce=" & parts("nonce") & "&signature_method=HMAC-SHA1&timestamp=" & parts("timestamp"))
         Dim mac As New HMACSHA1(Encoding.UTF8.GetBytes(PF.ProductKey))
         Assert.Equal(upper(Convert.ToBase64String(mac.ComputeHash(Encoding.UTF8.GetBytes(signed)))), parts("signature"))
+    End Sub
+
+    <Fact>
+    Public Sub RequestToken_WithAReplyHandedIn_TakesItsTokenWithoutAskingTheServer()
+        Dim SAPI As ServerAPI = ServerAPI.GetServerAPI(PF, False, "")
+
+        Dim r As ServerAPI_AAA.RequestToken_Return = SAPI.API_RequestToken4(TokenReply("0", "TOKEN-SSO", "<userid>bob@example.org</userid>"), True)
+
+        Assert.Equal(ServerAPI_AAA.RequestTokenStatus.OK, r.RequestToken_Status)
+        Assert.Equal("TOKEN-SSO", r.token)
+        Assert.Equal("bob@example.org", SAPI.NowUserID)
+        Assert.Empty(Server.RequestsTo("/member/requesttoken/"))
     End Sub
 End Class
