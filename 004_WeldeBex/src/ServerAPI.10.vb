@@ -394,10 +394,9 @@ Partial Public Class ServerAPI
     Public Function GetTimestamp(ByVal now As System.DateTime) As Double
         Dim hours = TimeZone.CurrentTimeZone.GetUtcOffset(System.DateTime.Now).TotalHours
         Dim startTime As New DateTime(1970, 1, 1)
-        ' Milliseconds between the given time and 1970-01-01, with no UTC conversion, so a local
-        ' DateTime.Now yields local-clock milliseconds. For example, 1970-01-02 00:00:00 gives
-        ' 86400000.
-        Dim diff = now.Subtract(startTime).TotalMilliseconds
+        ' Milliseconds between the given local time, less the zone's UTC offset, and 1970-01-01,
+        ' i.e. Unix time in milliseconds. For example, 1970-01-02 00:00:00 in UTC gives 86400000.
+        Dim diff = now.Subtract(startTime).TotalMilliseconds - hours * 3600000
         ' Convert.ToInt64 rounds to the nearest whole millisecond, with halves going to even, and
         ' the result is returned as a Double.
         diff = Convert.ToInt64(diff)
