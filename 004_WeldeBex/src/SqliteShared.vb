@@ -40,7 +40,11 @@ Namespace Global.SqliteShared
                 DBPath = LocalPath(DBPath)
                 If Not File.Exists(DBPath) Then Throw New FileNotFoundException("Database file not found", DBPath)
                 Dim c As New SqliteConnection("Data Source=" & DBPath & ";Version=3;FailIfMissing=True")
-                c.Open()
+                ' The connection takes part in no ambient transaction (one left behind on a pool thread
+                ' would make Open throw).
+                Using New Transactions.TransactionScope(Transactions.TransactionScopeOption.Suppress)
+                    c.Open()
+                End Using
                 Conn = c
             End SyncLock
         End Sub

@@ -21,6 +21,11 @@ Public Class PFFixture
             w.AddResource("BrivetixStorageNewName", "Cloud Box")
             w.AddResource("PFTest_Hello", "Welcome to Brivetix Storage")
         End Using
+        ' PF keeps one database per process in Shared handles; other test classes of this process
+        ' open theirs in folders they delete. Start as a fresh process would.
+        For Each n As String In {"ClientDB", "ClientDBI", "ClientDB_B", "ClientDBI_B"}
+            GetType(PublicFunction).GetField(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
+        Next
         PF = PublicFunction.GetPF(CStr(200809170900L), Folder)
     End Sub
 
@@ -35,7 +40,8 @@ Public Class PFFixture
     End Sub
 End Class
 
-<CollectionDefinition("PF")>
+' The registry and the database are per process, so these tests run alone.
+<CollectionDefinition("PF", DisableParallelization:=True)>
 Public Class PFCollection
     Implements ICollectionFixture(Of PFFixture)
 End Class
