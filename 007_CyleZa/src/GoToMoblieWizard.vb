@@ -517,7 +517,7 @@ Public Class GoToMoblieWizard
             Catch ex As Exception
 
             End Try
-            PF.debugLog(PublicFunction.debugType.debug, My.Application.Info.AssemblyName & " Login UserID:" & SAPI.NowUserID)
+            PF.debugLog(PublicFunction.debugType.Log_Info, My.Application.Info.AssemblyName & " Login UserID:" & SAPI.NowUserID)
             Login = SAPI.API_RequestToken_New(OTP)
             If Login.Trim = "0" Then
                 LoginFailState = ""
@@ -527,17 +527,17 @@ Public Class GoToMoblieWizard
                 ' is returned silently.
                 If My.Computer.Network.IsAvailable Then
                     If SAPI.RequestTokenServerError Then
-                        PF.debugLog(PublicFunction.debugType.information, My.Application.Info.AssemblyName & " Login Server Error.")
+                        PF.debugLog(PublicFunction.debugType.Log_Info, My.Application.Info.AssemblyName & " Login Server Error.")
                         MsgBox(PF.GetWording("Msg_NotConnection", True), , AP_Name)
                     ElseIf Login = "504" Then
-                        PF.debugLog(PublicFunction.debugType.information, My.Application.Info.AssemblyName & " Login OTP Need.")
+                        PF.debugLog(PublicFunction.debugType.Log_Info, My.Application.Info.AssemblyName & " Login OTP Need.")
                         ' The first 504 only reveals the security code box. The failure message
                         ' appears only when a code was actually sent.
                         If OTP.Trim <> "" Then
                             MsgBox(PF.GetWording("otp.authfail", True), , AP_Name)
                         End If
                     Else
-                        PF.debugLog(PublicFunction.debugType.information, My.Application.Info.AssemblyName & " Login UID/PWD Error.")
+                        PF.debugLog(PublicFunction.debugType.Log_Info, My.Application.Info.AssemblyName & " Login UID/PWD Error.")
                         MsgBox(PF.GetWording("FormLogin_Label_Loginfail", True), , AP_Name)
                     End If
                 End If
@@ -546,7 +546,7 @@ Public Class GoToMoblieWizard
         Catch ex As Exception
             ' An exception here is only logged. The function then returns whatever code it held,
             ' which is "" if the request never ran.
-            PF.debugLog(PublicFunction.debugType.information, My.Application.Info.AssemblyName & " Login Err:" & ex.Message)
+            PF.debugLog(PublicFunction.debugType.Log_Info, My.Application.Info.AssemblyName & " Login Err:" & ex.Message)
         End Try
         ' IsAgreeService is set whenever a session is open after the call, whatever the login
         ' result was.
@@ -815,6 +815,16 @@ Public Class GoToMoblieWizard
         End Try
     End Sub
     Dim m_o As System.Drawing.Point
+    ''' <summary>
+    ''' Both set the drag offset: the negated cursor position within the form (the title picture
+    ''' box sits at the form's top-left corner).
+    ''' </summary>
+    Private Sub Form2_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        m_o = New Point(-e.X, -e.Y)
+    End Sub
+    Private Sub PictureBox_Title_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        m_o = New Point(-e.X, -e.Y)
+    End Sub
     Private Sub PictureBox_Close_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox_Close.Click
 
         Dim newIMG As System.Windows.Forms.PictureBox = Nothing
