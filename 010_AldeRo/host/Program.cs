@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.IO;
 using System.Threading;
 using System.Windows.Forms;
@@ -65,6 +66,7 @@ namespace TorviNia
             bp.ComputerSeq = BackupSetting.ComputerSeq ?? "";
             bp.BackupFolderName = BackupSetting.BackupFolderName ?? BackupSetting.ComputerNickname ?? Environment.MachineName;
             bp.PCFolderID = BackupSetting.PCFolderID ?? "";
+            bp.lostFileList = new List<string>();
             LoadBackupRules();
 
             int seconds;

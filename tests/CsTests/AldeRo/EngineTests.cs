@@ -10,10 +10,17 @@ using Xunit;
 
 namespace CsTests.AldeRo
 {
+    /// <summary>The engine's registry keys are shared with other tests' keys: run alone.</summary>
+    [CollectionDefinition("AldeRo engine", DisableParallelization = true)]
+    public class EngineCollection
+    {
+    }
+
     /// <summary>
     /// The sync engine as its host sets it up, against a test listener. Each test signs in as a
     /// user of its own, so the registry values and mirror files of one test never meet another's.
     /// </summary>
+    [Collection("AldeRo engine")]
     public class EngineTests : IDisposable
     {
         private readonly CloudListener server = new CloudListener();

@@ -101,7 +101,21 @@ namespace AldeRo.Preferences
         /// </summary>
         protected static RegistryKey RegKey(String regStr)
         {
-            return String.IsNullOrEmpty(regStr) ? null : Registry.CurrentUser.CreateSubKey(regStr);
+            return String.IsNullOrEmpty(regStr) ? null : Registry.CurrentUser.CreateSubKey(ClientRoot(regStr));
+        }
+        /// <summary>
+        /// The preferences are the values the client keeps under Software\OBSAZA (the signed-in
+        /// user, the stored password, the portal and the per-user settings); the preference
+        /// classes name that key ECAREME.
+        /// </summary>
+        internal static String ClientRoot(String regPath)
+        {
+            const string other = "software\\ecareme\\";
+            if (regPath.ToLower(System.Globalization.CultureInfo.InvariantCulture).StartsWith(other))
+            {
+                return "Software\\OBSAZA\\" + regPath.Substring(other.Length);
+            }
+            return regPath;
         }
         protected static String getval(String regStr, String key)
         {
