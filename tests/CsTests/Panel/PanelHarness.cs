@@ -71,11 +71,37 @@ namespace CsTests.Panel
         }
     }
 
+    /// <summary>
+    /// Takes the panel's posted completions and runs them when the test's thread pumps. Mono's
+    /// WindowsFormsSynchronizationContext posts to the thread that first made a control, which in
+    /// a shared test process may be another test's thread.
+    /// </summary>
+    sealed class PumpContext : SynchronizationContext
+    {
+        private readonly System.Collections.Concurrent.ConcurrentQueue<KeyValuePair<SendOrPostCallback, object>> posted = new System.Collections.Concurrent.ConcurrentQueue<KeyValuePair<SendOrPostCallback, object>>();
+
+        public override void Post(SendOrPostCallback d, object state)
+        {
+            posted.Enqueue(new KeyValuePair<SendOrPostCallback, object>(d, state));
+        }
+
+        public void RunPosted()
+        {
+            KeyValuePair<SendOrPostCallback, object> item;
+            while (posted.TryDequeue(out item))
+            {
+                SetSynchronizationContext(this);
+                item.Key(item.Value);
+            }
+        }
+    }
+
     /// <summary>The panel form driven the way the movie would drive it, on an STA thread with a message loop.</summary>
     sealed class PanelUnderTest : IDisposable
     {
         public const string Root = @"Software\OBSAZA\OmniStore\YoStore";
         public readonly BriveriaWebStorage Form;
+        private static readonly PumpContext pump = new PumpContext();
         public readonly List<string> Dialogs = new List<string>();
         public DialogResult Answer = DialogResult.OK;
         private readonly System.Windows.Forms.Timer closer = new System.Windows.Forms.Timer();
@@ -131,11 +157,13 @@ namespace CsTests.Panel
                 sb.Append("<string>" + HttpUtility.HtmlEncode(a) + "</string>");
             }
             sb.Append("</arguments></invoke>");
+            SynchronizationContext.SetSynchronizationContext(pump);
             Call("player_FlashCall", Flash, new AxShockwaveFlashObjects._IShockwaveFlashEvents_FlashCallEvent(sb.ToString()));
         }
 
         public void Call(string method, params object[] args)
         {
+            SynchronizationContext.SetSynchronizationContext(pump);
             typeof(BriveriaWebStorage).GetMethod(method, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(Form, args);
         }
 
@@ -161,6 +189,7 @@ namespace CsTests.Panel
             while (!done() && sw.ElapsedMilliseconds < ms)
             {
                 Application.DoEvents();
+                pump.RunPosted();
                 Thread.Sleep(20);
             }
             return done();
@@ -193,10 +222,7 @@ namespace CsTests.Panel
         private static readonly System.Collections.Concurrent.BlockingCollection<Action> work = new System.Collections.Concurrent.BlockingCollection<Action>();
         private static Thread sta;
 
-        /// <summary>
-        /// Runs a test body on the one STA thread that all panel tests share: Mono's
-        /// WindowsFormsSynchronizationContext posts to the thread that first made it.
-        /// </summary>
+        /// <summary>Runs a test body on the one STA thread that all panel tests share.</summary>
         public static void OnSta(Action body)
         {
             lock (work)
@@ -205,7 +231,6 @@ namespace CsTests.Panel
                 {
                     sta = new Thread(() =>
                     {
-                        SynchronizationContext.SetSynchronizationContext(new WindowsFormsSynchronizationContext());
                         foreach (Action a in work.GetConsumingEnumerable())
                         {
                             a();
@@ -220,6 +245,9 @@ namespace CsTests.Panel
             ManualResetEvent done = new ManualResetEvent(false);
             work.Add(() =>
             {
+                // A modal dialog's loop would otherwise put Mono's context in place of the pump.
+                bool autoInstall = WindowsFormsSynchronizationContext.AutoInstall;
+                WindowsFormsSynchronizationContext.AutoInstall = false;
                 try
                 {
                     body();
@@ -228,6 +256,7 @@ namespace CsTests.Panel
                 {
                     error = e;
                 }
+                WindowsFormsSynchronizationContext.AutoInstall = autoInstall;
                 done.Set();
             });
             done.WaitOne();

@@ -7,6 +7,12 @@ using Xunit;
 
 namespace CsTests.Panel
 {
+    /// <summary>The panel reads and writes the shared YoStore keys, so its tests run alone.</summary>
+    [CollectionDefinition("Panel registry", DisableParallelization = true)]
+    public class PanelRegistryCollection
+    {
+    }
+
     /// <summary>
     /// The panel's jobs as the movie drives them, against a local listener playing the service
     /// portal and gateway (the account alice / secret, an OTP account bob with code 123456).
