@@ -139,12 +139,21 @@ namespace TorviNia
             }
             FileSystemWatcher watcher = new FileSystemWatcher(path);
             watcher.IncludeSubdirectories = true;
-            watcher.Created += (s, e) => Trigger(e.FullPath);
-            watcher.Changed += (s, e) => Trigger(e.FullPath);
-            watcher.Deleted += (s, e) => { lock (bp) { bp.deleteProcess(e.FullPath, false); } };
-            watcher.Renamed += (s, e) => { lock (bp) { bp.renameProcess(e.FullPath, e.OldFullPath, false); } };
+            watcher.Created += (s, e) => Trigger(EnginePath(path, e.FullPath));
+            watcher.Changed += (s, e) => Trigger(EnginePath(path, e.FullPath));
+            watcher.Deleted += (s, e) => { lock (bp) { bp.deleteProcess(EnginePath(path, e.FullPath), false); } };
+            watcher.Renamed += (s, e) => { lock (bp) { bp.renameProcess(EnginePath(path, e.FullPath), EnginePath(path, e.OldFullPath), false); } };
             watcher.EnableRaisingEvents = true;
             return watcher;
+        }
+
+        /// <summary>
+        /// A path below the sync folder in the form the engine's own folder scan gives it: the
+        /// engine lists a folder as its path plus "\\", which puts "\\/" before each name here.
+        /// </summary>
+        private static string EnginePath(string root, string fullPath)
+        {
+            return root + fullPath.Substring(root.Length).Replace("/", "\\/");
         }
 
         private static void Trigger(string fullPath)

@@ -624,7 +624,7 @@ namespace RalvoRio.Yostore
                                 }
                                 else
                                 {
-                                    Folders_display = folderNodes[i].SelectNodes("display")[0].InnerText;
+                                    Folders_display = Obsaza.Utility.SimpleBase64.Decode(folderNodes[i].SelectNodes("display")[0].InnerText);
                                 }
 
                                 string downloadFolderPrivilege = "";
