@@ -85,10 +85,13 @@ namespace CsTests.AldeRo
         public void SyncFromServerDownloadsServerFiles()
         {
             server.Add(CloudListener.SyncRootId, "s.txt", false, Encoding.UTF8.GetBytes("from server"));
+            CloudListener.Entry folder = server.Add(CloudListener.SyncRootId, "shared", true, null);
+            server.Add(folder.Id, "t.txt", false, Encoding.UTF8.GetBytes("in a folder"));
 
             bp.syncFromServer(false);
 
             Assert.Equal("from server", File.ReadAllText(Path.Combine(syncPath, "s.txt")));
+            Assert.Equal("in a folder", File.ReadAllText(Path.Combine(syncPath, "shared", "t.txt")));
         }
         /// <summary>The status field of each problem-file entry under ProblemFiles\kind.</summary>
         private List<string> Problems(string kind, string path)
