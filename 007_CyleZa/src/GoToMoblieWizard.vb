@@ -809,6 +809,8 @@ Public Class GoToMoblieWizard
     ''' </summary>
     Private Sub _FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         Try
+            ' The login poll timer is no component of the form: stopped here, it ticks no more on the disposed form.
+            If LoginCheckTimer IsNot Nothing Then LoginCheckTimer.Stop()
             Me.Dispose()
         Catch ex As Exception
 

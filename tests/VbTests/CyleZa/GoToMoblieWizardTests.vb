@@ -238,6 +238,26 @@ Namespace CyleZa
             Assert.True(Wizard.SAPI.IsConnected)
         End Sub
 
+        <Theory>
+        <InlineData("erin@example.org", True)>
+        <InlineData("@@auto0001", False)>
+        Public Sub LoginCheckTimer_MovesToTheAppPageOnceARealAccountIsStored(ByVal user As String, ByVal moves As Boolean)
+            ToLoginPage(False, "", "")
+            Dim c As New CRijndael()
+            PF.USERID = "Encrypt:" & c.StringEncrypt(c.StringEncrypt(user, ""), PF.GetPC_ID())
+            PF.userPassword = "Encrypt:" & c.StringEncrypt(c.StringEncrypt("secret1", ""), PF.GetPC_ID())
+
+            Dim until As Date = Now.AddMilliseconds(PF.LoginCheckTimerInterval * 3)
+            Do While Now < until
+                Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            Loop
+
+            Assert.Equal(moves, Ctl(Of Panel)("Panel_Step2").Visible)
+            Assert.Equal(Not moves, Ctl(Of Panel)("Panel_Login").Visible)
+            Assert.Equal(moves, PF.CheckFunctionWizardHadRun(RegKey_Name, AP_Name, ""))
+        End Sub
+
         <Fact>
         Public Sub Open_WhenTheGuideHasRunForTheStoredUser_StartsOnTheAppPage()
             PF.USERID = "dave@example.org"
