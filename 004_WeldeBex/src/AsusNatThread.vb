@@ -638,6 +638,7 @@ Public Class AsusNatThread
                     myReader = New StreamReader(myWebRequest.GetResponse.GetResponseStream, New System.Text.ASCIIEncoding)
                     Dim myrtnstr As String = ""
                     myrtnstr = myReader.ReadToEnd
+                    myReader.Close()
                     myrtnstr = myrtnstr.Trim
                     If myrtnstr.Length > 0 Then
                         rCheckNet = True
