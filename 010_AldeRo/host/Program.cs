@@ -66,6 +66,11 @@ namespace TorviNia
             bp.ComputerSeq = BackupSetting.ComputerSeq ?? "";
             bp.BackupFolderName = BackupSetting.BackupFolderName ?? BackupSetting.ComputerNickname ?? Environment.MachineName;
             bp.PCFolderID = BackupSetting.PCFolderID ?? "";
+            if (bp.PCFolderID == "")
+            {
+                // The engine keeps its mirror only once it knows this PC's folder on the server.
+                bp.PCFolderID = bp.getCurrentFolderID(bp.BackupFolderName, "-3", true, bp.userID);
+            }
             bp.lostFileList = new List<string>();
             LoadBackupRules();
 
@@ -116,10 +121,6 @@ namespace TorviNia
                 bp.scanSyncFolders(false);
                 if (bp.backupFolderListCount > 0)
                 {
-                    if (string.IsNullOrEmpty(bp.PCFolderID))
-                    {
-                        bp.PCFolderID = bp.getCurrentFolderID(bp.BackupFolderName, "-3", true, bp.userID);
-                    }
                     bp.scanBackupRuleExist();
                     bp.scanBackupFolders();
                 }
@@ -130,7 +131,10 @@ namespace TorviNia
             }
         }
 
-        /// <summary>Hands creations, changes, deletions and renames in the sync folder to the engine.</summary>
+        /// <summary>
+        /// Hands deletions and renames in the sync folder to the engine, which a folder scan cannot
+        /// see; new and changed files are found by the scan.
+        /// </summary>
         private static FileSystemWatcher WatchSyncFolder(string path)
         {
             if (string.IsNullOrEmpty(path) || !Directory.Exists(path))
@@ -139,8 +143,6 @@ namespace TorviNia
             }
             FileSystemWatcher watcher = new FileSystemWatcher(path);
             watcher.IncludeSubdirectories = true;
-            watcher.Created += (s, e) => Trigger(EnginePath(path, e.FullPath));
-            watcher.Changed += (s, e) => Trigger(EnginePath(path, e.FullPath));
             watcher.Deleted += (s, e) => { lock (bp) { bp.deleteProcess(EnginePath(path, e.FullPath), false); } };
             watcher.Renamed += (s, e) => { lock (bp) { bp.renameProcess(EnginePath(path, e.FullPath), EnginePath(path, e.OldFullPath), false); } };
             watcher.EnableRaisingEvents = true;
@@ -154,17 +156,6 @@ namespace TorviNia
         private static string EnginePath(string root, string fullPath)
         {
             return root + fullPath.Substring(root.Length).Replace("/", "\\/");
-        }
-
-        private static void Trigger(string fullPath)
-        {
-            lock (bp)
-            {
-                bp.triggerfullPath = fullPath;
-                bp.triggerParentFolderID = "";
-                bp.triggerBackupStatus = false;
-                bp.triggerProcess();
-            }
         }
     }
 }

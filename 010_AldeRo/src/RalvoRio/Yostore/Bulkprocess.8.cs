@@ -913,7 +913,9 @@ namespace RalvoRio.Yostore
                 }
                 else
                 {
-                    out_parentFolderPath = out_parentFolderPath.Substring(0, out_parentFolderPath.LastIndexOf("\\"));
+                    // Under Mono a listed path reads "folder\/name" and GetParent gives
+                    // "folder/name"; the text cut gives the same form.
+                    out_parentFolderPath = out_parentFolderPath.Substring(0, out_parentFolderPath.LastIndexOf("\\")).Replace("\\/", "/");
                 }
             }
             catch
@@ -944,7 +946,7 @@ namespace RalvoRio.Yostore
             {
                 // When the path does not exist, the name is the text after the last backslash, so
                 // a deleted item can still be looked up.
-                name = name.Substring(name.LastIndexOf("\\") + 1);
+                name = name.Substring(name.LastIndexOfAny(new char[] { '\\', '/' }) + 1);
             }
             }
             catch { }
