@@ -709,9 +709,10 @@ namespace RalvoRio.Yostore
 
             postTimer = new System.Timers.Timer();//
             postTimer.Elapsed += new System.Timers.ElapsedEventHandler(postTimer_Tick);
-            // postTimer is configured but not started here. delCheckTimer starts ticking
-            // immediately, once per second.
+            // Both timers tick once per second from here on: postTimer writes the heartbeat that
+            // the tray reads, delCheckTimer handles the queued deletes.
             postTimer.Interval = 1000;
+            postTimer.Start();
 
             delCheckTimer = new System.Timers.Timer();
             delCheckTimer.Elapsed += new System.Timers.ElapsedEventHandler(delCheckTimer_Tick);
