@@ -12,6 +12,8 @@ namespace CloudServer
         {
             r.Add("/member/requestservicegateway/", RequestServiceGateway);
             r.Add("/member/newregister/", NewRegister);
+            r.Add("/member/createnewfreeaccount/", NewRegister);
+            r.Add("/member/previewaccount/", PreviewAccount);
             r.Add("/member/resendregistrationemail/", ResendRegistrationEmail);
             r.Add("/member/confirmregistration/", ConfirmRegistration);
             r.Add("/member/rejectregistration/", RejectRegistration);
@@ -43,6 +45,8 @@ namespace CloudServer
 
         static readonly Regex EmailFormat = new Regex(@"^[^@\s]+@[^@\s]+\.[^@\s]+$");
 
+        /// <summary>newregister and createnewfreeaccount: a free account under the e-mail-form user id, with its
+        /// confirmation mail.</summary>
         static Task NewRegister(Req r)
         {
             string root = r.Root("newregister");
@@ -64,6 +68,24 @@ namespace CloudServer
                 r.Store.Mail(email, "Confirm your registration", "Confirm: " + confirm + "\nNot you? " + reject);
                 r.Store.Save();
                 return r.Reply(root, "0", Req.E("registrationuri", confirm), Req.E("rejectionuri", reject));
+            }
+        }
+
+        /// <summary>Whether the chosen user id and password could take over the automatic account when one is
+        /// given: 211/213 user id, 221 password, 2 automatic account unknown or its password wrong, 234 user id taken.</summary>
+        static Task PreviewAccount(Req r)
+        {
+            string root = r.Root("previewaccount"), uid = r.V("userid"), autoUid = r.V("autouserid");
+            if (uid == "") return r.Reply(root, "211");
+            if (!EmailFormat.IsMatch(uid)) return r.Reply(root, "213");
+            if (r.V("hashpwd") == "") return r.Reply(root, "221");
+            lock (r.Store.Sync)
+            {
+                var auto = r.Store.FindAccount(autoUid);
+                if (autoUid != "" && !Store.PasswordMatches(auto, r.V("autouserpwd"))) return r.Reply(root, "2");
+                var taken = r.Store.FindAccount(uid);
+                if (taken != null && taken != auto) return r.Reply(root, "234");
+                return r.Reply(root, "0");
             }
         }
 
@@ -168,7 +190,7 @@ namespace CloudServer
         }
 
         /// <summary>requesttoken, obtaintoken and acquiretoken: password, refresh ticket, the symmetric password
-        /// kept from an earlier sign-in, or a still valid token; then the captcha and OTP steps the account needs.</summary>
+        /// kept from an earlier sign-in, or a still valid token; then the lock (505), captcha and OTP steps the account needs.</summary>
         static Task RequestToken(Req r)
         {
             string root = r.Root("aaa");
@@ -189,6 +211,7 @@ namespace CloudServer
                     ok = last != "" && r.Store.AccountOfToken(last) == a;
                 if (!ok) return r.Reply(root, "2");
                 if (pwd != "" && symm != "") a.SymmetryPwd = symm;
+                if (a.Locked) return r.Reply(root, "505");
 
                 if (a.NeedCaptcha && !(a.CaptchaPassed > DateTime.UtcNow))
                 {

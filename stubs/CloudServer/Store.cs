@@ -19,7 +19,7 @@ namespace CloudServer
     {
         public string UserId, Email, Language = "en_US";
         public string PwdSha256, PwdMd5, PwdMd5Lower, SymmetryPwd = "";
-        public bool EmailConfirmed, NeedOtp, NeedCaptcha;
+        public bool EmailConfirmed, NeedOtp, NeedCaptcha, Locked;
         public string ConfirmCode, PendingOtp = "";
         public Package Package = new Package();
         public DateTime Created = DateTime.UtcNow;
