@@ -2,9 +2,11 @@
 // service portal, the service gateway, inforelay, webrelay and the chameleon message store, with plain
 // stand-ins for the sign-in providers (SAML, OpenID/Keycloak with Google/Facebook hints, the MFA ticket
 // mail) and the update feeds. It is not part of the client. It listens on 127.0.0.1 only, over HTTPS with
-// a certificate it makes itself, and keeps accounts, tokens, folders and file contents in the data folder.
+// a certificate it makes itself (and plain HTTP on the same port for the calls the client sends so), and
+// keeps accounts, tokens, folders and file contents in the data folder.
 // Start: dotnet stubs/CloudServer/bin/Debug/CloudServer.dll <port> <datafolder>
 using System.Net;
+using Microsoft.AspNetCore.Connections;
 using Microsoft.AspNetCore.Server.Kestrel.Core;
 using CloudServer;
 
@@ -27,8 +29,19 @@ builder.WebHost.ConfigureKestrel(k =>
     k.Limits.MaxRequestBodySize = null;
     k.Listen(IPAddress.Loopback, port, l =>
     {
+        // The portal calls the client makes without HTTPS come as plain HTTP to the same host and port:
+        // a connection whose first byte is no TLS handshake (0x16) skips the TLS step.
+        ConnectionDelegate plain = null;
         l.Protocols = HttpProtocols.Http1;
+        l.Use(tls => async c =>
+        {
+            var read = await c.Transport.Input.ReadAsync();
+            bool isTls = read.Buffer.Length > 0 && read.Buffer.FirstSpan[0] == 0x16;
+            c.Transport.Input.AdvanceTo(read.Buffer.Start);
+            await (isTls ? tls(c) : plain(c));
+        });
         l.UseHttps(cert);
+        l.Use(http => plain = http);
     });
 });
 var app = builder.Build();

@@ -1,6 +1,7 @@
 // Part of the stand-in cloud server (stubs/CloudServer): request reading, reply writing and the table of
 // paths. One host serves the portal, the gateway and the relays; the replies name it as their host.
 using System.IO.Compression;
+using System.Security.Cryptography;
 using System.Text;
 using System.Xml;
 using System.Xml.Linq;
@@ -35,10 +36,42 @@ namespace CloudServer
             }
         }
 
+        /// <summary>The body came encrypted, as the client sends its plain-HTTP portal calls while its AES
+        /// setting is on; the reply goes back encrypted too.</summary>
+        public bool Encrypted;
+
+        /// <summary>The client's body encryption (its AES component with the empty key): AES-CBC, key SHA-256
+        /// of the empty string, the IV in front of the cipher text, Base64.</summary>
+        static Aes BodyAes()
+        {
+            var a = Aes.Create();
+            a.Key = SHA256.HashData(Array.Empty<byte>());
+            return a;
+        }
+
+        static string Decrypt(byte[] data)
+        {
+            using var a = BodyAes();
+            return Encoding.UTF8.GetString(a.DecryptCbc(data.AsSpan(16), data.AsSpan(0, 16)));
+        }
+
+        static string Encrypt(string text)
+        {
+            using var a = BodyAes();
+            byte[] iv = RandomNumberGenerator.GetBytes(16);
+            return Convert.ToBase64String(iv.Concat(a.EncryptCbc(Encoding.UTF8.GetBytes(text), iv)).ToArray());
+        }
+
         public async Task ReadXmlAsync()
         {
             using (var sr = new StreamReader(Http.Request.Body, Encoding.UTF8))
                 Body = await sr.ReadToEndAsync();
+            var b64 = new byte[Body.Length];
+            if (!Body.TrimStart().StartsWith("<") && Convert.TryFromBase64String(Body.Trim(), b64, out int n) && n > 16)
+            {
+                try { Body = Decrypt(b64[..n]); Encrypted = true; }
+                catch (CryptographicException) { }
+            }
             string xml = Body;
             string q = Q("xml");
             if (q != "") xml = q;
@@ -69,7 +102,7 @@ namespace CloudServer
             var resp = Http.Response;
             resp.ContentType = contentType;
             if (status != null) resp.Headers["status"] = status;
-            byte[] data = Encoding.UTF8.GetBytes(text);
+            byte[] data = Encoding.UTF8.GetBytes(Encrypted ? Encrypt(text) : text);
             if (Http.Request.Headers["X-Omni-Resp-Encoding"].ToString().Contains("gzip"))
             {
                 var ms = new MemoryStream();
