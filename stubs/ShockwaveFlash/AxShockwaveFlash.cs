@@ -36,11 +36,17 @@ namespace AxShockwaveFlashObjects
             calls.Multiline = true;
             calls.ReadOnly = true;
             calls.ScrollBars = ScrollBars.Vertical;
-            calls.Dock = DockStyle.Fill;
             input.Dock = DockStyle.Bottom;
             input.KeyDown += new KeyEventHandler(input_KeyDown);
             Controls.Add(calls);
             Controls.Add(input);
+        }
+
+        /// <summary>The list fills what the input box leaves (docking leaves Mono's multiline box one line high).</summary>
+        protected override void OnResize(EventArgs e)
+        {
+            base.OnResize(e);
+            calls.SetBounds(0, 0, ClientSize.Width, Math.Max(0, ClientSize.Height - input.Height));
         }
 
         public void BeginInit()
@@ -54,7 +60,7 @@ namespace AxShockwaveFlashObjects
         /// <summary>Names the movie in the list; nothing is loaded.</summary>
         public void LoadMovie(int layer, string url)
         {
-            calls.Text += "LoadMovie " + layer + " " + url + Environment.NewLine;
+            calls.AppendText("LoadMovie " + layer + " " + url + Environment.NewLine);
         }
 
         public void Play()
@@ -68,7 +74,7 @@ namespace AxShockwaveFlashObjects
         /// <summary>Lists the host's call; there is no movie to answer it.</summary>
         public string CallFunction(string request)
         {
-            calls.Text += request + Environment.NewLine;
+            calls.AppendText(request + Environment.NewLine);
             return "";
         }
 

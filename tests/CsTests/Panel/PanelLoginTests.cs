@@ -200,7 +200,10 @@ namespace CsTests.Panel
             Assert.Equal("3128", PanelUnderTest.Get("ProxyPort"));
             Assert.Equal("office\\carol", PanelUnderTest.Get("ProxyUID"));
             Assert.Equal("pw", PanelUnderTest.Get("ProxyPassword"));
-            PanelUnderTest.Set("UserLanguage", "");
+            foreach (string name in new[] { "UserLanguage", "UploadSpeedInKbps", "ProxyUrl", "ProxyPort", "ProxyUID", "ProxyPassword" })
+            {
+                PanelUnderTest.Set(name, "");
+            }
         }
 
         [Theory]

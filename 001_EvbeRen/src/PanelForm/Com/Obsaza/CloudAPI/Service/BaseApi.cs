@@ -9,8 +9,9 @@ using PanelForm.Com.Obsaza.CloudAPI.Sax;
 namespace PanelForm.Com.Obsaza.CloudAPI.Service
 {
     /// <summary>
-    /// Sends a request as a GET of http://host + path + "?xml=..." and parses the reply with
-    /// xReader. A failed call or an unreadable reply is reported as status -999.
+    /// Sends a request as a GET of host + path + "?xml=..." (http:// unless the host names its
+    /// scheme) and parses the reply with xReader. A failed call or an unreadable reply is reported
+    /// as status -999.
     /// </summary>
     public class BaseApi
     {
@@ -39,7 +40,7 @@ namespace PanelForm.Com.Obsaza.CloudAPI.Service
 
         protected void send(string host, string path, string query)
         {
-            wc.OpenReadAsync(new Uri("http://" + host + path + query));
+            wc.OpenReadAsync(new Uri((host.Contains("://") ? host : "http://" + host) + path + query));
         }
 
         private void wc_OpenReadCompleted(object sender, OpenReadCompletedEventArgs e)
