@@ -6,7 +6,6 @@ Namespace EvbeRen
 Partial Public Class AWSNPSetting
     Inherits System.Windows.Forms.Form
 
-    Public Delegate Sub Event_LogOutEventHandler()
 
     Public Enum ShowTabKind
         General

@@ -8,13 +8,6 @@ Namespace EvbeRen
 Partial Public Class BackupSetting
     Inherits System.Windows.Forms.Form
 
-    Public Enum ShowTabKind
-        [Status]
-        [Rules]
-        [Advanced]
-        [Schedule]
-    End Enum
-
 
     ''' <summary>
     ''' Each of the three saves runs even when an earlier one finds no change, and the service

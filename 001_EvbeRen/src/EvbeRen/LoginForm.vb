@@ -1,6 +1,5 @@
 Imports System.Data.OleDb
 Imports LidorSystems.IntegralUI
-Imports LidorSystems.IntegralUI.Containers
 Imports LidorSystems.IntegralUI.Lists.ListView
 Imports System.Security.Permissions
 Imports System.Windows.Forms
