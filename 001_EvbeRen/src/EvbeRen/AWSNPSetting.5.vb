@@ -196,7 +196,7 @@ Partial Public Class AWSNPSetting
                 ' Counts whole days from now to the package expiry. The renewal link shows for 2
                 ' to 15 days left, and the expired message shows from 1 to 29 days past expiry.
                 ' Values of 0, 1, or -30 and below hide both the link and its picture.
-                Dim LeftDays As Integer = DateDiff(DateInterval.Day, Date.Now, SAPI.Package_expire)
+                Dim LeftDays As Integer = DateDiff(DateInterval.Day, Date.Now, CDate(SAPI.Package_expire))
                 If LeftDays <= 15 And LeftDays > 1 Then
                     Dim url As String = "https://store.example/personal/?vc=c103"
                     LinkLabel_BuyNow.LinkColor = Color.Blue

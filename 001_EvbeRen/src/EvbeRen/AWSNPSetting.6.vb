@@ -76,7 +76,7 @@ Partial Public Class AWSNPSetting
                     Button_BackupPC.Top = CInt(Label_NowBackupPC.Top + Label_NowBackupPC.Height + ((LinkLabel_RestoreSetting.Top - Button_BackupPC.Top) / 2))
                 End If
 
-                If PF.CheckFunctionWizardHadRun(PublicModule.RegKey_Name, "Backup", "") Then
+                If PF.CheckFunctionWizardHadRun(ProductNames.RegKey_Name, "Backup", "") Then
                     Button_BackupPC.Text = PF.GetWording("panel_setup", True)
                 Else
                     Button_BackupPC.Text = PF.GetWording("open_backup", True)

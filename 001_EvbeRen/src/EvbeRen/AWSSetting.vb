@@ -404,6 +404,11 @@ Public Class AWSSetting
 #End Region
 
 #Region "調整執行時的位置"
+    Private Sub Form2_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        ' The negated press position within the form; MouseMove adds it to the cursor position.
+        m_o = New Point(-e.X, -e.Y)
+    End Sub
+
     ''' <summary>
     ''' While the left button is held, the form follows the cursor, shifted by m_o.
     ''' </summary>

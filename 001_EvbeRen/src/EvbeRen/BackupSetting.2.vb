@@ -203,10 +203,10 @@ Partial Public Class BackupSetting
                 Try
                     ' DateDiff counts hour boundaries crossed. A finish time already passed gives
                     ' a negative value and falls into the under-a-day branch.
-                    ii = DateDiff(DateInterval.Hour, Now, PF.Info_BackupWillFinishTime)
+                    ii = DateDiff(DateInterval.Hour, Now, CDate(PF.Info_BackupWillFinishTime))
 
                     If ii < 24 Then
-                        vEstimatedFinishPercent = DateDiff(DateInterval.Minute, Now, PF.Info_BackupWillFinishTime) * 100
+                        vEstimatedFinishPercent = DateDiff(DateInterval.Minute, Now, CDate(PF.Info_BackupWillFinishTime)) * 100
 
                         vEstimatedFinishPercent = vEstimatedFinishPercent / (24 * 60)
 

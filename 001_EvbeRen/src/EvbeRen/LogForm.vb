@@ -2,6 +2,8 @@ Imports LidorSystems.IntegralUI
 Imports Microsoft.Win32
 Namespace EvbeRen
 Public Class LogForm
+    ''' <summary>Set by the settings windows from the package; nothing reads it.</summary>
+    Public Shared PackageIsGoldPlus As Boolean
     Public PF As weldeBex.PublicFunction
     Private WithEvents t1 As Timer
     Private Sub LogForm_Load(sender As Object, e As EventArgs) Handles Me.Load
