@@ -1017,7 +1017,7 @@ Public Class AWSSetting
 
             PF.debugLog("Panel", "Update Url:" & PF.GetPrivateClientUpdateServerUrl, LogLevel.Information)
 
-            If Updater.CheckUpdate() Then
+            If Updater.CheckUpdate() = UpdateClass.CheckUpdate_Return.HadNewVersion Then
                 Dim msgTxt = PF.GetWording("Updater_msg", True) & vbCrLf & PF.GetWording("Updater_msg_version", True).Replace("%value%", Updater.UpdateDownloadVersion) & vbCrLf & vbCrLf & _
                                 PF.GetWording("Updater_Sync_msg", True)
 

@@ -176,8 +176,8 @@ Public Class FormPopup
         End Try
 
         Try
-            If IO.Directory.Exists(downNVPath) = True Then
-                IO.Directory.CreateDirectory(downNVPath)
+            If IO.Directory.Exists(downNVPathP) = False Then
+                IO.Directory.CreateDirectory(downNVPathP)
             End If
         Catch ex As Exception
 
