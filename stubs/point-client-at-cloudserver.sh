@@ -3,8 +3,11 @@
 # Writes the client's own settings for the current user into Mono's registry (~/.mono/registry/CurrentUser):
 # servicePortalURL and serviceGatewayURL under HKCU\SOFTWARE\OBSAZA\OmniStore\YoStore (client and panel)
 # and HKCU\Software\ECAREME\OmniStore\YoStore (sync engine), and adds the server's self-made certificate
-# to this user's Mono trust store. The Mono-run programs then reach https://127.0.0.1:<port>; no URL in
-# the code is changed.
+# to this user's Mono trust store. It also sets the client's manual proxy (UseProxy "Y", ProxyUrl
+# 127.0.0.1, ProxyPort <port> under the OBSAZA key, where PF keeps it): the server tunnels a CONNECT to
+# itself, so the update feeds and downloads the client names by fixed host (/gus/AWS/...) reach it, while
+# Mono sends loopback calls past the proxy. The Mono-run programs then reach https://127.0.0.1:<port>; no
+# URL in the code is changed.
 # Usage: stubs/point-client-at-cloudserver.sh <port> <data folder the server was started with>
 set -e
 port="$1"
@@ -24,6 +27,12 @@ foreach (var path in new[] { @"SOFTWARE\OBSAZA\OmniStore\YoStore", @"Software\EC
         key.SetValue("servicePortalURL", "$url");
         key.SetValue("serviceGatewayURL", "$url");
     }
+}
+using (var key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(@"SOFTWARE\OBSAZA\OmniStore\YoStore"))
+{
+    key.SetValue("UseProxy", "Y");
+    key.SetValue("ProxyUrl", "127.0.0.1");
+    key.SetValue("ProxyPort", "$port");
 }
 CS
 csharp "$script"

@@ -1,6 +1,6 @@
 // Part of the stand-in cloud server (stubs/CloudServer): the chameleon message store, the country list,
 // the mail queue, the captcha image, and the plain stand-ins for the sign-in providers (SAML, OpenID and
-// Keycloak with its Google/Facebook hints, the MFA one-time ticket mail) and for the update feeds.
+// Keycloak with its Google/Facebook hints, the MFA one-time ticket mail); the update feeds are in Updates.cs.
 // The sign-in stand-ins show one plain form that checks the accounts of this server.
 using System.IO.Compression;
 using System.Net;
@@ -31,7 +31,6 @@ namespace CloudServer
             r.Add(Oidc + "userinfo/", KeycloakUserInfo);
             r.Add("/mfa/ticket/", MfaTicket);
             r.Add("/mfa/verify/", MfaVerify);
-            r.AddPrefix("/gus/aws/", UpdateFeed);
         }
 
         static string H(string s) => WebUtility.HtmlEncode(s ?? "");
@@ -381,9 +380,5 @@ namespace CloudServer
             catch (JsonException) { }
             return FormFields(r);
         }
-
-        /// <summary>Client, EULA and extension-list update feeds: a channel with no item, which the client reads as "no newer version".</summary>
-        static Task UpdateFeed(Req r) =>
-            r.Send("<?xml version=\"1.0\" encoding=\"utf-8\"?><rss version=\"2.0\"><channel><title>updates</title></channel></rss>", "application/rss+xml");
     }
 }

@@ -138,6 +138,7 @@ namespace CloudServer
             Files.Register(this);
             Relay.Register(this);
             Extras.Register(this);
+            Updates.Register(this);
         }
 
         public void Add(string path, Func<Req, Task> h) => exact[path] = h;
