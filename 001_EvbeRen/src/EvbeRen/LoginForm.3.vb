@@ -672,6 +672,7 @@ Partial Public Class LoginForm
 
 
             LinkLabel_OpenIdReg_EULA.Links.Clear()
+            LinkLabel_OpenIdReg_EULA.Links.Add(0, LinkLabel_OpenIdReg_EULA.Text.Length, "https://service.cloudstore.example/privacy/")
             ToolTip1.SetToolTip(PictureBox_OpenIDREG_Tip_Email, PF.GetWording("Open_ID_Tip_Email", True))
 
             ' MaxDate is set before MinDate and Value. The default of 16 years back lies inside

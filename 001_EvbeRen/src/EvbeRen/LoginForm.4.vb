@@ -14,7 +14,7 @@ Partial Class LoginForm
     ''' Handles the login button. Exceptions are swallowed so the button is always re-enabled at the
     ''' end.
     ''' </summary>
-    Private Sub Button_Login_Action()
+    Private Sub Button_Login_Action() Handles Button_Login.Click
         Button_Login.Enabled = False
         PF.debugLog2("LoginForm", "Button Login!", PublicFunction.LogLevel.Info)
         PF.Clear_ErrEmpty_RegkeyServiceGatewayURL()

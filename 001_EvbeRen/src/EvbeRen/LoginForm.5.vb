@@ -57,18 +57,15 @@ ByVal dwBufferLength As Integer) As Boolean
         LoginTimer.Start()
     End Sub
 
-    Private Sub TextBox_Password_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TextBox_Password_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox_Password.KeyPress
         ' Enter submits. If the ID or password is blank after trimming, a message is shown and
-        ' login stops; the trimmed values are what gets stored.
+        ' login stops; otherwise it signs in as the Login button does.
         If e.KeyChar = vbCr Then
             If TextBox_ID.Text.Trim = "" OrElse TextBox_Password.Text.Trim = "" Then
                 MsgBox(PF.GetWording("FormLogin_msg_Loginfail_IDandPW", True), MsgBoxStyle.OkOnly, Me.Text)
                 Exit Sub
             End If
-            UID = TextBox_ID.Text.Trim
-            PWD = TextBox_Password.Text.Trim
-
-            Login(False, True)
+            Button_Login_Action()
         End If
     End Sub
 
@@ -285,7 +282,7 @@ ByVal dwBufferLength As Integer) As Boolean
         ShowLoginStep(LoginStepType.OpenIdLogin, aqs)
     End Sub
 
-    Private Sub LinkLabel_GoToSSO_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs)
+    Private Sub LinkLabel_GoToSSO_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabel_InputSG_GoToSSO.LinkClicked
         ShowLoginStep(LoginStepType.SAMLLogin, Nothing)
     End Sub
 
@@ -556,7 +553,7 @@ ByVal dwBufferLength As Integer) As Boolean
         Return Ret
     End Function
 
-    Private Sub LinkLabel_login_eula_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs)
+    Private Sub LinkLabel_login_eula_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabel_OpenIdReg_EULA.LinkClicked
         Dim url As String = ""
         Try
             url = CType(e.Link.LinkData, String)

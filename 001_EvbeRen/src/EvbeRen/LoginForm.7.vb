@@ -79,5 +79,172 @@ Partial Public Class LoginForm
         End Try
         Return rv
     End Function
+
+    ''' <summary>The user's choice to remember the typed gateway URL; the step's own set-up of the box is not one.</summary>
+    Private Sub CheckBox_InputSG_RemSG_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox_InputSG_RemSG.CheckedChanged
+        If CheckBox_InputSG_RemSG.Focused Then
+            PF.Get_SG_URL_Rem = CheckBox_InputSG_RemSG.Checked
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Takes the typed gateway URL for this sign-in, keeps it in the registry when it is to be
+    ''' remembered (the InputSG step reads it back from there), and goes on to the Login step.
+    ''' </summary>
+    Private Sub Button_InputSG_Next_Click(sender As Object, e As EventArgs) Handles Button_InputSG_Next.Click
+        PF.PrivateClientUserInputSG_Url = TextBox_InputSG_SGurl.Text.Trim
+        SAPI.ServiceGatewayURL = PF.PrivateClientUserInputSG_Url
+        If CheckBox_InputSG_RemSG.Checked Then
+            PF.RegkeyServiceGatewayURL = PF.PrivateClientUserInputSG_Url
+        End If
+        ShowLoginStep(LoginStepType.Login, Nothing)
+    End Sub
+
+    Private Sub LinkLabel_Login_ForgotPwd_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabel_Login_ForgotPwd.LinkClicked
+        ShowLoginStep(LoginStepType.ForgotPassword, Nothing)
+    End Sub
+
+    ''' <summary>Opens the recovery page of the gateway in the box, as LinkLabel_ForgotPWD_LinkClicked derives it.</summary>
+    Private Sub Button_ForgotPassword_GO_Click(sender As Object, e As EventArgs) Handles Button_ForgotPassword_GO.Click
+        OpenUrl(TextBox_FPwd_SGUrl.Text.Trim.Replace("/sg/", "/navigate/a/#/password/forget"), False)
+    End Sub
+
+    Private Sub Button_ForgotPassword_BACK_Click(sender As Object, e As EventArgs) Handles Button_ForgotPassword_BACK.Click
+        ShowLoginStep(LoginStepType.Login, Nothing)
+    End Sub
+
+    Private Sub Panel_HadID_MouseClick(sender As Object, e As MouseEventArgs) Handles Panel_HadID.MouseClick
+        RadioButton_HadID.Checked = True
+    End Sub
+
+    Private Sub Panel_NotHave_MouseClick(sender As Object, e As MouseEventArgs) Handles Panel_NotHave.MouseClick
+        RadioButton_NotHave.Checked = True
+    End Sub
+
+    ''' <summary>
+    ''' The user agrees to the new terms or privacy policy: the sign-in is made again with the ID
+    ''' and password of the step (Load fills them when the tray opens this step).
+    ''' </summary>
+    Private Sub Button_ConsentTerms_NEXT_Click(sender As Object, e As EventArgs) Handles Button_ConsentTerms_NEXT.Click
+        UID = TextBox_ID.Text.Trim
+        PWD = TextBox_Password.Text.Trim
+        Login(False, True)
+    End Sub
+
+    ''' <summary>"view_terms": opens the terms page in the browser.</summary>
+    Private Sub Button_ConsentTerms_BACK_Click(sender As Object, e As EventArgs) Handles Button_ConsentTerms_BACK.Click
+        OpenUrl("https://service.cloudstore.example/privacy/", False)
+    End Sub
+
+    ''' <summary>
+    ''' Registers the account of the CreateAccount step with the country and birthday of the first
+    ''' step and the EDM opt-ins; on statuses 3 and 256 once more without the hardware data. A new
+    ''' account goes to the Login step with its ID and password, which signs it in.
+    ''' </summary>
+    Private Sub Button_EDM_NEXT_Click(sender As Object, e As EventArgs) Handles Button_EDM_NEXT.Click
+        Button_EDM_NEXT.Enabled = False
+        Me.Cursor = Cursors.WaitCursor
+        Dim hw As New ServerAPI.NewRegister_Provison With {.IgnoreHardwareData = False, .clienttype = "0", .clientversion = PF.ClientVersion, .mac = "MAC_ADDR_NA"}
+        Dim info As New ServerAPI.NewRegister_UserInfo With {.isnewssubscribed = CheckBox_EDM_Asuscloud.Checked, .isEdmforBriveria = CheckBox_EDM_Briveria.Checked,
+            .birthday = DateTimePicker_CountryYears_Years.Value.ToString("yyyy-MM-dd"), .country = ""}
+        If list_countryYear.ContainsKey(ComboBox_CountryYears_Country.Text) Then
+            info.country = CStr(list_countryYear(ComboBox_CountryYears_Country.Text)).Split("_"c)(0)
+        End If
+        Dim rv As ServerAPI.NewRegister_Return = SAPI.API_NewRegister(hw, PF.LanguageSetForServer, TextBox_New_ID.Text.Trim, TextBox_New_PWD.Text.Trim, info)
+        If rv.stratus = "3" OrElse rv.stratus = "256" Then
+            hw.IgnoreHardwareData = True
+            rv = SAPI.API_NewRegister(hw, PF.LanguageSetForServer, TextBox_New_ID.Text.Trim, TextBox_New_PWD.Text.Trim, info)
+        End If
+        Me.Cursor = Cursors.Default
+        Button_EDM_NEXT.Enabled = True
+        RegisterMsgbox(rv.stratus)
+        If rv.stratus = "0" Then
+            TextBox_ID.Text = TextBox_New_ID.Text.Trim
+            TextBox_Password.Text = TextBox_New_PWD.Text
+            ShowLoginStep(LoginStepType.Login, Nothing)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Posts a JSON object of name/value pairs to the service gateway's MFA call and returns the
+    ''' reply's fields; "status" is "" when there was no reply.
+    ''' </summary>
+    Private Function MFA_Post(ByVal action As String, ByVal ParamArray fields() As String) As Newtonsoft.Json.Linq.JObject
+        Dim body As New Newtonsoft.Json.Linq.JObject
+        For i As Integer = 0 To fields.Length - 2 Step 2
+            body(fields(i)) = fields(i + 1)
+        Next
+        Try
+            Using wc As New Net.WebClient
+                wc.Headers(Net.HttpRequestHeader.ContentType) = "application/json"
+                Return Newtonsoft.Json.Linq.JObject.Parse(wc.UploadString(SAPI.ServiceGatewayURL & "/mfa/" & action & "/", body.ToString))
+            End Using
+        Catch ex As Exception
+            PF.debugLog2("LoginForm", "MFA " & action & ":" & ex.Message, PublicFunction.LogLevel.Error)
+            Return New Newtonsoft.Json.Linq.JObject From {{"status", ""}}
+        End Try
+    End Function
+
+    ''' <summary>Asks for a one-time ticket by mail for this device's sign-in, then shows the step that takes it.</summary>
+    Private Sub Button_MFA_OK_Click(sender As Object, e As EventArgs) Handles Button_MFA_OK.Click
+        Dim r = MFA_Post("ticket", "uid", TextBox_ID.Text.Trim, "validateid", RTR.validateid)
+        Dim d As New MFA_TicketDelivery With {.status = CStr(r("status")), .UID = CStr(r("UID")), .target = CStr(r("target"))}
+        If d.status <> "0" Then
+            MsgBox(PF.GetWording("connection_failed__please_try_again_later", True), MsgBoxStyle.OkOnly, Me.Text)
+            Exit Sub
+        End If
+        Dim data As New NameValueCollection
+        data.Add("midwayToken", CStr(r("midwayToken")))
+        data.Add("target", d.target)
+        data.Add("expiryDttmMillis", CStr(r("expiryDttmMillis")))
+        TextBox_MFA2_onetimeTicket.Text = ""
+        ShowLoginStep(LoginStepType.MFA2, data)
+    End Sub
+
+    ''' <summary>Opened by the tray ("slientlogin") it closes with Cancel; otherwise back to Login.</summary>
+    Private Sub Button_MFA_Cancel_Click(sender As Object, e As EventArgs) Handles Button_MFA_Cancel.Click
+        If CStr(Button_MFA_OK.Tag) = "slientlogin" Then
+            Me.DialogResult = DialogResult.Cancel
+            Me.Close()
+        Else
+            ShowLoginStep(LoginStepType.Login, Nothing)
+        End If
+    End Sub
+
+    ''' <summary>Sends the one-time ticket with the midway token; once it is verified the sign-in is made again.</summary>
+    Private Sub Button_MFA2_OK_Click(sender As Object, e As EventArgs) Handles Button_MFA2_OK.Click
+        Dim r = MFA_Post("verify", "midwayToken", CStr(Label_MFA2_Text1.Tag), "onetimeTicket", TextBox_MFA2_onetimeTicket.Text.Trim)
+        If CStr(r("status")) <> "0" Then
+            MsgBox(PF.GetWording("otp.authfail", True), MsgBoxStyle.OkOnly, Me.Text)
+            Exit Sub
+        End If
+        Timer_MFA2_TimeCount.Stop()
+        UID = TextBox_ID.Text.Trim
+        PWD = TextBox_Password.Text.Trim
+        Login(False, True)
+    End Sub
+
+    Private Sub Button_MFA2_Cancel_Click(sender As Object, e As EventArgs) Handles Button_MFA2_Cancel.Click
+        Timer_MFA2_TimeCount.Stop()
+        Dim data As New NameValueCollection
+        data.Add("MFA_ID", RTR.validateid)
+        data.Add("UID", TextBox_ID.Text.Trim)
+        ShowLoginStep(LoginStepType.MFA, data)
+    End Sub
+
+    ''' <summary>Stops waiting for the browser's OpenID sign-in and goes back to the first step.</summary>
+    Private Sub Button_Wait_OpenID_Login_Cancel_Click(sender As Object, e As EventArgs) Handles Button_Wait_OpenID_Login_Cancel.Click
+        Timer_OPENID.Stop()
+        Timer_OPENID_CheckServer.Stop()
+        OPENID_CheckServer_State = ""
+        OPENID_CheckServer_Q.Clear()
+        Panel_Wait_OpenID_Login.Visible = False
+        ShowLoginStep(LoginStepType.BeforeLogin, Nothing)
+    End Sub
+
+    Private Sub Button_OpenIdReg_Back_Click(sender As Object, e As EventArgs) Handles Button_OpenIdReg_Back.Click
+        LoginRegByeOPENID = False
+        ShowLoginStep(LoginStepType.BeforeLogin, Nothing)
+    End Sub
 End Class
 End Namespace
