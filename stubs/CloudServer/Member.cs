@@ -39,6 +39,14 @@ namespace CloudServer
                 var a = r.Store.FindAccount(r.V("userid"));
                 if (!Store.PasswordMatches(a, Password(r)))
                     return r.Reply(r.Root("requestservicegateway"), "2");
+                // The client shows the new terms once; its sign-in after that is the user's agreement.
+                if (a.NeedConsent || a.NeedPrivacy)
+                {
+                    string status = a.NeedConsent ? "284" : "285";
+                    if (a.NeedConsent) a.NeedConsent = false; else a.NeedPrivacy = false;
+                    r.Store.Save();
+                    return r.Reply(r.Root("requestservicegateway"), status);
+                }
                 return r.Reply(r.Root("requestservicegateway"), "0", Req.E("servicegateway", r.Host));
             }
         }

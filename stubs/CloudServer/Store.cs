@@ -20,6 +20,8 @@ namespace CloudServer
         public string UserId, Email, Language = "en_US";
         public string PwdSha256, PwdMd5, PwdMd5Lower, SymmetryPwd = "";
         public bool EmailConfirmed, NeedOtp, NeedCaptcha, Locked;
+        /// <summary>New terms (284) or privacy policy (285) to be agreed to at the next sign-in.</summary>
+        public bool NeedConsent, NeedPrivacy;
         public string ConfirmCode, PendingOtp = "";
         public Package Package = new Package();
         public DateTime Created = DateTime.UtcNow;

@@ -34,7 +34,9 @@ Partial Public Class LoginForm
             Case ServerAPI_AAA.RequestTokenStatus.PrivacyPolicyNotUpdated
                 ShowLoginStep(LoginStepType.PrivacyPolicy, Nothing)
             Case ServerAPI_AAA.RequestTokenStatus.WaitCheckEmail
-                Using f As New Form_ReSendEmail
+                Using f As New Form_ReSendEmail With {.SAPI = SAPI, .Email = TextBox_ID.Text.Trim, .strTitle = Me.Text,
+                    .strText = PF.GetWording("Form_remind_verification_welcome_title", True), .strSendEmail = PF.GetWording("Form_remind_verification_resend", True),
+                    .strOK = PF.GetWording("Btn_confirm", True), .EmailHadSend = PF.GetWording("Form_remind_verification_resend_ok", True), .EmailHadSendFail = PF.GetWording("connection_failed__please_try_again_later", True)}
                     f.ShowDialog()
                 End Using
             Case ServerAPI_AAA.RequestTokenStatus.No_Network, ServerAPI_AAA.RequestTokenStatus.SG_Connection_Err, ServerAPI_AAA.RequestTokenStatus.GetServicegateway_Error
