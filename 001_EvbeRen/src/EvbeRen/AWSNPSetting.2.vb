@@ -279,6 +279,7 @@ Partial Public Class AWSNPSetting
             If (ShowSelectiveTeamFolderForm(SelectiveTeamFolderList)) Then
                 ' This is set only when the dialog returns True.
                 SelectiveTeamChangeFlag = True
+                SaveSelectiveChanges()
 
                 If (PF.TeamFolder_TeamFolderEnabled) Then
                     Button_Sel_TeamFolder.Text = PF.GetWording("selective_sync_setting_btn", True)

@@ -248,6 +248,7 @@ Partial Public Class AWSNPSetting
             If ShowSelectiveSyncForm(SelectiveSyncFolderList) Then
                 '設定需要更新
                 SelectiveSyncChangeFlag = True
+                SaveSelectiveChanges()
                 '設定 selective sync 按鈕
                 ShowSelectiveSyncStatusText()
             End If
@@ -257,6 +258,32 @@ Partial Public Class AWSNPSetting
 
         Button_SelectiveSync.Enabled = True
 
+    End Sub
+
+    ''' <summary>
+    ''' Writes what the selective dialogs confirmed (their change flags) to the rules the service
+    ''' reads, as the tab texts that follow expect, and stops the running service so that it starts
+    ''' again with them. Excluded sync folders leave the local folder and its AWO records.
+    ''' </summary>
+    Private Sub SaveSelectiveChanges()
+        If SelectiveSyncChangeFlag AndAlso SelectiveSyncFolderList IsNot Nothing Then
+            PF.KillRunningAWSservice()
+            PF.Sync_SelectiveSync_AddRule(SelectiveSyncFolderList)
+            PF.Sync_MySyncFolder_ChangeSeq = ""
+            RemoveUnSelectiveSyncAwoIniFile()
+            SelectiveSyncChangeFlag = False
+        End If
+        If SelectiveTeamChangeFlag AndAlso SelectiveTeamFolderList IsNot Nothing Then
+            PF.KillRunningAWSservice()
+            PF.TeamFolder_TeamFolderEnabled = True
+            PF.TeamFolder_SelectiveTeamFolder_AddRule(SelectiveTeamFolderList)
+            SelectiveTeamChangeFlag = False
+        End If
+        If SelectiveBusinessChangeFlag AndAlso SelectiveBusinessFolderList IsNot Nothing Then
+            PF.KillRunningAWSservice()
+            PF.BusinessFolder_SelectiveBusinessFolder_AddRule(SelectiveBusinessFolderList)
+            SelectiveBusinessChangeFlag = False
+        End If
     End Sub
 
     Private Sub ChangeControlSizeOfPage_Backup()
@@ -503,48 +530,16 @@ Partial Public Class AWSNPSetting
 
         Try
             ' Each sub-item is detached from the parent style before any color is set on it.
+            it.SubItems(0).StyleFromParent = False
             it.SubItems(1).StyleFromParent = False
 
-            ' With fewer than four sub-items there is nothing to compare. Only the style
-            ' detachment is done before returning.
-            If it.SubItems.Count < 3 Then
-                Exit Sub
-            End If
-
-            it.SubItems(2).StyleFromParent = False
-
-            If it.SubItems.Count < 4 Then
-                Exit Sub
-            End If
-
-            it.SubItems(3).StyleFromParent = False
-
-            ' Green only when sub-items 2 and 3 hold the same text and it is not a plain zero. "0
-            ' %" stays black, while "0.5 %" or "100 %" turns green.
-            If it.SubItems(2).Text = it.SubItems(3).Text Then
-                If it.SubItems(2).Text.Trim.StartsWith("0") AndAlso Not it.SubItems(2).Text.Trim.StartsWith("0.") Then
-                    it.SubItems(1).NormalStyle.TextColor = Color.Black
-                    it.SubItems(2).NormalStyle.TextColor = Color.Black
-                    it.SubItems(3).NormalStyle.TextColor = Color.Black
-                    it.SubItems(1).SelectedStyle.TextColor = Color.Black
-                    it.SubItems(2).SelectedStyle.TextColor = Color.Black
-                    it.SubItems(3).SelectedStyle.TextColor = Color.Black
-                Else
-                    it.SubItems(1).NormalStyle.TextColor = Color.Green
-                    it.SubItems(2).NormalStyle.TextColor = Color.Green
-                    it.SubItems(3).NormalStyle.TextColor = Color.Green
-                    it.SubItems(1).SelectedStyle.TextColor = Color.Green
-                    it.SubItems(2).SelectedStyle.TextColor = Color.Green
-                    it.SubItems(3).SelectedStyle.TextColor = Color.Green
-                End If
-
-            Else
-                it.SubItems(1).NormalStyle.TextColor = Color.Black
-                it.SubItems(2).NormalStyle.TextColor = Color.Black
-                it.SubItems(3).NormalStyle.TextColor = Color.Black
-                it.SubItems(1).SelectedStyle.TextColor = Color.Black
-                it.SubItems(2).SelectedStyle.TextColor = Color.Black
-                it.SubItems(3).SelectedStyle.TextColor = Color.Black
+            ' The row is the path and its percentage. A rule backed up in full (100 %) turns
+            ' green; any other row keeps the colors LoadTabRule gave it.
+            If it.SubItems(1).Text.Trim = "100 %" Then
+                it.SubItems(0).NormalStyle.TextColor = Color.Green
+                it.SubItems(1).NormalStyle.TextColor = Color.Green
+                it.SubItems(0).SelectedStyle.TextColor = Color.Green
+                it.SubItems(1).SelectedStyle.TextColor = Color.Green
             End If
 
         Catch ex As Exception

@@ -491,7 +491,9 @@ Partial Public Class AWSNPSetting
             ' lines after it.
             NumericUpDown_ManyFileDel_FileCount.Value = PF.EventOP_DeletePassInCountLimit
             NumericUpDown_ManyFileDel_Secs.Value = PF.EventOP_DeletePassInSec
-            CheckBox_FileExtChange.Checked = PF.EventOP_FileExtChangeWarning_Enable = PublicFunction.FileExtChangeWarningrETURN.Check
+            ' Ticked while the warning is on: the box stores Enable, sign-in keeps Check or Normal,
+            ' and only NoCheck and Disable mean off.
+            CheckBox_FileExtChange.Checked = PF.EventOP_FileExtChangeWarning_Enable <> PublicFunction.FileExtChangeWarningrETURN.NoCheck AndAlso PF.EventOP_FileExtChangeWarning_Enable <> PublicFunction.FileExtChangeWarningrETURN.Disable
         Catch ex As Exception
 
         End Try

@@ -234,7 +234,7 @@ Partial Public Class AWSNPSetting
             For Each str1 As String In pArr
                 ' Problem files are read per user from three registry subkeys. A missing key is
                 ' skipped.
-                rKey = PF.OpenCurrentUserReg("SOFTWARE\ECAREME\OmniStore\YoStore\" & PF.GetUID & "\ProblemFiles\" & str1, False)
+                rKey = PF.OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore\" & PF.GetUID & "\ProblemFiles\" & str1, False)
                 If rKey IsNot Nothing Then
                     If rKey.ValueCount > 0 Then
                         Try
@@ -426,7 +426,7 @@ Partial Public Class AWSNPSetting
             End If
             ' This overrides the package check above. The backup tab shows only when the backup
             ' wizard has run, while ShowJobControl still follows the package limit.
-            If PF.CheckFunctionWizardHadRun(RegKey_Name, "Backup") Then
+            If PF.CheckFunctionWizardHadRun(RegKey_Name, "Backup", "") Then
                 SHOWTAB_Backup = True
             Else
                 SHOWTAB_Backup = False

@@ -454,6 +454,7 @@ Partial Public Class AWSNPSetting
             If ShowSelectiveBusinessFolderForm(SelectiveBusinessFolderList) Then
                 ' The change flag is set only when the form reports that the selection was saved.
                 SelectiveBusinessChangeFlag = True
+                SaveSelectiveChanges()
                 If Show_Business_Tab Then
                     Button_Sel_BusinessFolder.Text = PF.GetWording("selective_sync_setting_btn")
                     ShowSelectiveBusinessStatusText()

@@ -391,7 +391,7 @@ Partial Public Class BackupSetting
                     Dim tkey As Microsoft.Win32.RegistryKey
                     ' One value per problem file under the current user's key; the value name is
                     ' the file path.
-                    tkey = PF.OpenCurrentUserReg("SOFTWARE\ECAREME\OmniStore\YoStore\" & PF.GetUID & "\ProblemFiles\Backup", False)
+                    tkey = PF.OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore\" & PF.GetUID & "\ProblemFiles\Backup", False)
                     If Not tkey Is Nothing Then
                         ' Problem files are only listed once scanning and event handling are both
                         ' idle.

@@ -204,7 +204,7 @@ Public Class EditBackupRule
             End If
         End If
 
-        Dim nSelType As PublicFunction.FPathType = PF.CheckPathRuleType(sel_path)
+        Dim nSelType As PublicFunction.RuleType = PF.CheckPathRuleType(sel_path)
 
         ' A path already covered by a stored rule is refused.
         If nSelType.isNotInRule = False Then

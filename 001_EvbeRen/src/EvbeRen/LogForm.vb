@@ -36,7 +36,7 @@ Public Class LogForm
             Dim Key As RegistryKey = Nothing
             ' Clearing deletes and recreates only the "sync" subkey; the SyncS and Backup lists
             ' are left as they are.
-            Key = PF.OpenCurrentUserReg("SOFTWARE\ECAREME\OmniStore\YoStore\" & PF.GetUID & "\ProblemFiles", True)
+            Key = PF.OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore\" & PF.GetUID & "\ProblemFiles", True)
             Key.DeleteSubKey("sync", False)
             Key.CreateSubKey("sync")
         Catch ex As Exception
@@ -67,11 +67,11 @@ Public Class LogForm
 
         For r As Int32 = 1 To 3
             If r = 1 Then
-                Key = PF.OpenCurrentUserReg("SOFTWARE\ECAREME\OmniStore\YoStore\" & PF.GetUID & "\ProblemFiles\Sync", False)
+                Key = PF.OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore\" & PF.GetUID & "\ProblemFiles\Sync", False)
             ElseIf r = 2 Then
-                Key = PF.OpenCurrentUserReg("SOFTWARE\ECAREME\OmniStore\YoStore\" & PF.GetUID & "\ProblemFiles\SyncS", False)
+                Key = PF.OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore\" & PF.GetUID & "\ProblemFiles\SyncS", False)
             ElseIf r = 3 Then
-                Key = PF.OpenCurrentUserReg("SOFTWARE\ECAREME\OmniStore\YoStore\" & PF.GetUID & "\ProblemFiles\Backup", False)
+                Key = PF.OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore\" & PF.GetUID & "\ProblemFiles\Backup", False)
             End If
             If Not Key Is Nothing Then
                 If Key.ValueCount > 0 Then

@@ -81,7 +81,7 @@ Partial Public Class MySyncFolderSetting
                     End If
 
 
-                    Dim regProblemFile As Microsoft.Win32.RegistryKey = PF.OpenCurrentUserReg("SOFTWARE\ECAREME\OmniStore\YoStore\" & PF.GetUID & "\ProblemFiles\Sync", False)
+                    Dim regProblemFile As Microsoft.Win32.RegistryKey = PF.OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore\" & PF.GetUID & "\ProblemFiles\Sync", False)
                     If Not (regProblemFile Is Nothing) Then
                         If regProblemFile.ValueCount > 0 Then
                             Dim problemcount As Long = 0
@@ -488,6 +488,11 @@ Partial Public Class MySyncFolderSetting
 
         End Try
 
+    End Sub
+
+    Private Sub Form2_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseDown
+        ' The press point within the form, negated, is the offset MouseMove adds to the cursor.
+        m_o = New Point(-e.X, -e.Y)
     End Sub
 
     Private Sub Form2_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove

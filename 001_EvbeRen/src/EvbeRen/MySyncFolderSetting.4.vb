@@ -451,7 +451,7 @@ Partial Public Class MySyncFolderSetting
                 Dim keys As Microsoft.Win32.RegistryKey
                 ' The problem-file list is cleared by deleting and recreating the "sync" subkey.
                 ' Passing False means a missing subkey does not throw.
-                keys = PF.OpenCurrentUserReg("SOFTWARE\ECAREME\OmniStore\YoStore\" & PF.GetUID & "\ProblemFiles", True)
+                keys = PF.OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore\" & PF.GetUID & "\ProblemFiles", True)
                 keys.DeleteSubKey("sync", False)
                 keys.CreateSubKey("sync")
             Catch ex As Exception

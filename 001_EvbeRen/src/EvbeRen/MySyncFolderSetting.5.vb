@@ -83,7 +83,7 @@ Partial Public Class MySyncFolderSetting
 
             Dim reg As Microsoft.Win32.RegistryKey
 
-            reg = PF.OpenCurrentUserReg("SOFTWARE\ECAREME\OmniStore\YoStore\" & PF.GetUID & "\BackupRule", False)
+            reg = PF.OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore\" & PF.GetUID & "\BackupRule", False)
             If reg IsNot Nothing Then
                 If reg.ValueCount > 0 Then
                     Dim strValueName() As String
@@ -200,7 +200,7 @@ Partial Public Class MySyncFolderSetting
                 End If
             End If
 
-            reg = PF.OpenCurrentUserReg("SOFTWARE\ECAREME\OmniStore\YoStore\" & PF.GetUID & "\ProblemFiles\Collaboration", False)
+            reg = PF.OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore\" & PF.GetUID & "\ProblemFiles\Collaboration", False)
             If reg IsNot Nothing Then
                 If reg.ValueCount > 0 Then
                     Dim Fail224Count As Long = 0

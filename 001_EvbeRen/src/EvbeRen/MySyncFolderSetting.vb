@@ -38,10 +38,5 @@ Partial Public Class MySyncFolderSetting
     ''' Point is a structure, so this starts at (0, 0) rather than Nothing.
     ''' </summary>
     Private m_o As Point
-    ''' <summary>
-    ''' This stays Nothing until assigned. The non-generic SortedList keeps its keys in order, and
-    ''' its Add throws on a duplicate key.
-    ''' </summary>
-    Private SelectiveSyncFolderList As SortedList
 End Class
 End Namespace
