@@ -97,7 +97,7 @@ namespace CsTests.AldeRo
         private List<string> Problems(string kind, string path)
         {
             List<string> found = new List<string>();
-            RegistryKey key = UserKey(@"\ProblemFiles\" + kind);
+            RegistryKey key = Registry.CurrentUser.CreateSubKey(@"Software\OBSAZA\OmniStore\YoStore\" + user + @"\ProblemFiles\" + kind);
             foreach (string name in key.GetValueNames())
             {
                 string[] entry = ((string)key.GetValue(name)).Split((char)2);

@@ -1020,15 +1020,15 @@ namespace RalvoRio.Yostore
                 RegistryKey ProblemFilesKey = null;
                 if (inProblemFileType == ProblemFilesType.backup)
                 {
-                    ProblemFilesKey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\ProblemFiles\\Backup"));
+                    ProblemFilesKey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\" + userID + "\\ProblemFiles\\Backup"));
                 }
                 else if (inProblemFileType == ProblemFilesType.sync_scan_local)
                 {
-                    ProblemFilesKey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\ProblemFiles\\Sync"));
+                    ProblemFilesKey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\" + userID + "\\ProblemFiles\\Sync"));
                 }
                 else if (inProblemFileType == ProblemFilesType.sync_from_server)
                 {
-                    ProblemFilesKey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\ProblemFiles\\SyncS"));
+                    ProblemFilesKey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\" + userID + "\\ProblemFiles\\SyncS"));
                 }
                 else
                 {

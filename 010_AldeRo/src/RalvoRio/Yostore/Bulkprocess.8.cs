@@ -78,15 +78,15 @@ namespace RalvoRio.Yostore
                 RegistryKey reg = null;
                 if (inProblemFilesType == ProblemFilesType.backup)
                 {
-                    reg = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\ProblemFiles\\Backup"), RegistryKeyPermissionCheck.ReadWriteSubTree);
+                    reg = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\" + userID + "\\ProblemFiles\\Backup"), RegistryKeyPermissionCheck.ReadWriteSubTree);
                 }
                 else if (inProblemFilesType == ProblemFilesType.sync_scan_local)
                 {
-                    reg = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\ProblemFiles\\Sync"), RegistryKeyPermissionCheck.ReadWriteSubTree);
+                    reg = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\" + userID + "\\ProblemFiles\\Sync"), RegistryKeyPermissionCheck.ReadWriteSubTree);
                 }
                 else if (inProblemFilesType == ProblemFilesType.sync_from_server)
                 {
-                    reg = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\ProblemFiles\\SyncS"), RegistryKeyPermissionCheck.ReadWriteSubTree);
+                    reg = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\" + userID + "\\ProblemFiles\\SyncS"), RegistryKeyPermissionCheck.ReadWriteSubTree);
                 }
                 else
                 {
