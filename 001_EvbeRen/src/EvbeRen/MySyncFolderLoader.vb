@@ -171,6 +171,8 @@ Public Class MySyncFolderLoader
     ''' <summary>After logout from the settings window the user signs in again, or the program ends.</summary>
     Private Sub Setting_LogOut()
         If ShowLogin(LoginForm.LoginStepType.None) Then
+            ' The settings window's logout ended MainClass.Main's loop; signed in again, it goes on.
+            exitFlag = True
             NotifyIcon_Panel.Visible = True
         Else
             ExitApp()

@@ -126,13 +126,13 @@ Public Module PublicModule
     End Sub
 
     Public Function ShowRemoveBackupPCForm() As Boolean
-        Using f As New RemoveBackupPCForm
+        Using f As New RemoveBackupPCForm With {.strFormTitle = PF.GetWording("remove_backup_pc", True), .strFormText = PF.GetWording("backup_devices_overlimit", True), .strFormTextNotOver = PF.GetWording("remove_backup_pc", True), .strButtonOK = PF.GetWording("delete", True), .strButtonCancel = PF.GetWording("Button_Cancel", True), .strDelMsg = PF.GetWording("backup_devices_removed", True)}
             Return f.ShowDialog() = DialogResult.OK
         End Using
     End Function
 
     Public Function ShowEditBackupRuleForm() As Boolean
-        Using f As New EditBackupRule
+        Using f As New EditBackupRule With {.strFormTitle = PF.GetWording("btn_backup_data_settings", True), .strFormText = PF.GetWording("Form_BackupSetup_Entry_Label_Title", True), .strButtonOK = PF.GetWording("FormFileShare_Button_OK", True), .strButtonCancel = PF.GetWording("Button_Cancel", True)}
             Return f.ShowDialog() = DialogResult.OK
         End Using
     End Function
@@ -158,11 +158,22 @@ Public Module PublicModule
         End Using
     End Function
 
+    ''' <summary>The form starts from the stored collaboration rules; its OK list is stored back.</summary>
     Public Function ShowSelectiveCollaborationForm(ByVal inList As List(Of ServerAPI.AclReturn)) As Boolean
-        Using f As New SelectiveCollaborationForm With {.FolderList = inList}
+        Dim chosen As New List(Of ServerAPI.AclReturn)
+        For Each r As PublicFunction.AclReturn In PF.Collaboration_SelectiveCollaboration_GetRule
+            chosen.Add(New ServerAPI.AclReturn With {.UserID = r.UserID, .EntryID = r.EntryID, .isFolder = r.isFolder, .RawEntryName = r.RawEntryName, .IsPasswordAccess = r.IsPasswordAccess, .NonMemberPrivilege = r.NonMemberPrivilege, .Privilege = r.Privilege, .RootFolderID = r.RootFolderID, .IsBulletin = r.IsBulletin, .MarkID = r.MarkID, .EntryNameOrAlias = r.EntryNameOrAlias})
+        Next
+        Using f As New SelectiveCollaborationForm With {.FolderList = inList, .localSettingFolderList = chosen}
             SetSelectiveFormTexts(f.strFormTitle, f.strFormText, f.strButtonOK, f.strButtonCancel, f.strRB_SelAll, f.strRB_SelSync, "selective_sync_checkbox_description")
-            Return f.ShowDialog() = DialogResult.OK
+            If f.ShowDialog() <> DialogResult.OK Then Return False
         End Using
+        Dim rules As New List(Of PublicFunction.AclReturn)
+        For Each a As ServerAPI.AclReturn In chosen
+            rules.Add(New PublicFunction.AclReturn With {.UserID = a.UserID, .EntryID = a.EntryID, .isFolder = a.isFolder, .RawEntryName = a.RawEntryName, .IsPasswordAccess = a.IsPasswordAccess, .NonMemberPrivilege = a.NonMemberPrivilege, .Privilege = a.Privilege, .RootFolderID = a.RootFolderID, .IsBulletin = a.IsBulletin, .MarkID = a.MarkID, .EntryNameOrAlias = a.EntryNameOrAlias})
+        Next
+        PF.Collaboration_SelectiveCollaboration_SetRuleS(rules)
+        Return True
     End Function
 
     ''' <summary>The wording the settings window gives the selective dialogs (as MySyncFolderSetting does for SelectiveSyncForm).</summary>
@@ -206,7 +217,7 @@ Public Module PublicModule
         SelectiveBusinessFolderList = New SortedList
         If projectspace_ListACLs_Return.AclLists Is Nothing Then Exit Sub
         For Each acl As ServerAPI.AclReturn In projectspace_ListACLs_Return.AclLists
-            SelectiveBusinessFolderList(acl.EntryNameOrAlias) = Not rules.Contains(acl.EntryNameOrAlias.ToLower(Globalization.CultureInfo.InvariantCulture).Trim)
+            SelectiveBusinessFolderList(acl.EntryNameOrAlias) = Not (rules.Contains(acl.EntryNameOrAlias & ":") AndAlso PF.OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore\" & PF.GetUID & "\BackupSetting\Business\Rule\" & acl.EntryNameOrAlias, False).GetValue("UnSyncBusinessRule", "") = "1")
         Next
     End Sub
 
