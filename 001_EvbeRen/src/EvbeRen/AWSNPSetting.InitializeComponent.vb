@@ -244,43 +244,20 @@ Partial Class AWSNPSetting
         SettingsLayout.SetLabel(Me.Label_Language, "Label_Language", 15, 30)
         SettingsLayout.SetButton(Me.Button_ChangeLanguage, "Button_ChangeLanguage", GW - 175, 22, 160, TR)
         'The two lists are parallel lookup tables (code and name); the window shows Label_Language.
-        Me.ComboBox_LanguageV.Name = "ComboBox_LanguageV" : Me.ComboBox_LanguageV.Visible = False
-        Me.ComboBox_LanguageV.Items.AddRange(New Object() {"en-us", "fr-fr", "de-de", "it-it", "ja-jp", "ko-kr", "pt-pt", "ru-ru", "zh-cn", "es-es", "zh-tw"})
-        Me.ComboBox_Language.Name = "ComboBox_Language" : Me.ComboBox_Language.Visible = False
-        Me.ComboBox_Language.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.ComboBox_Language.Items.AddRange(New Object() {"English", "French  (Français)", "German (Deutsch)", "Italian (Italiano)", "Japanese (日本語)", "Korean  (한국의)", "Portuguese (Português)", "Russian (Pусский)", "Simplify Chinese  (简体中文)", "Spanish (Español)", "Traditional Chinese (繁體中文)"})
+        SettingsLayout.FillLanguages(Me.ComboBox_Language, Me.ComboBox_LanguageV)
+        Me.ComboBox_Language.Visible = False
 
         With Me.GroupBox_SetupProxy
             .Tag = "H2" : .Name = "GroupBox_SetupProxy" : .Text = "Proxy" : .Visible = False
             .Location = New System.Drawing.Point(20, 608) : .Size = New System.Drawing.Size(GW, 220)
-            .Controls.AddRange(New System.Windows.Forms.Control() {Me.RadioButton_AutoProxy, Me.RadioButton_ProxyDisable, Me.RadioButton_Proxy, Me.LinkLabel_ProxyHelp, Me.Label_ProxyUrl, Me.TextBox_ProxyUrl, Me.Label_ProxyPort, Me.TextBox_ProxyPort, Me.Label_ProxyUID, Me.TextBox_ProxyUser, Me.Label_ProxyPWD, Me.TextBox_ProxyPWD, Me.Button_ConnectionTest})
         End With
-        SettingsLayout.SetLabel(Me.RadioButton_AutoProxy, "RadioButton_AutoProxy", 20, 22)
-        SettingsLayout.SetLabel(Me.RadioButton_ProxyDisable, "RadioButton_ProxyDisable", 20, 46)
-        SettingsLayout.SetLabel(Me.RadioButton_Proxy, "RadioButton_Proxy", 20, 70)
-        SettingsLayout.SetLabel(Me.LinkLabel_ProxyHelp, "LinkLabel_ProxyHelp", 40, 94)
-        SettingsLayout.SetLabel(Me.Label_ProxyUrl, "Label_ProxyUrl", 45, 115)
-        SettingsLayout.SetTextBox(Me.TextBox_ProxyUrl, "TextBox_ProxyUrl", 47, 133)
-        SettingsLayout.SetLabel(Me.Label_ProxyPort, "Label_ProxyPort", 324, 115)
-        SettingsLayout.SetTextBox(Me.TextBox_ProxyPort, "TextBox_ProxyPort", 326, 133)
-        SettingsLayout.SetLabel(Me.Label_ProxyUID, "Label_ProxyUID", 45, 163)
-        SettingsLayout.SetTextBox(Me.TextBox_ProxyUser, "TextBox_ProxyUser", 47, 181)
-        SettingsLayout.SetLabel(Me.Label_ProxyPWD, "Label_ProxyPWD", 324, 163)
-        SettingsLayout.SetTextBox(Me.TextBox_ProxyPWD, "TextBox_ProxyPWD", 326, 181)
-        Me.TextBox_ProxyPWD.UseSystemPasswordChar = True
-        SettingsLayout.SetButton(Me.Button_ConnectionTest, "Button_ConnectionTest", GW - 195, 22, 180, TR)
+        SettingsLayout.SetProxyGroup(Me.GroupBox_SetupProxy, Me.RadioButton_AutoProxy, Me.RadioButton_ProxyDisable, Me.RadioButton_Proxy, Me.LinkLabel_ProxyHelp, Me.Label_ProxyUrl, Me.TextBox_ProxyUrl, Me.Label_ProxyPort, Me.TextBox_ProxyPort, Me.Label_ProxyUID, Me.TextBox_ProxyUser, Me.Label_ProxyPWD, Me.TextBox_ProxyPWD, Me.Button_ConnectionTest, GW)
 
         With Me.GroupBox_UploadSpeed
             .Tag = "H3" : .Name = "GroupBox_UploadSpeed" : .Text = "Upload speed" : .Visible = False
             .Location = New System.Drawing.Point(20, 843) : .Size = New System.Drawing.Size(GW, 85)
-            .Controls.AddRange(New System.Windows.Forms.Control() {Me.Label_SpeedLimit, Me.ComboBox_SpeedLimit, Me.Label_SpeedLimitKB})
         End With
-        SettingsLayout.SetLabel(Me.Label_SpeedLimit, "Label_SpeedLimit", 20, 25)
-        Me.ComboBox_SpeedLimit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.ComboBox_SpeedLimit.Location = New System.Drawing.Point(22, 47) : Me.ComboBox_SpeedLimit.Name = "ComboBox_SpeedLimit"
-        Me.ComboBox_SpeedLimit.Size = New System.Drawing.Size(121, 24)
-        SettingsLayout.SetLabel(Me.Label_SpeedLimitKB, "Label_SpeedLimitKB", 148, 51)
-        Me.Label_SpeedLimitKB.Text = "KB/s"
+        SettingsLayout.SetSpeedGroup(Me.GroupBox_UploadSpeed, Me.Label_SpeedLimit, Me.ComboBox_SpeedLimit, Me.Label_SpeedLimitKB)
 
         With Me.GroupBox_Setting
             .Tag = "H4" : .Name = "GroupBox_Setting" : .Text = "" : .Visible = False
@@ -528,6 +505,46 @@ Friend NotInheritable Class SettingsLayout
         SetButton(selButton, selButton.Name, groupWidth - 175, 22, 160, System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right)
         SetWarning(warnPic, warnLabel, warnPic.Name, warnLabel.Name, groupWidth)
         page.Controls.AddRange(New System.Windows.Forms.Control() {pathBox, selBox})
+    End Sub
+    'The parallel language lists: the shown names and, hidden, their codes at the same indexes.
+    Friend Shared Sub FillLanguages(ByVal names As System.Windows.Forms.ComboBox, ByVal codes As System.Windows.Forms.ComboBox)
+        names.Name = "ComboBox_Language"
+        names.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        names.Items.AddRange(New Object() {"English", "French  (Français)", "German (Deutsch)", "Italian (Italiano)", "Japanese (日本語)", "Korean  (한국의)", "Portuguese (Português)", "Russian (Pусский)", "Simplify Chinese  (简体中文)", "Spanish (Español)", "Traditional Chinese (繁體中文)"})
+        codes.Name = "ComboBox_LanguageV"
+        codes.Visible = False
+        codes.Items.AddRange(New Object() {"en-us", "fr-fr", "de-de", "it-it", "ja-jp", "ko-kr", "pt-pt", "ru-ru", "zh-cn", "es-es", "zh-tw"})
+    End Sub
+
+    'Proxy choice (automatic, none, manual with address, port, user and password) and the connection test.
+    Friend Shared Sub SetProxyGroup(ByVal group As System.Windows.Forms.GroupBox, ByVal autoProxy As System.Windows.Forms.RadioButton, ByVal noProxy As System.Windows.Forms.RadioButton, ByVal manualProxy As System.Windows.Forms.RadioButton, ByVal help As System.Windows.Forms.LinkLabel, ByVal urlLabel As System.Windows.Forms.Label, ByVal url As System.Windows.Forms.TextBox, ByVal portLabel As System.Windows.Forms.Label, ByVal port As System.Windows.Forms.TextBox, ByVal userLabel As System.Windows.Forms.Label, ByVal user As System.Windows.Forms.TextBox, ByVal pwdLabel As System.Windows.Forms.Label, ByVal pwd As System.Windows.Forms.TextBox, ByVal test As System.Windows.Forms.Button, ByVal groupWidth As Integer)
+        group.Controls.AddRange(New System.Windows.Forms.Control() {autoProxy, noProxy, manualProxy, help, urlLabel, url, portLabel, port, userLabel, user, pwdLabel, pwd, test})
+        SetLabel(autoProxy, "RadioButton_AutoProxy", 24, 22)
+        SetLabel(noProxy, "RadioButton_ProxyDisable", 24, 46)
+        SetLabel(manualProxy, "RadioButton_Proxy", 24, 70)
+        SetLabel(help, "LinkLabel_ProxyHelp", 41, 93)
+        SetLabel(urlLabel, "Label_ProxyUrl", 45, 114)
+        SetTextBox(url, "TextBox_ProxyUrl", 47, 132)
+        SetLabel(portLabel, "Label_ProxyPort", 324, 114)
+        SetTextBox(port, "TextBox_ProxyPort", 326, 132)
+        SetLabel(userLabel, "Label_ProxyUID", 45, 162)
+        SetTextBox(user, "TextBox_ProxyUser", 47, 180)
+        SetLabel(pwdLabel, "Label_ProxyPWD", 324, 162)
+        SetTextBox(pwd, "TextBox_ProxyPWD", 326, 180)
+        pwd.UseSystemPasswordChar = True
+        SetButton(test, "Button_ConnectionTest", groupWidth - 195, 22, 180, System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right)
+    End Sub
+
+    'Upload speed limit: the list of presets that the code fills, in KB/s.
+    Friend Shared Sub SetSpeedGroup(ByVal group As System.Windows.Forms.GroupBox, ByVal label As System.Windows.Forms.Label, ByVal speed As System.Windows.Forms.ComboBox, ByVal unit As System.Windows.Forms.Label)
+        group.Controls.AddRange(New System.Windows.Forms.Control() {label, speed, unit})
+        SetLabel(label, "Label_SpeedLimit", 21, 27)
+        speed.Name = "ComboBox_SpeedLimit"
+        speed.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        speed.Location = New System.Drawing.Point(22, 49)
+        speed.Size = New System.Drawing.Size(121, 24)
+        SetLabel(unit, "Label_SpeedLimitKB", 148, 53)
+        unit.Text = "KB/s"
     End Sub
 End Class
 End Namespace

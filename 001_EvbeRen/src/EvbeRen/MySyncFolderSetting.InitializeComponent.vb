@@ -146,13 +146,9 @@ Partial Public Class MySyncFolderSetting
             .Controls.AddRange(New System.Windows.Forms.Control() {Me.ComboBox_Language, Me.ComboBox_LanguageV, Me.Label_RebootNeed})
         End With
         'Parallel lists: the shown language names and, hidden, their codes.
-        Me.ComboBox_Language.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.ComboBox_Language.Location = New System.Drawing.Point(24, 32) : Me.ComboBox_Language.Name = "ComboBox_Language"
+        SettingsLayout.FillLanguages(Me.ComboBox_Language, Me.ComboBox_LanguageV)
+        Me.ComboBox_Language.Location = New System.Drawing.Point(24, 32)
         Me.ComboBox_Language.Size = New System.Drawing.Size(220, 24)
-        Me.ComboBox_Language.Items.AddRange(New Object() {"English", "French  (Français)", "German (Deutsch)", "Italian (Italiano)", "Japanese (日本語)", "Korean  (한국의)", "Portuguese (Português)", "Russian (Pусский)", "Simplify Chinese  (简体中文)", "Spanish (Español)", "Traditional Chinese (繁體中文)"})
-        Me.ComboBox_LanguageV.Location = New System.Drawing.Point(24, 57) : Me.ComboBox_LanguageV.Name = "ComboBox_LanguageV"
-        Me.ComboBox_LanguageV.Visible = False
-        Me.ComboBox_LanguageV.Items.AddRange(New Object() {"en-us", "fr-fr", "de-de", "it-it", "ja-jp", "ko-kr", "pt-pt", "ru-ru", "zh-cn", "es-es", "zh-tw"})
         SettingsLayout.SetLabel(Me.Label_RebootNeed, "Label_RebootNeed", 250, 35)
         With Me.GroupBox_General_SyncSetting
             .Name = "GroupBox_General_SyncSetting" : .Text = ""
@@ -220,33 +216,13 @@ Partial Public Class MySyncFolderSetting
         With Me.GroupBox_SetupProxy
             .Name = "GroupBox_SetupProxy" : .Text = ""
             .Location = New System.Drawing.Point(25, 11) : .Size = New System.Drawing.Size(GW, 217)
-            .Controls.AddRange(New System.Windows.Forms.Control() {Me.RadioButton_AutoProxy, Me.RadioButton_ProxyDisable, Me.RadioButton_Proxy, Me.LinkLabel_ProxyHelp, Me.Label_ProxyUrl, Me.TextBox_ProxyUrl, Me.Label_ProxyPort, Me.TextBox_ProxyPort, Me.Label_ProxyUID, Me.TextBox_ProxyUser, Me.Label_ProxyPWD, Me.TextBox_ProxyPWD, Me.Button_ConnectionTest})
         End With
-        SettingsLayout.SetLabel(Me.RadioButton_AutoProxy, "RadioButton_AutoProxy", 24, 22)
-        SettingsLayout.SetLabel(Me.RadioButton_ProxyDisable, "RadioButton_ProxyDisable", 24, 46)
-        SettingsLayout.SetLabel(Me.RadioButton_Proxy, "RadioButton_Proxy", 24, 70)
-        SettingsLayout.SetLabel(Me.LinkLabel_ProxyHelp, "LinkLabel_ProxyHelp", 41, 92)
-        SettingsLayout.SetLabel(Me.Label_ProxyUrl, "Label_ProxyUrl", 45, 112)
-        SettingsLayout.SetTextBox(Me.TextBox_ProxyUrl, "TextBox_ProxyUrl", 47, 130)
-        SettingsLayout.SetLabel(Me.Label_ProxyPort, "Label_ProxyPort", 324, 112)
-        SettingsLayout.SetTextBox(Me.TextBox_ProxyPort, "TextBox_ProxyPort", 326, 130)
-        SettingsLayout.SetLabel(Me.Label_ProxyUID, "Label_ProxyUID", 45, 160)
-        SettingsLayout.SetTextBox(Me.TextBox_ProxyUser, "TextBox_ProxyUser", 47, 178)
-        SettingsLayout.SetLabel(Me.Label_ProxyPWD, "Label_ProxyPWD", 324, 160)
-        SettingsLayout.SetTextBox(Me.TextBox_ProxyPWD, "TextBox_ProxyPWD", 326, 178)
-        Me.TextBox_ProxyPWD.UseSystemPasswordChar = True
-        SettingsLayout.SetButton(Me.Button_ConnectionTest, "Button_ConnectionTest", GW - 195, 22, 180, TR)
+        SettingsLayout.SetProxyGroup(Me.GroupBox_SetupProxy, Me.RadioButton_AutoProxy, Me.RadioButton_ProxyDisable, Me.RadioButton_Proxy, Me.LinkLabel_ProxyHelp, Me.Label_ProxyUrl, Me.TextBox_ProxyUrl, Me.Label_ProxyPort, Me.TextBox_ProxyPort, Me.Label_ProxyUID, Me.TextBox_ProxyUser, Me.Label_ProxyPWD, Me.TextBox_ProxyPWD, Me.Button_ConnectionTest, GW)
         With Me.GroupBox_UploadSpeed
             .Name = "GroupBox_UploadSpeed" : .Text = ""
             .Location = New System.Drawing.Point(25, 234) : .Size = New System.Drawing.Size(GW, 90)
-            .Controls.AddRange(New System.Windows.Forms.Control() {Me.Label_SpeedLimit, Me.ComboBox_SpeedLimit, Me.Label_SpeedLimitKB})
         End With
-        SettingsLayout.SetLabel(Me.Label_SpeedLimit, "Label_SpeedLimit", 21, 28)
-        Me.ComboBox_SpeedLimit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.ComboBox_SpeedLimit.Location = New System.Drawing.Point(22, 50) : Me.ComboBox_SpeedLimit.Name = "ComboBox_SpeedLimit"
-        Me.ComboBox_SpeedLimit.Size = New System.Drawing.Size(121, 24)
-        SettingsLayout.SetLabel(Me.Label_SpeedLimitKB, "Label_SpeedLimitKB", 148, 54)
-        Me.Label_SpeedLimitKB.Text = "KB/s"
+        SettingsLayout.SetSpeedGroup(Me.GroupBox_UploadSpeed, Me.Label_SpeedLimit, Me.ComboBox_SpeedLimit, Me.Label_SpeedLimitKB)
         Me.TabPage_Network.Controls.AddRange(New System.Windows.Forms.Control() {Me.GroupBox_SetupProxy, Me.GroupBox_UploadSpeed})
 
         '
