@@ -1,5 +1,6 @@
 // Part of the stand-in cloud server (stubs/CloudServer): the service portal and service gateway calls
 // (registration, sign-in with its OTP and captcha steps, tokens, account and package information).
+using System.Security.Cryptography;
 using System.Text;
 using System.Text.RegularExpressions;
 using System.Xml.Linq;
@@ -294,16 +295,62 @@ namespace CloudServer
                 new XElement("feature", new XAttribute("name", "Create_Public_Share"), new XAttribute("enable", "1")),
                 new XElement("feature", new XAttribute("name", "ransomware_detection"), new XAttribute("enable", "0"))));
 
+        /// <summary>The key literal of the panel's SimpleEncrypt, whose UTF-8 bytes (cut or padded with zeros to
+        /// 16) are the AES-128 key of the getinfo body it posts.</summary>
+        const string PanelKey = "PLACEHOLDER_KEY1";
+
+        /// <summary>The panel's body form: Base64 of a random IV followed by AES-128-CBC (PKCS7) of the UTF-8 text.</summary>
+        static Aes PanelAes()
+        {
+            var a = Aes.Create();
+            var k = new byte[16];
+            var b = Encoding.UTF8.GetBytes(PanelKey);
+            Array.Copy(b, k, Math.Min(b.Length, k.Length));
+            a.Key = k;
+            return a;
+        }
+
+        /// <summary>Reads the body in the panel's form, when the client's own form gave no XML.</summary>
+        static bool PanelBody(Req r)
+        {
+            try
+            {
+                byte[] data = Convert.FromBase64String(r.Raw.Trim());
+                using var a = PanelAes();
+                r.X = XElement.Parse(Encoding.UTF8.GetString(a.DecryptCbc(data.AsSpan(16), data.AsSpan(0, 16))));
+                r.Encrypted = false;
+                return true;
+            }
+            catch (Exception) { return false; }
+        }
+
+        static string PanelEncrypt(string text)
+        {
+            using var a = PanelAes();
+            byte[] iv = RandomNumberGenerator.GetBytes(16);
+            return Convert.ToBase64String(iv.Concat(a.EncryptCbc(Encoding.UTF8.GetBytes(text), iv)).ToArray());
+        }
+
+        /// <summary>getinfo from the client (plain or its own encryption) or from the panel (its encryption, answered
+        /// the same way); account is the package's display name.</summary>
         static Task GetInfo(Req r)
         {
+            bool panel = r.X == null && PanelBody(r);
             lock (r.Store.Sync)
             {
                 var a = r.Store.AccountOfToken(r.Token);
-                if (a == null) return r.Reply("getinfo", "2");
-                var (used, free) = Capacity(r.Store, a);
-                return r.Reply("getinfo", "0", PackageXml(a.Package), Req.E("usedcapacity", used), Req.E("freecapacity", free),
-                    Req.E("isemailconfirmed", a.EmailConfirmed ? "1" : "0"),
-                    new XElement("accountinfo", Req.E("activateddate", a.Created.ToString("yyyy/MM/dd")), Req.E("usedcapacity", used), Req.E("freecapacity", free)));
+                string status = a == null ? "2" : "0";
+                object[] content = Array.Empty<object>();
+                if (a != null)
+                {
+                    var (used, free) = Capacity(r.Store, a);
+                    content = new object[] { Req.E("account", a.Package.Display), PackageXml(a.Package), Req.E("usedcapacity", used), Req.E("freecapacity", free),
+                        Req.E("isemailconfirmed", a.EmailConfirmed ? "1" : "0"),
+                        new XElement("accountinfo", Req.E("activateddate", a.Created.ToString("yyyy/MM/dd")), Req.E("usedcapacity", used), Req.E("freecapacity", free)) };
+                }
+                if (!panel) return r.Reply("getinfo", status, content);
+                var x = new XElement("getinfo", Req.E("status", status), content);
+                return r.Send(PanelEncrypt(x.ToString(SaveOptions.DisableFormatting)), "text/plain; charset=utf-8", status);
             }
         }
 

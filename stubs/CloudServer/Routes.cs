@@ -14,6 +14,8 @@ namespace CloudServer
         public HttpContext Http;
         public Store Store;
         public string Path, Body = "";
+        /// <summary>The body as it came, before any decryption.</summary>
+        public string Raw = "";
         public XElement X;
 
         /// <summary>host:port the client used, which the replies hand back as relay and gateway hosts.</summary>
@@ -65,7 +67,7 @@ namespace CloudServer
         public async Task ReadXmlAsync()
         {
             using (var sr = new StreamReader(Http.Request.Body, Encoding.UTF8))
-                Body = await sr.ReadToEndAsync();
+                Raw = Body = await sr.ReadToEndAsync();
             var b64 = new byte[Body.Length];
             if (!Body.TrimStart().StartsWith("<") && Convert.TryFromBase64String(Body.Trim(), b64, out int n) && n > 16)
             {
