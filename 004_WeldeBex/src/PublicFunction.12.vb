@@ -90,24 +90,20 @@ Partial Public Class PublicFunction
             Return ReturnSt
         End Get
     End Property
-    Public Property EventOP_FileExtChangeWarning_Enable() As Boolean
+    Public Property EventOP_FileExtChangeWarning_Enable() As FileExtChangeWarningrETURN
         Get
-            Dim ReturnSt As Boolean
+            Dim ReturnSt As FileExtChangeWarningrETURN
             If IsPrivateClient = False Then
                 If GetSettingValue("FileExtChangeW", "", True) = "" Then
                     SetSettingValue("FileExtChangeW", "1", True)
                 End If
             End If
             Dim s_RWW As String = GetSettingValue("FileExtChangeW", "0", True)
-            ReturnSt = If(s_RWW = "1", True, False)
+            ReturnSt = If(IsNumeric(s_RWW), CType(CInt(s_RWW), FileExtChangeWarningrETURN), FileExtChangeWarningrETURN.Disable)
             Return ReturnSt
         End Get
-        Set(ByVal value As Boolean)
-            If value = True Then
-                SetSettingValue("FileExtChangeW", "1", True)
-            Else
-                SetSettingValue("FileExtChangeW", "0", True)
-            End If
+        Set(ByVal value As FileExtChangeWarningrETURN)
+            SetSettingValue("FileExtChangeW", CInt(value).ToString, True)
         End Set
     End Property
     '執行緒偵測到可能的大量刪除檔案時的秒數(單一檔案部份)

@@ -20,6 +20,16 @@ Partial Public Class PublicFunction
         Error2 = isError
         Info = Msg
         Debug = TooManyMsg
+        ' The client's names: Lv1/Lv5 and Debug_Level_5 are the levels 1 and 5 they name.
+        Normal = Msg
+        Information = Msg
+        CurrentStatus = Msg
+        PC_Panel_Info = Msg
+        PC_Panel_UI = Msg
+        Lv1_ErrorMustDo = isError
+        Lv5_TestLogShow = Msg
+        Debug_Level_5 = Msg
+        WARN = LogLevel_1
     End Enum
     Public Enum DashBoardShowFormType
         Show_None = 0
@@ -82,6 +92,12 @@ Partial Public Class PublicFunction
     Public Enum debugType
         Log_Error = 1
         Log_Info = 2
+        ' The client's names.
+        err = Log_Error
+        L1Message = Log_Info
+        message = Log_Info
+        TimerAction = Log_Info
+        showType_onlyForDebug = Log_Info
     End Enum
 
     Public Enum ActionLogType
@@ -95,6 +111,10 @@ Partial Public Class PublicFunction
         None = 0
         Had_Delete = 1
         Had_Rename = 2
+        ' The client's names: too many deletes, and renames that change file extensions.
+        Normal = None
+        TooManyDeleteEvent_Warning = Had_Delete
+        FileExtChangeWarning_Warning = Had_Rename
     End Enum
 
 #End Region

@@ -34,7 +34,8 @@ Partial Public Class PublicFunction
     Public Function IsConnectionToWWW(Optional ByVal CheckUrl As String = "") As Boolean
         Dim check As New AsusNatThread
         check.PF = Me
-        Return check.CheckNet(If(CheckUrl, ""))
+        LastConnectionToWWW = check.CheckNet(If(CheckUrl, ""))
+        Return LastConnectionToWWW.Value
     End Function
 
 End Class
