@@ -1304,7 +1304,7 @@ Module TimerActionModule
         If PF.Get_SG_URL_Rem = False Then
             PF.RegkeyServiceGatewayURL = ""
         End If
-        SAPI.GA_SendEvent(GA_EventAction.Logout, "")
+        SAPI.GA_SendEvent(ServerAPI.GA_EventAction.Logout, "")
         Try
             MySyncFolderLoader.NotifyIcon_Panel.Visible = False
         Catch ex As Exception
@@ -1425,7 +1425,7 @@ Module TimerActionModule
                     PF.debugLog("UpdateRansomwareDownload File download OK, file File Chck OK!", LogLevel.PC_Panel_Info)
                 Else
                     PF.debugLog("UpdateRansomwareDownload File download sign Error, pass run!", LogLevel.PC_Panel_UI)
-                    SAPI.GA_SendEvent(GA_EventAction.Ransomware_Update_Err, "")
+                    SAPI.GA_SendEvent(ServerAPI.GA_EventAction.Ransomware_Update_Err, "")
                     File.Delete(RansomwareList_Temp_Path)
                     PF.debugLog("UpdateRansomwareDownload File download sign Error, delete file!", LogLevel.PC_Panel_Info)
                     NeedUpdate = False
