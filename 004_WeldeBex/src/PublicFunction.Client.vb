@@ -488,7 +488,8 @@ Partial Public Class PublicFunction
 #Region "Processes"
     ''' <summary>
     ''' Starts the engine (ServiceAPFileName in WorkFolder); ReStart stops a running one first, else
-    ''' a running one is kept. Under Mono the launcher named like the engine runs it when present.
+    ''' a running one is kept. A launcher named like the engine without .exe (Mono's runtime, so that
+    ''' the process carries the engine's name) runs it when present.
     ''' </summary>
     Public Sub RunBackupService(ByVal ReStart As Boolean)
         Try
@@ -499,8 +500,8 @@ Partial Public Class PublicFunction
             End If
             Dim launcher As String = WorkFolder & ServiceAPFileNameWithoutDotEXE
             Dim p As New ProcessStartInfo(WorkFolder & ServiceAPFileName)
-            If Type.GetType("Mono.Runtime") IsNot Nothing AndAlso File.Exists(launcher) Then p = New ProcessStartInfo(launcher, ServiceAPFileName)
-            p.WorkingDirectory = WorkFolder
+            If File.Exists(launcher) Then p = New ProcessStartInfo(launcher, ServiceAPFileName)
+            p.WorkingDirectory = WorkFolder.TrimEnd("\"c)
             p.UseShellExecute = False
             Process.Start(p)
         Catch ex As Exception
