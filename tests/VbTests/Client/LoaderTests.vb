@@ -1,0 +1,101 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports EvbeRen
+Imports Microsoft.Win32
+Imports WeldeBex
+Imports Xunit
+
+Namespace Client
+
+    ''' <summary>
+    ''' The tray form as MainClass.Main runs it: shown, then pumped while exitFlag is True. Sign-in
+    ''' windows it opens are seen and closed by a timer of the test. The stored credentials it
+    ''' reads are put back afterwards.
+    ''' </summary>
+    Public Class LoaderTests
+        Implements IDisposable
+
+        Private Const SettingsKey As String = "SOFTWARE\OBSAZA\OmniStore\YoStore"
+        Private ReadOnly Saved As New Dictionary(Of String, Object)
+        Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "loadertest-" & Guid.NewGuid().ToString("N"))
+
+        Public Sub New()
+            Using k As RegistryKey = Registry.CurrentUser.CreateSubKey(SettingsKey)
+                For Each n As String In {"USERID", "USERPASSWORD"}
+                    Saved(n) = k.GetValue(n)
+                Next
+            End Using
+            Directory.CreateDirectory(Folder)
+            PublicModule.PF = PublicFunction.GetPF(CStr(200809170900L), Folder)
+            PublicModule.exitFlag = True
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Using k As RegistryKey = Registry.CurrentUser.CreateSubKey(SettingsKey)
+                For Each kv In Saved
+                    If kv.Value Is Nothing Then k.DeleteValue(kv.Key, False) Else k.SetValue(kv.Key, kv.Value)
+                Next
+            End Using
+        End Sub
+
+        ''' <summary>Pumps messages until exitFlag turns False, done is set, or 20 seconds pass.</summary>
+        Private Shared Sub Pump(ByVal done As Func(Of Boolean))
+            Dim until As Date = Now.AddSeconds(20)
+            Do While PublicModule.exitFlag AndAlso Not done() AndAlso Now < until
+                Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            Loop
+        End Sub
+
+        ''' <summary>Closes (Cancel) the first LoginForm that opens and hands back the step it was opened at.</summary>
+        Private Shared Function CloseLoginWhenShown(ByVal seen As List(Of LoginForm.LoginStepType)) As Timer
+            Dim t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms
+                                       If TypeOf f Is LoginForm Then
+                                           t.Stop()
+                                           seen.Add(CType(f, LoginForm).OpenShowStepType)
+                                           f.Close()
+                                           Exit For
+                                       End If
+                                   Next
+                               End Sub
+            t.Start()
+            Return t
+        End Function
+
+        <Fact>
+        Public Sub WithoutStoredCredentials_TheStartAsksForLogin_AndCancelEndsTheProgram()
+            PublicModule.PF.USERID = ""
+            PublicModule.PF.userPassword = ""
+            Dim seen As New List(Of LoginForm.LoginStepType)
+            CloseLoginWhenShown(seen)
+
+            Dim loader As New MySyncFolderLoader
+            loader.Show()
+            Pump(Function() False)
+
+            Assert.Equal({LoginForm.LoginStepType.None}, seen.ToArray())
+            Assert.False(PublicModule.exitFlag)
+            Assert.False(MySyncFolderLoader.NotifyIcon_Panel.Visible)
+        End Sub
+
+        <Theory>
+        <InlineData("", LoginForm.LoginStepType.OTP)>
+        <InlineData("V1", LoginForm.LoginStepType.MFA)>
+        Public Sub OtpBalloon_OpensLoginAtTheStepTheLastSignInAsked(ByVal validateid As String, ByVal expected As LoginForm.LoginStepType)
+            Dim loader As New MySyncFolderLoader
+            Dim rtr As New ServerAPI_AAA.RequestToken_Return With {.validateid = validateid, .UID = "a@x.io"}
+            GetType(MySyncFolderLoader).GetField("LastRTR", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(loader, rtr)
+            Dim seen As New List(Of LoginForm.LoginStepType)
+            PublicModule.SAPI = ServerAPI.GetServerAPI(PublicModule.PF, False, "")
+            CloseLoginWhenShown(seen)
+
+            MySyncFolderLoader.NotifyIcon_Panel.Tag = "OTP"
+            GetType(MySyncFolderLoader).GetMethod("NotifyIcon_Panel_BalloonTipClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(loader, {Nothing, EventArgs.Empty})
+
+            Assert.Equal({expected}, seen.ToArray())
+        End Sub
+    End Class
+End Namespace
