@@ -1765,8 +1765,8 @@ namespace PanelForm
             try
             {
                 hideSetup();
-                this.Hide();
                 this.ShowInTaskbar = false;
+                this.Hide();
                 isSupport = false;
 
             }
