@@ -20,12 +20,13 @@ Partial Public Class PublicFunction
         Error2 = isError
         Info = Msg
         Debug = TooManyMsg
-        ' The client's names: Lv1/Lv5 and Debug_Level_5 are the levels 1 and 5 they name.
+        ' The client's names: PC_Panel_UI logs the tray's failures; Lv1, Lv5 and Debug_Level_5 are
+        ' the levels 1 and 5 they name.
         Normal = Msg
         Information = Msg
         CurrentStatus = Msg
         PC_Panel_Info = Msg
-        PC_Panel_UI = Msg
+        PC_Panel_UI = LogLevel_1
         Lv1_ErrorMustDo = isError
         Lv5_TestLogShow = Msg
         Debug_Level_5 = Msg

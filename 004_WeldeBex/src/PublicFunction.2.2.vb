@@ -461,7 +461,7 @@ Partial Public Class PublicFunction
 
     Public ReadOnly Property SyncLastSyncTime() As String
         Get
-            Dim SyncLastSyncTimeString As String = GetSettingValue("SyncLastSyncTime", "", False)
+            Dim SyncLastSyncTimeString As String = GetCurrentUserValue("SOFTWARE\OBSAZA\OmniStore\YoStore\" & GetUID & "\Stat", "LastSyncTime", "")
             If IsDate(SyncLastSyncTimeString) Then
                 If DateDiff(DateInterval.Day, CDate(SyncLastSyncTimeString), CDate("1970/1/1")) > 1 Then
                     SyncLastSyncTimeString = ""

@@ -185,37 +185,31 @@ Partial Public Class PublicFunction
         End Set
     End Property
 
-    ''' <summary>The refresh ticket of a gateway or Keycloak sign-in, stored encrypted.</summary>
+    ''' <summary>The client's names of the sign-in values ServerAPI stores (OpenID*, LastToken).</summary>
     Public Property NATT_RegReflashTicket() As String
         Get
-            Return GetSettingValue("NATT_RegReflashTicket", "")
+            Return OpenID2_RequestReflashToekn
         End Get
         Set(ByVal value As String)
-            SetSettingValue("NATT_RegReflashTicket", value)
+            OpenID2_RequestReflashToekn = value
         End Set
     End Property
 
-    Public Property NATT_KeyCloakLoginReturn() As String
-        Get
-            Return GetSettingValue("NATT_KeyCloakLoginReturn", "")
-        End Get
+    Public WriteOnly Property NATT_KeyCloakLoginReturn() As String
         Set(ByVal value As String)
-            SetSettingValue("NATT_KeyCloakLoginReturn", value)
+            OpenID_KeyCloakLoginReturn = value
         End Set
     End Property
 
-    Public Property NATT_LastToken() As String
-        Get
-            Return GetSettingValue("NATT_LastToken", "")
-        End Get
+    Public WriteOnly Property NATT_LastToken() As String
         Set(ByVal value As String)
-            SetSettingValue("NATT_LastToken", value)
+            LastToken = value
         End Set
     End Property
 
     Public ReadOnly Property NATT_RequestTokenReturn() As String
         Get
-            Return GetSettingValue("NATT_RequestTokenReturn", "")
+            Return OpenID_RequestReturn
         End Get
     End Property
 
@@ -345,7 +339,7 @@ Partial Public Class PublicFunction
 
     Public ReadOnly Property Sync_LastSyncTime() As String
         Get
-            Return GetUserValue("\Stat", "LastSyncTime", "")
+            Return SyncLastSyncTime
         End Get
     End Property
 
