@@ -1,0 +1,151 @@
+Imports System.IO
+Imports System.Net.Security
+Imports System.Net.Sockets
+Imports System.Security.Cryptography
+Imports System.Text
+Imports System.Threading
+Imports Microsoft.Win32
+Imports EvbeRen
+Imports WeldeBex
+Imports Xunit
+
+Namespace Client
+''' <summary>
+''' The client's update jobs: UpdateClass's check, FormPopup's download and its checks, and the
+''' size and MD5 rules of the extension-list download. Feed and files come from a
+''' FixedReplyServer; the feed URL is set the way the client sets a private client's update
+''' server. Under Mono the HttpClientHandler the check uses trusts only the user's certificate
+''' store (PF.SetPassSslError reaches WebClient, not HttpClient), so the server's certificate is
+''' trusted there for the test, as the settings step trusts the stand-in server's. The settings in
+''' HKCU are put back afterwards.
+''' </summary>
+Public Class UpdateTests
+    Implements IDisposable
+
+    Private Const SettingsKey As String = "SOFTWARE\OBSAZA\OmniStore\YoStore"
+    Private ReadOnly Saved As New Dictionary(Of String, Object)
+    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "updtest-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly Server As New FixedReplyServer
+    Private ReadOnly Trusted As Mono.Security.X509.X509Certificate
+
+    Public Sub New()
+        Using k As RegistryKey = Registry.CurrentUser.CreateSubKey(SettingsKey)
+            For Each n As String In k.GetValueNames()
+                Saved(n) = k.GetValue(n)
+            Next
+        End Using
+        Directory.CreateDirectory(Folder)
+        PublicModule.PF = PublicFunction.GetPF(CStr(200809170900L), Folder)
+        PublicModule.PF.UseProxy = "N"
+        PublicModule.PF.SetSettingValue("servicePortalURL", Server.Url)
+        PublicModule.PF.SetPassSslError(Server.Url)
+        PublicModule.SAPI = ServerAPI.GetServerAPI(PublicModule.PF, False, "")
+        Dim u As New Uri(Server.Url)
+        Dim raw As Byte() = Nothing
+        Using c As New TcpClient(u.Host, u.Port)
+            Using s As New SslStream(c.GetStream(), False, Function(o, cert, ch, e)
+                                                               raw = cert.GetRawCertData()
+                                                               Return True
+                                                           End Function)
+                s.AuthenticateAsClient(u.Host)
+            End Using
+        End Using
+        Trusted = New Mono.Security.X509.X509Certificate(raw)
+        Mono.Security.X509.X509StoreManager.NewCurrentUser.TrustedRoot.Import(Trusted)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Mono.Security.X509.X509StoreManager.NewCurrentUser.TrustedRoot.Remove(Trusted)
+        Server.Dispose()
+        Using k As RegistryKey = Registry.CurrentUser.CreateSubKey(SettingsKey)
+            For Each n As String In k.GetValueNames()
+                If Not Saved.ContainsKey(n) Then k.DeleteValue(n)
+            Next
+            For Each kv In Saved
+                k.SetValue(kv.Key, kv.Value)
+            Next
+        End Using
+        Try
+            Directory.Delete(Folder, True)
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    Private Shared Function Md5Hex(ByVal data As Byte()) As String
+        Return BitConverter.ToString(MD5.Create().ComputeHash(data)).Replace("-", "").ToLowerInvariant()
+    End Function
+
+    <Fact>
+    Public Sub CheckUpdate_AsksOverHttps_WithTheUserAndVersion_AndTheUsersOwnCheckMarked()
+        Server.Reply("/feed/?id=U1&v=" & Windows.Forms.Application.ProductVersion & "&r=1", "")
+        Dim uc As New UpdateClass(Folder) With {.Uid = "U1", .UpdateByUser = True}
+        uc.rss_update_url = Server.Url.Replace("https://", "http://") & "/feed/?id=%aid%&v=%version%"
+
+        Assert.Equal(UpdateClass.CheckUpdate_Return.AlreadyLatestVersion, uc.CheckUpdate())
+        Assert.Single(Server.RequestsTo("/feed/?id=U1&v=" & Windows.Forms.Application.ProductVersion & "&r=1"))
+    End Sub
+
+    ' An offered version's link is read with the key literal the code holds (empty); no link
+    ' decrypts with it, so the offer ends on the check's error path.
+    <Theory>
+    <InlineData("", UpdateClass.CheckUpdate_Return.AlreadyLatestVersion)>
+    <InlineData("<rss version=""2.0""><channel><title>updates</title></channel></rss>", UpdateClass.CheckUpdate_Return.AlreadyLatestVersion)>
+    <InlineData("<rss version=""2.0""><channel><item><link>q83vASNFZ4mrze8BI0VniQ==</link><guid>9.0.0.0</guid><description></description></item></channel></rss>", UpdateClass.CheckUpdate_Return.HadError)>
+    <InlineData("<html><body>not a feed", UpdateClass.CheckUpdate_Return.HadError)>
+    Public Sub CheckUpdate_ReadsTheFeedAnswer(ByVal feed As String, ByVal expected As UpdateClass.CheckUpdate_Return)
+        Server.Reply("/gus/AWS/awssync4win/", feed)
+        Dim uc As New UpdateClass(Folder) With {.rss_update_url = Server.Url & "/gus/AWS/awssync4win/"}
+
+        Assert.Equal(expected, uc.CheckUpdate())
+        Assert.False(uc.UpdateCheck_Yes)
+        Assert.Equal("", uc.UpdateDownloadUrl)
+    End Sub
+
+    <Fact>
+    Public Sub Download_FromTheUpdatePopup_ThatFailsItsChecks_IsDeleted()
+        Server.Reply("/files/setup.exe", "MZ an installer with no signature")
+        Dim checker As New UpdateClass(Folder) With {.UpdateDownloadSize = "5", .UpdateDownloadMD5 = Md5Hex(Encoding.UTF8.GetBytes("another file"))}
+        GetType(FormPopup).Assembly.GetType("EvbeRen.TimerActionModule").GetField("updateChecker").SetValue(Nothing, checker)
+        Dim dir As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), PublicModule.PF.ProductFullName)
+        Directory.CreateDirectory(dir)
+        Dim target As String = Path.Combine(dir, "Briveria Webstorage Upate.exe")
+        Dim deleted As New ManualResetEvent(False)
+        Using watcher As New FileSystemWatcher(dir, "Briveria Webstorage Upate.exe")
+            AddHandler watcher.Deleted, Sub(s, e) deleted.Set()
+            watcher.EnableRaisingEvents = True
+            Using popup As New FormPopup With {.PF = PublicModule.PF}
+                popup.Download_New_Version(Server.Url & "/files/setup.exe")
+                Assert.True(deleted.WaitOne(TimeSpan.FromSeconds(30)), "the downloaded file was not deleted")
+            End Using
+        End Using
+
+        Assert.Single(Server.RequestsTo("/files/setup.exe"))
+        Assert.False(File.Exists(target))
+    End Sub
+
+    <Fact>
+    Public Sub UpdateFileCheck_RefusesAFileWithNoSignature_EvenWithTheRightSizeAndMd5()
+        Dim data As Byte() = Encoding.UTF8.GetBytes("MZ an installer with no signature")
+        Dim file As String = Path.Combine(Folder, "setup.exe")
+        IO.File.WriteAllBytes(file, data)
+        Dim checker As New UpdateClass(Folder) With {.UpdateDownloadSize = CStr(data.Length), .UpdateDownloadMD5 = Md5Hex(data)}
+
+        Assert.False(checker.CheckFileIsRightWithUpdateInfo(file))
+    End Sub
+
+    <Theory>
+    <InlineData(0, False, True)>
+    <InlineData(1, False, False)>
+    <InlineData(0, True, False)>
+    Public Sub ExtensionListCheck_NeedsTheFeedsSizeAndMd5(ByVal sizeOff As Integer, ByVal otherMd5 As Boolean, ByVal expected As Boolean)
+        Dim data As Byte() = Encoding.UTF8.GetBytes(".locky" & vbLf & ".crypt" & vbLf)
+        Dim file As String = Path.Combine(Folder, "RansomwareList.txt")
+        IO.File.WriteAllBytes(file, data)
+        Dim info As New UpdateRansomwareClass.CheckUpdate_Return With {
+            .UpdateDownloadSize = CStr(data.Length + sizeOff),
+            .UpdateDownloadMD5 = If(otherMd5, Md5Hex(Encoding.UTF8.GetBytes(".other" & vbLf)), Md5Hex(data))}
+
+        Assert.Equal(expected, New UpdateRansomwareClass(Folder).CheckFileIsRightWithUpdateInfo(file, info, True))
+    End Sub
+End Class
+End Namespace
