@@ -14,6 +14,8 @@ Partial Public Class LoginForm
     ''' </summary>
     Private Sub LoginForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         Me.UseWaitCursor = False
+        ' The session check must not tick on a closed form.
+        If LoginTimer IsNot Nothing Then LoginTimer.Stop()
         If CloseFlag = False Then
             Me.DialogResult = DialogResult.Cancel
         End If

@@ -72,9 +72,10 @@ Namespace Client
             Dim seen As New List(Of LoginForm.LoginStepType)
             CloseLoginWhenShown(seen)
 
-            Dim loader As New MySyncFolderLoader
-            loader.Show()
-            Pump(Function() False)
+            Using loader As New MySyncFolderLoader
+                loader.Show()
+                Pump(Function() False)
+            End Using
 
             Assert.Equal({LoginForm.LoginStepType.None}, seen.ToArray())
             Assert.False(PublicModule.exitFlag)
@@ -85,17 +86,18 @@ Namespace Client
         <InlineData("", LoginForm.LoginStepType.OTP)>
         <InlineData("V1", LoginForm.LoginStepType.MFA)>
         Public Sub OtpBalloon_OpensLoginAtTheStepTheLastSignInAsked(ByVal validateid As String, ByVal expected As LoginForm.LoginStepType)
-            Dim loader As New MySyncFolderLoader
-            Dim rtr As New ServerAPI_AAA.RequestToken_Return With {.validateid = validateid, .UID = "a@x.io"}
-            GetType(MySyncFolderLoader).GetField("LastRTR", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(loader, rtr)
-            Dim seen As New List(Of LoginForm.LoginStepType)
-            PublicModule.SAPI = ServerAPI.GetServerAPI(PublicModule.PF, False, "")
-            CloseLoginWhenShown(seen)
+            Using loader As New MySyncFolderLoader
+                Dim rtr As New ServerAPI_AAA.RequestToken_Return With {.validateid = validateid, .UID = "a@x.io"}
+                GetType(MySyncFolderLoader).GetField("LastRTR", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(loader, rtr)
+                Dim seen As New List(Of LoginForm.LoginStepType)
+                PublicModule.SAPI = ServerAPI.GetServerAPI(PublicModule.PF, False, "")
+                CloseLoginWhenShown(seen)
 
-            MySyncFolderLoader.NotifyIcon_Panel.Tag = "OTP"
-            GetType(MySyncFolderLoader).GetMethod("NotifyIcon_Panel_BalloonTipClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(loader, {Nothing, EventArgs.Empty})
+                MySyncFolderLoader.NotifyIcon_Panel.Tag = "OTP"
+                GetType(MySyncFolderLoader).GetMethod("NotifyIcon_Panel_BalloonTipClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(loader, {Nothing, EventArgs.Empty})
 
-            Assert.Equal({expected}, seen.ToArray())
+                Assert.Equal({expected}, seen.ToArray())
+            End Using
         End Sub
     End Class
 End Namespace
