@@ -172,9 +172,12 @@ Partial Class AWSNPSetting
         Dim page As LidorSystems.IntegralUI.Containers.TabPage
         For Each page In New LidorSystems.IntegralUI.Containers.TabPage() {Me.TabPage_General, Me.TabPage_Status, Me.TabPage_Sync, Me.TabPage_Backup, Me.TabPage_Collaboration, Me.TabPage_Team, Me.TabPage_Business}
             page.BackColor = System.Drawing.Color.White
-            page.AutoScroll = True
             page.Size = New System.Drawing.Size(652, 480)
         Next
+        'The pages whose "H" group boxes can be shown below the others scroll.
+        Me.TabPage_General.AutoScroll = True
+        Me.TabPage_Sync.AutoScroll = True
+        Me.TabPage_Backup.AutoScroll = True
         Me.TabPage_General.Name = "TabPage_General" : Me.TabPage_General.Text = "General"
         Me.TabPage_Status.Name = "TabPage_Status" : Me.TabPage_Status.Text = "Status"
         Me.TabPage_Sync.Name = "TabPage_Sync" : Me.TabPage_Sync.Text = "Sync"
