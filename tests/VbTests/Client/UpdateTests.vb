@@ -1,5 +1,5 @@
 Imports System.IO
-Imports System.Net.Security
+Imports System.Net
 Imports System.Net.Sockets
 Imports System.Security.Cryptography
 Imports System.Text
@@ -11,13 +11,88 @@ Imports Xunit
 
 Namespace Client
 ''' <summary>
+''' An HTTPS listener on 127.0.0.1 that answers each path (with its query) with its fixed reply,
+''' and "" to any other, and keeps the paths asked for. Under Mono the HttpClientHandler the
+''' update check uses trusts only the user's certificate store (PF.SetPassSslError reaches
+''' WebClient, not HttpClient), so its certificate, whose subject is its own, is trusted there
+''' while it runs, as the settings step trusts the stand-in server's.
+''' </summary>
+Public Class FeedServer
+    Implements IDisposable
+
+    Public ReadOnly Url As String
+    Private ReadOnly Asked As New List(Of String)
+    Private ReadOnly Replies As New Dictionary(Of String, String)
+    Private ReadOnly Listener As New HttpListener()
+    Private ReadOnly CertFiles As String()
+    Private ReadOnly Trusted As Mono.Security.X509.X509Certificate
+
+    Public Sub New()
+        Dim probe As New TcpListener(IPAddress.Loopback, 0)
+        probe.Start()
+        Dim port As Integer = CType(probe.LocalEndpoint, IPEndPoint).Port
+        probe.Stop()
+        ' Mono's HttpListener takes its HTTPS certificate from <port>.cer/.pvk in this folder.
+        Dim certDir As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), ".mono", "httplistener")
+        Directory.CreateDirectory(certDir)
+        CertFiles = {Path.Combine(certDir, port & ".cer"), Path.Combine(certDir, port & ".pvk")}
+        Using p As Process = Process.Start(New ProcessStartInfo("makecert", "-r -n ""CN=127.0.0.1, OU=update feed " & port & """ -sv """ & CertFiles(1) & """ """ & CertFiles(0) & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+        End Using
+        Trusted = New Mono.Security.X509.X509Certificate(File.ReadAllBytes(CertFiles(0)))
+        Mono.Security.X509.X509StoreManager.NewCurrentUser.TrustedRoot.Import(Trusted)
+        Url = "https://127.0.0.1:" & port
+        Listener.Prefixes.Add(Url & "/")
+        Listener.Start()
+        Listener.BeginGetContext(AddressOf Answer, Nothing)
+    End Sub
+
+    Public Sub Reply(ByVal pathAndQuery As String, ByVal body As String)
+        SyncLock Replies
+            Replies(pathAndQuery) = body
+        End SyncLock
+    End Sub
+
+    Public Function AskedFor(ByVal pathAndQuery As String) As Integer
+        SyncLock Replies
+            Return Asked.FindAll(Function(a) a = pathAndQuery).Count
+        End SyncLock
+    End Function
+
+    Private Sub Answer(ByVal ar As IAsyncResult)
+        Dim ctx As HttpListenerContext
+        Try
+            ctx = Listener.EndGetContext(ar)
+        Catch ex As Exception
+            Return
+        End Try
+        Listener.BeginGetContext(AddressOf Answer, Nothing)
+        Dim body As String = ""
+        SyncLock Replies
+            Asked.Add(ctx.Request.Url.PathAndQuery)
+            If Not Replies.TryGetValue(ctx.Request.Url.PathAndQuery, body) Then body = ""
+        End SyncLock
+        Dim b As Byte() = Encoding.UTF8.GetBytes(body)
+        ctx.Response.ContentLength64 = b.Length
+        ctx.Response.OutputStream.Write(b, 0, b.Length)
+        ctx.Response.Close()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Listener.Close()
+        Mono.Security.X509.X509StoreManager.NewCurrentUser.TrustedRoot.Remove(Trusted)
+        For Each f As String In CertFiles
+            File.Delete(f)
+        Next
+    End Sub
+End Class
+
+''' <summary>
 ''' The client's update jobs: UpdateClass's check, FormPopup's download and its checks, and the
-''' size and MD5 rules of the extension-list download. Feed and files come from a
-''' FixedReplyServer; the feed URL is set the way the client sets a private client's update
-''' server. Under Mono the HttpClientHandler the check uses trusts only the user's certificate
-''' store (PF.SetPassSslError reaches WebClient, not HttpClient), so the server's certificate is
-''' trusted there for the test, as the settings step trusts the stand-in server's. The settings in
-''' HKCU are put back afterwards.
+''' size and MD5 rules of the extension-list download. Feed and files come from a FeedServer;
+''' the feed URL is set the way the client sets a private client's update server. The settings
+''' in HKCU are put back afterwards.
 ''' </summary>
 Public Class UpdateTests
     Implements IDisposable
@@ -25,8 +100,7 @@ Public Class UpdateTests
     Private Const SettingsKey As String = "SOFTWARE\OBSAZA\OmniStore\YoStore"
     Private ReadOnly Saved As New Dictionary(Of String, Object)
     Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "updtest-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly Server As New FixedReplyServer
-    Private ReadOnly Trusted As Mono.Security.X509.X509Certificate
+    Private ReadOnly Server As New FeedServer
 
     Public Sub New()
         Using k As RegistryKey = Registry.CurrentUser.CreateSubKey(SettingsKey)
@@ -38,24 +112,10 @@ Public Class UpdateTests
         PublicModule.PF = PublicFunction.GetPF(CStr(200809170900L), Folder)
         PublicModule.PF.UseProxy = "N"
         PublicModule.PF.SetSettingValue("servicePortalURL", Server.Url)
-        PublicModule.PF.SetPassSslError(Server.Url)
         PublicModule.SAPI = ServerAPI.GetServerAPI(PublicModule.PF, False, "")
-        Dim u As New Uri(Server.Url)
-        Dim raw As Byte() = Nothing
-        Using c As New TcpClient(u.Host, u.Port)
-            Using s As New SslStream(c.GetStream(), False, Function(o, cert, ch, e)
-                                                               raw = cert.GetRawCertData()
-                                                               Return True
-                                                           End Function)
-                s.AuthenticateAsClient(u.Host)
-            End Using
-        End Using
-        Trusted = New Mono.Security.X509.X509Certificate(raw)
-        Mono.Security.X509.X509StoreManager.NewCurrentUser.TrustedRoot.Import(Trusted)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Mono.Security.X509.X509StoreManager.NewCurrentUser.TrustedRoot.Remove(Trusted)
         Server.Dispose()
         Using k As RegistryKey = Registry.CurrentUser.CreateSubKey(SettingsKey)
             For Each n As String In k.GetValueNames()
@@ -82,7 +142,7 @@ Public Class UpdateTests
         uc.rss_update_url = Server.Url.Replace("https://", "http://") & "/feed/?id=%aid%&v=%version%"
 
         Assert.Equal(UpdateClass.CheckUpdate_Return.AlreadyLatestVersion, uc.CheckUpdate())
-        Assert.Single(Server.RequestsTo("/feed/?id=U1&v=" & Windows.Forms.Application.ProductVersion & "&r=1"))
+        Assert.Equal(1, Server.AskedFor("/feed/?id=U1&v=" & Windows.Forms.Application.ProductVersion & "&r=1"))
     End Sub
 
     ' An offered version's link is read with the key literal the code holds (empty); no link
@@ -119,7 +179,7 @@ Public Class UpdateTests
             End Using
         End Using
 
-        Assert.Single(Server.RequestsTo("/files/setup.exe"))
+        Assert.Equal(1, Server.AskedFor("/files/setup.exe"))
         Assert.False(File.Exists(target))
     End Sub
 
