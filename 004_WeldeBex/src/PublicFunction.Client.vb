@@ -545,7 +545,7 @@ Partial Public Class PublicFunction
     ''' <summary>Clears a stored gateway that holds an error mark or no host.</summary>
     Public Sub Clear_ErrEmpty_RegkeyServiceGatewayURL()
         Dim url As String = RegkeyServiceGatewayURL.Trim
-        If url = "ERR" OrElse url.TrimEnd("/"c).EndsWith("://") Then RegkeyServiceGatewayURL = ""
+        If url = "ERR" OrElse url.TrimEnd("/"c).EndsWith(":") Then RegkeyServiceGatewayURL = ""
     End Sub
 
     ''' <summary>A handler with the proxy of the settings: "N" none, "A" the system's, else ProxyUrl.</summary>
