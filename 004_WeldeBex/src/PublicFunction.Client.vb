@@ -436,6 +436,16 @@ Partial Public Class PublicFunction
         End Try
     End Function
 
+    ''' <summary>Takes a backup rule ("0") out of the BackupRule key the engine reads.</summary>
+    Private Sub Backup_DelEngineRule(ByVal RuleString As String)
+        If GetUserValue("\BackupRule", RuleString, "") <> "0" Then Exit Sub
+        Try
+            OpenCurrentUserReg(USER_KEY & GetUID & "\BackupRule", True).DeleteValue(RuleString, False)
+        Catch ex As Exception
+            debugLog2("PublicFunction", "Backup_DelEngineRule Error:" & ex.Message, LogLevel.isError)
+        End Try
+    End Sub
+
     ''' <summary>Whether the path lies on a fixed local disk.</summary>
     Public Function Backup_IsLocalDiskPath(ByVal inPath As String) As Boolean
         Try

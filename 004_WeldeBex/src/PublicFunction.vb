@@ -526,6 +526,7 @@ Partial Public Class PublicFunction
     ''' </summary>
     Public Function Backup_DelRule(ByRef RuleString As String) As Boolean
         Backup_FixPath(RuleString)
+        Backup_DelEngineRule(RuleString)
         ExecuteNonQuery("Delete from ExcludeRuleTable Where BelongToRuleId In (Select Id From RuleTable Where LOWER(FullPath) = '" & RuleString.ToLower.Replace("'", "''") & "')")
         ' SQLite LIKE ignores ASCII case and treats % and _ in the path as wildcards, so it can
         ' match more than the exact delete above.

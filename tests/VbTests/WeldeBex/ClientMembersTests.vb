@@ -14,7 +14,7 @@ Public Class ClientMembersTests
     End Sub
 
     <Fact>
-    Public Sub BackupAddRule_ListsTheRule_KeepsTheOthers_AndHandsItToTheEngineAsABackup()
+    Public Sub BackupRules_AddedAreListedWithTheOthers_AndAddedOrDeletedReachTheEnginesKey()
         F.PF.TempUID = "clienttest-" & Guid.NewGuid().ToString("N")
         Dim first As String = "C:\ClientTest\Docs", second As String = "C:\ClientTest\Photos"
         Try
@@ -26,6 +26,11 @@ Public Class ClientMembersTests
             Assert.Contains(second.ToUpper, listed)
             Dim engineKey As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\OBSAZA\OmniStore\YoStore\" & F.PF.TempUID & "\BackupRule")
             Assert.Equal("0", CStr(engineKey.GetValue(second)))
+
+            F.PF.Backup_DelRule(second)
+            Assert.DoesNotContain(second.ToUpper, F.PF.Backup_GetRuleListFromRuletable().GetValueList().Cast(Of String)().Select(Function(x) x.ToUpper))
+            Assert.Null(Registry.CurrentUser.OpenSubKey("SOFTWARE\OBSAZA\OmniStore\YoStore\" & F.PF.TempUID & "\BackupRule").GetValue(second))
+            Assert.Equal("0", CStr(engineKey.GetValue(first)))
         Finally
             F.PF.Backup_DelRule(first)
             F.PF.Backup_DelRule(second)
