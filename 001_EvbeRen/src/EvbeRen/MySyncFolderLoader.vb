@@ -132,8 +132,12 @@ Public Class MySyncFolderLoader
     Private Sub Timer_UpdateCheck_Tick(sender As Object, e As EventArgs) Handles Timer_UpdateCheck.Tick
         Timer_UpdateCheck.Stop()
         Timer_UpdateCheck.Interval = 24 * 3600 * 1000
-        UpdateCheck(NotifyIcon_Panel)
-        UpdateCheck_Ransomware(NotifyIcon_Panel)
+        Try
+            UpdateCheck(NotifyIcon_Panel)
+            UpdateCheck_Ransomware(NotifyIcon_Panel)
+        Catch ex As Exception
+            PF.debugLog2("Loader", "Timer_UpdateCheck_Tick error:" & ex.Message, PublicFunction.LogLevel.PC_Panel_UI)
+        End Try
         Timer_UpdateCheck.Start()
     End Sub
 
