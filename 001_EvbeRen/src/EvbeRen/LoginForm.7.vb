@@ -82,11 +82,9 @@ Partial Public Class LoginForm
         Return rv
     End Function
 
-    ''' <summary>The user's choice to remember the typed gateway URL; the step's own set-up of the box is not one.</summary>
+    ''' <summary>Whether the typed gateway URL is remembered (setting SGURLRem).</summary>
     Private Sub CheckBox_InputSG_RemSG_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox_InputSG_RemSG.CheckedChanged
-        If CheckBox_InputSG_RemSG.Focused Then
-            PF.Get_SG_URL_Rem = CheckBox_InputSG_RemSG.Checked
-        End If
+        PF.Get_SG_URL_Rem = CheckBox_InputSG_RemSG.Checked
     End Sub
 
     ''' <summary>
