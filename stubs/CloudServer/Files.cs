@@ -1,5 +1,5 @@
 // Part of the stand-in cloud server (stubs/CloudServer): the inforelay calls on folders and files
-// (browse, find, entry information, create, rename, move, remove, change sequences, sharing).
+// (browse, find, entry information, folder tree, create, rename, move, remove, change sequences, sharing).
 // Statuses: 0 done, 2 bad token, 214 name taken, 218 parent folder missing, 219 entry missing,
 // 245 the followed folder is gone (change sequence).
 using System.Text;
@@ -18,6 +18,7 @@ namespace CloudServer
             r.Add("/inforelay/browsefolder/", Auth(Browse));
             r.Add("/fsentry/browse/", Auth(Browse));
             r.Add("/find/propfind/", Auth(PropFind));
+            r.Add("/folder/tree/", Auth(Tree));
             r.Add("/fsentry/getentryinfo/", Auth(GetEntryInfo));
             r.Add("/fsentry/getentrypath/", Auth(GetEntryPath));
             r.Add("/fsentry/sumfoldersize/", Auth(SumFolderSize));
@@ -142,6 +143,18 @@ namespace CloudServer
             body.AddRange(shown.Select(e => EntryXml(e, a)));
             return Ok(r, a, "browse", body.ToArray());
         }
+
+        /// <summary>folder/tree: the subfolders of folderid, level levels deep, as entries/entry (folderid, display, entries).</summary>
+        static Task Tree(Req r, Account a)
+        {
+            var f = r.Store.Find(a, r.V("folderid"));
+            if (f == null || !f.IsFolder) return No(r, "tree", "219");
+            return Ok(r, a, "tree", TreeEntries(r, f, int.TryParse(r.V("level"), out var l) && l > 0 ? l : 1));
+        }
+
+        static XElement TreeEntries(Req r, Entry folder, int level) =>
+            new XElement("entries", r.Store.Children(folder).Where(e => e.IsFolder).OrderBy(e => e.Name, StringComparer.OrdinalIgnoreCase)
+                .Select(e => new XElement("entry", Req.E("folderid", e.Id), Req.E("display", B64(e.Name)), level > 1 ? TreeEntries(r, e, level - 1) : null)));
 
         static Task PropFind(Req r, Account a)
         {
