@@ -217,7 +217,7 @@ Public Module PublicModule
         SelectiveBusinessFolderList = New SortedList
         If projectspace_ListACLs_Return.AclLists Is Nothing Then Exit Sub
         For Each acl As ServerAPI.AclReturn In projectspace_ListACLs_Return.AclLists
-            SelectiveBusinessFolderList(acl.EntryNameOrAlias) = Not (rules.Contains(acl.EntryNameOrAlias & ":") AndAlso PF.OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore\" & PF.GetUID & "\BackupSetting\Business\Rule\" & acl.EntryNameOrAlias, False).GetValue("UnSyncBusinessRule", "") = "1")
+            SelectiveBusinessFolderList(acl.EntryNameOrAlias) = Not (rules.Cast(Of String).Any(Function(r) String.Equals(r, acl.EntryNameOrAlias & ":", StringComparison.OrdinalIgnoreCase)) AndAlso PF.OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore\" & PF.GetUID & "\BackupSetting\Business\Rule\" & acl.EntryNameOrAlias, False).GetValue("UnSyncBusinessRule", "") = "1")
         Next
     End Sub
 

@@ -94,12 +94,11 @@ Public Class SelectiveBusinessForm
         Else
             Try
                 Dim CNodes As TreeNodeCollection = PNode.Nodes
-                For Each key As String In New ArrayList(FolderList.Keys)
+                For Each Node As TreeNode In CNodes
                     Try
-                        ' Each key gets the state of the node its text before the first colon
-                        ' named, so the keys the list came with are the ones updated.
-                        Dim Node As TreeNode = CNodes.Item(key.Split(":"c)(0))
-                        If Node IsNot Nothing Then FolderList.Item(key) = Node.Checked
+                        ' Writes under the folder name plus a colon, so only keys of that form are
+                        ' updated; a SortedList adds any key it lacks.
+                        FolderList.Item(Node.Text & ":") = Node.Checked
                     Catch ex As Exception
                     End Try
                 Next

@@ -281,6 +281,31 @@ Namespace Client
             Assert.Equal("1 folders not synced", Ctl(Of Label)(f, "Label_AdvSyncSetting").Text)
         End Sub
 
+        ''' <summary>The project spaces the server listed: the one left unchecked is stored as not synced and read back so.</summary>
+        <Fact>
+        Public Sub SelectiveBusiness_StoresTheChoiceUnderTheListedNames_AndReadsItBack()
+            SignIn()
+            projectspace_ListACLs_Return = New ServerAPI.ListACLsReturn With {.state = "0", .AclLists = New List(Of ServerAPI.AclReturn) From {
+                New ServerAPI.AclReturn With {.EntryNameOrAlias = "ProjA", .EntryID = "501", .isFolder = True},
+                New ServerAPI.AclReturn With {.EntryNameOrAlias = "ProjB", .EntryID = "502", .isFolder = True}}}
+            Dim f As AWSNPSetting = OpenSettings()
+            AnswerDialogs(Sub(d)
+                              Dim tree As TreeView = Ctl(Of TreeView)(d, "TreeView_SelectiveSync")
+                              For Each n As TreeNode In tree.Nodes(0).Nodes
+                                  n.Checked = (n.Text = "ProjA")
+                              Next
+                              Click(d, "Button_SelectiveSyncOK_Click")
+                          End Sub)
+
+            Click(f, "Button_Sel_BusinessFolder_Click")
+
+            LoadSelectiveBusinessFolderList()
+            Assert.Equal({"ProjA", "ProjB"}, SelectiveBusinessFolderList.Keys.Cast(Of String)().ToArray())
+            Assert.True(CBool(SelectiveBusinessFolderList("ProjA")))
+            Assert.False(CBool(SelectiveBusinessFolderList("ProjB")))
+            Assert.False(SelectiveBusinessChangeFlag)
+        End Sub
+
         ''' <summary>The engine lists problem files under PF's root; codes it names are counted with a link to the details, others only counted.</summary>
         <Fact>
         Public Sub StatusTab_CountsTheProblemFilesTheEngineListedUnderPFsRoot()
