@@ -93,23 +93,25 @@ Public Module PublicModule
 
     ''' <summary>Shows a MsgDialog; OK opens inUrl.</summary>
     Public Function ShowMsgDialog(ByVal inTitle As String, ByVal inMsg As String, ByVal inLinkArea As Object, ByVal inUrl As String, ByVal inOK As String, ByVal inCancel As String, ByVal inOther As String) As Boolean
-        Using dlg As New MsgDialog With {.Show_Title = inTitle, .Show_Msg = inMsg, .Show_Button = inOK}
-            If inCancel <> "" Then dlg.Show_Button_Cancel = inCancel
-            ShowMsgDialog = (dlg.ShowDialog() = DialogResult.OK)
-        End Using
+        ShowMsgDialog = AskMsgDialog(inTitle, inMsg, inOK, inCancel)
         If ShowMsgDialog AndAlso inUrl <> "" Then OpenUrl(inUrl)
     End Function
 
     ''' <summary>Shows a MsgDialog about a new version; OK downloads it with a progress popup.</summary>
     Public Function ShowMsgDialog_Update(ByVal inTitle As String, ByVal inMsg As String, ByVal inLinkArea As Object, ByVal inUrl As String, ByVal inOK As String, ByVal inCancel As String, ByVal inOther As String) As Boolean
-        Using dlg As New MsgDialog With {.Show_Title = inTitle, .Show_Msg = inMsg, .Show_Button = inOK}
-            If inCancel <> "" Then dlg.Show_Button_Cancel = inCancel
-            ShowMsgDialog_Update = (dlg.ShowDialog() = DialogResult.OK)
-        End Using
+        ShowMsgDialog_Update = AskMsgDialog(inTitle, inMsg, inOK, inCancel)
         If ShowMsgDialog_Update AndAlso inUrl <> "" Then
             Dim progress As FormPopup = ShowPopupDialog(PF.ProductFullName, PF.GetWording("FileSystem_ProgressBar_Download_Title", True), "", 360, "", False)
             progress.Download_New_Version(inUrl, progress)
         End If
+    End Function
+
+    ''' <summary>Shows a MsgDialog with these texts; True when the user chose OK.</summary>
+    Private Function AskMsgDialog(ByVal inTitle As String, ByVal inMsg As String, ByVal inOK As String, ByVal inCancel As String) As Boolean
+        Using dlg As New MsgDialog With {.Show_Title = inTitle, .Show_Msg = inMsg, .Show_Button = inOK}
+            If inCancel <> "" Then dlg.Show_Button_Cancel = inCancel
+            Return dlg.ShowDialog() = DialogResult.OK
+        End Using
     End Function
 
     Public Function ShowPopupDialog(ByVal inTitle As String, ByVal inMsg As String, ByVal inNotShowAgain As String, ByVal inAutoCloseSec As Integer, ByVal inClickAction As String, ByVal inIsUpdate As Boolean) As FormPopup
