@@ -33,6 +33,20 @@ namespace CloudServer
 
         static string Password(Req r) => r.Has("hashpwd") ? r.V("hashpwd") : r.V("password");
 
+        /// <summary>The password as a private-cloud client sends it (symmetrypwd alone): Triple DES, ECB, PKCS7,
+        /// under the 24-character progkey of the same request, in Base64; "" when it can't be read.</summary>
+        static string FromSymmetry(string symm, string key)
+        {
+            if (key.Length != 24) return "";
+            try
+            {
+                using var des = TripleDES.Create();
+                des.Key = Encoding.ASCII.GetBytes(key);
+                return Encoding.UTF8.GetString(des.DecryptEcb(Convert.FromBase64String(symm), PaddingMode.PKCS7));
+            }
+            catch (Exception) { return ""; }
+        }
+
         static Task RequestServiceGateway(Req r)
         {
             lock (r.Store.Sync)
@@ -199,7 +213,7 @@ namespace CloudServer
         }
 
         /// <summary>requesttoken, obtaintoken and acquiretoken: password, refresh ticket, the symmetric password
-        /// kept from an earlier sign-in, or a still valid token; then the lock (505), captcha and OTP steps the account needs.</summary>
+        /// (kept from an earlier sign-in, or read with the request's progkey), or a still valid token; then the lock (505), captcha and OTP steps the account needs.</summary>
         static Task RequestToken(Req r)
         {
             string root = r.Root("aaa");
@@ -215,7 +229,7 @@ namespace CloudServer
                 else if (pwd != "")
                     ok = Store.PasswordMatches(a, pwd);
                 else if (symm != "")
-                    ok = a.SymmetryPwd != "" && symm == a.SymmetryPwd;
+                    ok = (a.SymmetryPwd != "" && symm == a.SymmetryPwd) || Store.PasswordMatches(a, FromSymmetry(symm, r.V("progkey")));
                 else
                     ok = last != "" && r.Store.AccountOfToken(last) == a;
                 if (!ok) return r.Reply(root, "2");
