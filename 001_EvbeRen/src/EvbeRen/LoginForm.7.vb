@@ -13,7 +13,8 @@ Partial Public Class LoginForm
         Dim data As New NameValueCollection
         Select Case inRTR.RequestToken_Status
             Case ServerAPI_AAA.RequestTokenStatus.OTP
-                Label_ReEnter.Visible = False
+                ' Asked again on the OTP step itself, the code given was wrong.
+                Label_ReEnter.Visible = (NowStep = LoginStepType.OTP)
                 ShowLoginStep(LoginStepType.OTP, Nothing)
             Case ServerAPI_AAA.RequestTokenStatus.Captcha, ServerAPI_AAA.RequestTokenStatus.CaptchaB
                 data.Add("CaptchaURL", inRTR.Captcha_Url)

@@ -221,6 +221,23 @@ Namespace Client
         End Sub
 
         <Fact>
+        Public Sub Otp_WrongCodeShowsItsMessage_RightCodeSignsIn()
+            Server.Reply("/member/requesttoken/", "<aaa><status>504</status></aaa>", "<aaa><status>504</status></aaa>", TokenReply("0"))
+            ToLogin()
+            SignIn("alice@example.com", "secret99")
+            WaitFor(Function() StepShown = "OTP")
+            Assert.False(Ctl(Of Label)("Label_ReEnter").Visible)
+            Ctl(Of TextBox)("TextBox_OTP").Text = "000000"
+            ClickNext()
+            WaitFor(Function() Ctl(Of Label)("Label_ReEnter").Visible)
+            Assert.Equal("OTP", StepShown)
+            Ctl(Of TextBox)("TextBox_OTP").Text = "123456"
+            ClickNext()
+            WaitFor(Function() ClosedWith = DialogResult.OK)
+            Assert.Equal("123456", Sent("/member/requesttoken/").Last().SelectSingleNode("//auxpassword").InnerText)
+        End Sub
+
+        <Fact>
         Public Sub Mfa_OpenedByTheTray_TicketThenVerifyThenSignedIn()
             Dim rtr As New RequestToken_Return With {.UID = "alice@example.com", .validateid = "m1", .RequestToken_Status = RequestTokenStatus.AAA_MFA_check}
             Server.Reply("/mfa/ticket/", "{""status"":""0"",""UID"":""alice@example.com"",""target"":""a****@example.com"",""midwayToken"":""mid9"",""expiryDttmMillis"":" & DateTimeOffset.UtcNow.AddMinutes(10).ToUnixTimeMilliseconds() & ",""reInitHintSeconds"":60}")
