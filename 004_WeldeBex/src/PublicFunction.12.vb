@@ -373,8 +373,9 @@ Partial Public Class PublicFunction
             Else
                 request.Proxy = Nothing
             End If
-            Dim reader As New System.IO.StreamReader(request.GetResponse().GetResponseStream(), System.Text.Encoding.UTF8)
-            getResultStr = reader.ReadToEnd()
+            Using reader As New System.IO.StreamReader(request.GetResponse().GetResponseStream(), System.Text.Encoding.UTF8)
+                getResultStr = reader.ReadToEnd()
+            End Using
         Catch ex As Exception
             Return Ret
         End Try
