@@ -366,6 +366,23 @@ Namespace Client
             Assert.False(Ctl(Of CheckBox)(OpenSettings(), "CheckBox_FileExtChange").Checked)
         End Sub
 
+        ''' <summary>Backup tab: typed file types are stored upper-case with a leading dot; the selected one is removed again.</summary>
+        <Fact>
+        Public Sub ExcludedFileTypes_AddedAndRemoved_AreStored()
+            SignIn()
+            Dim f As AWSNPSetting = OpenSettings()
+            For Each t As String In {"tmp", ".bak"}
+                Ctl(Of TextBox)(f, "TextBox_FileType").Text = t
+                Click(f, "Button_FileType_Add_Click")
+            Next
+            Assert.Equal(".TMP" & PF.Backup_ExcludeFileType_SplitChar & ".BAK", PF.Backup_ExcludeFileType)
+
+            Dim list As LidorSystems.IntegralUI.Lists.ListBox = Ctl(Of LidorSystems.IntegralUI.Lists.ListBox)(f, "ListBox_FileType")
+            list.SelectedItem = list.Items(0)
+            Click(f, "Button_FileType_Delete_Click")
+            Assert.Equal(".BAK", PF.Backup_ExcludeFileType)
+        End Sub
+
         ''' <summary>The rule list has a path and a percentage: a rule done in full turns green, one on its way keeps its colour.</summary>
         <Fact>
         Public Sub CheckRuleIsBackup_TurnsARuleGreenAtOneHundredPercentOnly()
