@@ -14,8 +14,9 @@ namespace LidorSystems.IntegralUI.Containers
     public enum TabShape { Square, Round1 }
     public enum TabCornerShape { Square, Round1 }
 
-    /// <summary>A tab page. Visible tells whether its tab shows in the strip; the control itself
-    /// is shown only while it is the selected page.</summary>
+    /// <summary>A tab page. Visible tells whether its tab shows in the strip; the pages whose tabs
+    /// show stay shown, one over the other, with the selected one in front, so that controls on
+    /// the other pages still count as visible when the form lays them out.</summary>
     public class TabPage : PageBase
     {
         private bool tabVisible = true;
@@ -161,13 +162,6 @@ namespace LidorSystems.IntegralUI.Containers
             return null;
         }
 
-        protected override void OnControlAdded(ControlEventArgs e)
-        {
-            base.OnControlAdded(e);
-            TabPage page = e.Control as TabPage;
-            if (page != null && page != selected) page.ShowContent(false);
-        }
-
         protected override void OnLayout(LayoutEventArgs levent)
         {
             base.OnLayout(levent);
@@ -179,13 +173,10 @@ namespace LidorSystems.IntegralUI.Containers
             Rectangle content = new Rectangle(1, StripHeight, Math.Max(0, Width - 2), Math.Max(0, Height - StripHeight - 1));
             foreach (TabPage p in Pages)
             {
-                if (p == selected)
-                {
-                    p.Bounds = content;
-                    p.ShowContent(true);
-                }
-                else p.ShowContent(false);
+                p.Bounds = content;
+                p.ShowContent(p.Visible);
             }
+            if (selected != null) selected.BringToFront();
         }
 
         private List<KeyValuePair<TabPage, Rectangle>> TabRects(Graphics g)
