@@ -48,6 +48,7 @@ Public Class MySyncFolderLoader
         Else
             LastRTR = SilentLogin(NotifyIcon_Panel)
         End If
+        ShowWizard()
         SystemTaryUI_2(NotifyIcon_Panel)
         For Each t In {Timer_UserPasswordCheck, Timer_SystemTray, Timer_Balloon, Timer_RunAWSServiceS, Timer_LoginNote, BackupPCOverCount_Timer, Timer_UpdateCheck}
             t.Start()
@@ -63,6 +64,19 @@ Public Class MySyncFolderLoader
         End Using
         SystemTaryUI_2(NotifyIcon_Panel)
     End Function
+
+    ''' <summary>
+    ''' The first-run wizard for a signed-in user who has not finished it (or, after it, only its
+    ''' ransomware page); finished, both are marked run. RunAWSServiceS starts the engine only then.
+    ''' </summary>
+    Private Sub ShowWizard()
+        If PF.USERID_Is_Null OrElse (PF.CheckFunctionWizardHadRun(RegKey_Name, AP_Name, "") AndAlso PF.CheckFunctionWizardHadRun(RegKey_Name, "ransomware_detection", "")) Then Return
+        Using w As New WizardForm
+            If w.ShowDialog() <> DialogResult.OK Then Return
+        End Using
+        PF.SetFunctionWizardHadRun(RegKey_Name, AP_Name, "", True)
+        PF.SetFunctionWizardHadRun(RegKey_Name, "ransomware_detection", "", True)
+    End Sub
 
     Private Sub ExitApp()
         NotifyIcon_Panel.Visible = False
@@ -178,6 +192,7 @@ Public Class MySyncFolderLoader
             ' The settings window's logout ended MainClass.Main's loop; signed in again, it goes on.
             exitFlag = True
             NotifyIcon_Panel.Visible = True
+            ShowWizard()
         Else
             ExitApp()
         End If

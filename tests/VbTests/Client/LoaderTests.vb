@@ -26,7 +26,12 @@ Namespace Client
                     Saved(n) = k.GetValue(n)
                 Next
             End Using
-            Directory.CreateDirectory(Folder)
+            ' The wizard's link needs its markers in the wording.
+            Directory.CreateDirectory(Path.Combine(Folder, "Language"))
+            Using w As New Resources.ResXResourceWriter(Path.Combine(Folder, "Language", "en-us.resx"))
+                w.AddResource("oobe2_body4_body", "a %b% c")
+            End Using
+            CType(GetType(PublicFunction).GetField("Language_String", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), Hashtable).Clear()
             PublicModule.PF = PublicFunction.GetPF(CStr(200809170900L), Folder)
             PublicModule.exitFlag = True
         End Sub
@@ -98,6 +103,39 @@ Namespace Client
 
                 Assert.Equal({expected}, seen.ToArray())
             End Using
+        End Sub
+
+        <Fact>
+        Public Sub FirstRunWizard_ShownUntilFinished_ThenMarkedRun()
+            Dim uid As String = "wiz" & Guid.NewGuid().ToString("N").Substring(0, 8) & "@x.io"
+            PublicModule.PF.USERID = uid
+            PublicModule.SAPI = ServerAPI.GetServerAPI(PublicModule.PF, False, "")
+            Dim showWizard As MethodInfo = GetType(MySyncFolderLoader).GetMethod("ShowWizard", BindingFlags.NonPublic Or BindingFlags.Instance)
+            Dim shown As Integer = 0
+            Dim t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms
+                                       If TypeOf f Is WizardForm Then
+                                           shown += 1
+                                           ' Cancelled the first time, finished the second.
+                                           f.DialogResult = If(shown = 1, DialogResult.Cancel, DialogResult.OK)
+                                           Exit For
+                                       End If
+                                   Next
+                               End Sub
+            t.Start()
+            Try
+                Using loader As New MySyncFolderLoader
+                    For i As Integer = 1 To 3
+                        showWizard.Invoke(loader, Nothing)
+                    Next
+                End Using
+                Assert.Equal(2, shown)
+                Assert.True(PublicModule.PF.CheckFunctionWizardHadRun(RegKey_Name, AP_Name, ""))
+            Finally
+                t.Stop()
+                Registry.CurrentUser.DeleteSubKeyTree(SettingsKey & "\" & uid, False)
+            End Try
         End Sub
     End Class
 End Namespace
