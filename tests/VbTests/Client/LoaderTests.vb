@@ -2,7 +2,6 @@ Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports EvbeRen
-Imports Microsoft.Win32
 Imports WeldeBex
 Imports Xunit
 
@@ -16,32 +15,17 @@ Namespace Client
     Public Class LoaderTests
         Implements IDisposable
 
-        Private Const SettingsKey As String = "SOFTWARE\OBSAZA\OmniStore\YoStore"
-        Private ReadOnly Saved As New Dictionary(Of String, Object)
+        Private ReadOnly Saved As New SavedSettings
         Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "loadertest-" & Guid.NewGuid().ToString("N"))
 
         Public Sub New()
-            Using k As RegistryKey = Registry.CurrentUser.CreateSubKey(SettingsKey)
-                For Each n As String In {"USERID", "USERPASSWORD"}
-                    Saved(n) = k.GetValue(n)
-                Next
-            End Using
             ' The wizard's link needs its markers in the wording.
-            Directory.CreateDirectory(Path.Combine(Folder, "Language"))
-            Using w As New Resources.ResXResourceWriter(Path.Combine(Folder, "Language", "en-us.resx"))
-                w.AddResource("oobe2_body4_body", "a %b% c")
-            End Using
-            CType(GetType(PublicFunction).GetField("Language_String", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), Hashtable).Clear()
-            PublicModule.PF = PublicFunction.GetPF(CStr(200809170900L), Folder)
+            PublicModule.PF = SavedSettings.NewPF(Folder, "oobe2_body4_body", "a %b% c")
             PublicModule.exitFlag = True
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
-            Using k As RegistryKey = Registry.CurrentUser.CreateSubKey(SettingsKey)
-                For Each kv In Saved
-                    If kv.Value Is Nothing Then k.DeleteValue(kv.Key, False) Else k.SetValue(kv.Key, kv.Value)
-                Next
-            End Using
+            Saved.Restore()
         End Sub
 
         ''' <summary>Pumps messages until exitFlag turns False, done is set, or 20 seconds pass.</summary>
@@ -134,7 +118,6 @@ Namespace Client
                 Assert.True(PublicModule.PF.CheckFunctionWizardHadRun(RegKey_Name, AP_Name, ""))
             Finally
                 t.Stop()
-                Registry.CurrentUser.DeleteSubKeyTree(SettingsKey & "\" & uid, False)
             End Try
         End Sub
     End Class

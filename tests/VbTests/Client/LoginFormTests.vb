@@ -1,9 +1,7 @@
 Imports System.IO
 Imports System.Reflection
-Imports System.Resources
 Imports System.Windows.Forms
 Imports System.Xml
-Imports Microsoft.Win32
 Imports WeldeBex
 Imports Xunit
 
@@ -18,9 +16,7 @@ Namespace Client
     Public Class LoginFormTests
         Implements IDisposable
 
-        Private Const SettingsKey As String = "SOFTWARE\OBSAZA\OmniStore\YoStore"
-        Private ReadOnly Saved As New Dictionary(Of String, Object)
-        Private ReadOnly SavedKeys As New List(Of String)
+        Private ReadOnly Saved As New SavedSettings("USERID", "USERPASSWORD", "UserInputSG", "SGURLRem", "serviceGatewayURL")
         Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "logintest-" & Guid.NewGuid().ToString("N"))
         Private ReadOnly Server As New FixedReplyServer
         Private ReadOnly PF As PublicFunction
@@ -30,22 +26,7 @@ Namespace Client
         Private ClosedWith As DialogResult = DialogResult.None
 
         Public Sub New()
-            Using k As RegistryKey = Registry.CurrentUser.CreateSubKey(SettingsKey)
-                For Each n As String In k.GetValueNames()
-                    Saved(n) = k.GetValue(n)
-                Next
-                SavedKeys.AddRange(k.GetSubKeyNames())
-                For Each n As String In New String() {"USERID", "USERPASSWORD", "UserInputSG", "SGURLRem", "serviceGatewayURL"}
-                    If k.GetValue(n) IsNot Nothing Then k.DeleteValue(n)
-                Next
-            End Using
-            Directory.CreateDirectory(Path.Combine(Folder, "Language"))
-            Using w As New ResXResourceWriter(Path.Combine(Folder, "Language", "en-us.resx"))
-                w.AddResource("FormLogin_msg_Loginfail_IDandPW", "bad id or password")
-                w.AddResource("otp.authfail", "wrong ticket")
-            End Using
-            ClearWording()
-            PF = PublicFunction.GetPF(CStr(200809170900L), Folder)
+            PF = SavedSettings.NewPF(Folder, "FormLogin_msg_Loginfail_IDandPW", "bad id or password", "otp.authfail", "wrong ticket")
             PF.SetSettingValue("servicePortalURL", Server.Url)
             PF.SetPassSslError(Server.Url)
             Server.Reply("/member/requestservicegateway/", "<requestservicegateway><status>0</status><servicegateway>" & Host & "</servicegateway></requestservicegateway>")
@@ -63,29 +44,14 @@ Namespace Client
             End Get
         End Property
 
-        ''' <summary>The wording table is shared by every PublicFunction: emptied, the next one to read it loads its own.</summary>
-        Private Shared Sub ClearWording()
-            CType(GetType(PublicFunction).GetField("Language_String", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), Hashtable).Clear()
-        End Sub
-
         Public Sub Dispose() Implements IDisposable.Dispose
             Try
                 If Form IsNot Nothing AndAlso Not Form.IsDisposed Then Form.Dispose()
             Catch ex As Exception
             End Try
-            ClearWording()
+            SavedSettings.ClearWording()
             Server.Dispose()
-            Using k As RegistryKey = Registry.CurrentUser.CreateSubKey(SettingsKey)
-                For Each n As String In k.GetValueNames()
-                    If Not Saved.ContainsKey(n) Then k.DeleteValue(n)
-                Next
-                For Each kv In Saved
-                    k.SetValue(kv.Key, kv.Value)
-                Next
-                For Each n As String In k.GetSubKeyNames()
-                    If Not SavedKeys.Contains(n) Then k.DeleteSubKeyTree(n)
-                Next
-            End Using
+            Saved.Restore()
             Try
                 Directory.Delete(Folder, True)
             Catch ex As Exception

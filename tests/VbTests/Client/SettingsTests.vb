@@ -1,7 +1,6 @@
 Imports System.Drawing
 Imports System.IO
 Imports System.Reflection
-Imports System.Resources
 Imports System.Text
 Imports System.Windows.Forms
 Imports Microsoft.Win32
@@ -23,8 +22,7 @@ Namespace Client
 
         Private Const SettingsKey As String = "SOFTWARE\OBSAZA\OmniStore\YoStore"
         Private Const User As String = "settingstest"
-        Private ReadOnly Saved As New Dictionary(Of String, Object)
-        Private ReadOnly SavedKeys As New List(Of String)
+        Private ReadOnly Saved As New SavedSettings
         Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "settingstest-" & Guid.NewGuid().ToString("N"))
         Private ReadOnly Server As New FixedReplyServer
         Private ReadOnly Opened As New List(Of Form)
@@ -32,27 +30,15 @@ Namespace Client
 
         Public Sub New()
             Using k As RegistryKey = Registry.CurrentUser.CreateSubKey(SettingsKey)
-                For Each n As String In k.GetValueNames()
-                    Saved(n) = k.GetValue(n)
-                Next
-                SavedKeys.AddRange(k.GetSubKeyNames())
-                SavedKeys.Remove(User)
                 ClearValues(k, User)
             End Using
-            Directory.CreateDirectory(Path.Combine(Folder, "Language"))
-            Using w As New ResXResourceWriter(Path.Combine(Folder, "Language", "en-us.resx"))
-                w.AddResource("Form_AdvSetting_Label_ProxyUID", "Account:")
-                w.AddResource("Form_status_syncfinish_someunsuccess", "Synced %value1%; %value2% not synced. ")
-                w.AddResource("Form_status_syncfinish_viewdetail", "Details")
-                w.AddResource("File_log_general_sync", "%value% skipped")
-                w.AddResource("selective_sync_setting_finish", "%value% folders not synced")
-            End Using
-            ClearWording()
             ' PF keeps one database per process in Shared handles: each test starts from its own.
             For Each n As String In {"ClientDB", "ClientDBI", "ClientDB_B", "ClientDBI_B"}
                 GetType(PublicFunction).GetField(n, BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
             Next
-            PublicModule.PF = PublicFunction.GetPF(CStr(200809170900L), Folder)
+            PublicModule.PF = SavedSettings.NewPF(Folder, "Form_AdvSetting_Label_ProxyUID", "Account:",
+                "Form_status_syncfinish_someunsuccess", "Synced %value1%; %value2% not synced. ", "Form_status_syncfinish_viewdetail", "Details",
+                "File_log_general_sync", "%value% skipped", "selective_sync_setting_finish", "%value% folders not synced")
             PF.SetSettingValue("servicePortalURL", Server.Url)
             PF.SetPassSslError(Server.Url)
             ' Anything the client would send elsewhere (usage reports) goes to a closed local port.
@@ -91,11 +77,6 @@ Namespace Client
             End Try
         End Sub
 
-        ''' <summary>The wording table is shared by every PublicFunction: emptied, the next one to read it loads its own.</summary>
-        Private Shared Sub ClearWording()
-            CType(GetType(PublicFunction).GetField("Language_String", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), Hashtable).Clear()
-        End Sub
-
         Public Sub Dispose() Implements IDisposable.Dispose
             If Answer IsNot Nothing Then Answer.Dispose()
             For Each f As Form In Opened
@@ -104,19 +85,12 @@ Namespace Client
                 Catch ex As Exception
                 End Try
             Next
-            ClearWording()
+            SavedSettings.ClearWording()
             Server.Dispose()
             exitFlag = True
+            Saved.Restore(AddressOf ClearValues)
             Using k As RegistryKey = Registry.CurrentUser.CreateSubKey(SettingsKey)
-                For Each n As String In k.GetValueNames()
-                    If Not Saved.ContainsKey(n) Then k.DeleteValue(n)
-                Next
-                For Each kv In Saved
-                    k.SetValue(kv.Key, kv.Value)
-                Next
-                For Each n As String In k.GetSubKeyNames()
-                    If Not SavedKeys.Contains(n) Then ClearValues(k, n)
-                Next
+                ClearValues(k, User)
             End Using
             Try
                 Directory.Delete(Folder, True)

@@ -4,7 +4,6 @@ Imports System.Net.Sockets
 Imports System.Security.Cryptography
 Imports System.Text
 Imports System.Threading
-Imports Microsoft.Win32
 Imports EvbeRen
 Imports WeldeBex
 Imports Xunit
@@ -97,19 +96,12 @@ End Class
 Public Class UpdateTests
     Implements IDisposable
 
-    Private Const SettingsKey As String = "SOFTWARE\OBSAZA\OmniStore\YoStore"
-    Private ReadOnly Saved As New Dictionary(Of String, Object)
+    Private ReadOnly Saved As New SavedSettings
     Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "updtest-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly Server As New FeedServer
 
     Public Sub New()
-        Using k As RegistryKey = Registry.CurrentUser.CreateSubKey(SettingsKey)
-            For Each n As String In k.GetValueNames()
-                Saved(n) = k.GetValue(n)
-            Next
-        End Using
-        Directory.CreateDirectory(Folder)
-        PublicModule.PF = PublicFunction.GetPF(CStr(200809170900L), Folder)
+        PublicModule.PF = SavedSettings.NewPF(Folder)
         PublicModule.PF.UseProxy = "N"
         PublicModule.PF.SetSettingValue("servicePortalURL", Server.Url)
         PublicModule.SAPI = ServerAPI.GetServerAPI(PublicModule.PF, False, "")
@@ -117,14 +109,7 @@ Public Class UpdateTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Server.Dispose()
-        Using k As RegistryKey = Registry.CurrentUser.CreateSubKey(SettingsKey)
-            For Each n As String In k.GetValueNames()
-                If Not Saved.ContainsKey(n) Then k.DeleteValue(n)
-            Next
-            For Each kv In Saved
-                k.SetValue(kv.Key, kv.Value)
-            Next
-        End Using
+        Saved.Restore()
         Try
             Directory.Delete(Folder, True)
         Catch ex As Exception

@@ -1,9 +1,7 @@
 Imports System.IO
 Imports System.Reflection
-Imports System.Resources
 Imports System.Windows.Forms
 Imports System.Xml
-Imports Microsoft.Win32
 Imports WeldeBex
 Imports Xunit
 
@@ -17,9 +15,7 @@ Namespace CyleZa
     Public Class GoToMoblieWizardTests
         Implements IDisposable
 
-        Private Const SettingsKey As String = "SOFTWARE\OBSAZA\OmniStore\YoStore"
-        Private ReadOnly Saved As New Dictionary(Of String, Object)
-        Private ReadOnly SavedKeys As New List(Of String)
+        Private ReadOnly Saved As New SavedSettings("USERID", "USERPASSWORD", "IsAgreeService")
         Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "wizardtest-" & Guid.NewGuid().ToString("N"))
         Private ReadOnly Server As New FixedReplyServer
         Private ReadOnly PF As PublicFunction
@@ -27,27 +23,9 @@ Namespace CyleZa
         Private Wizard As Global.CyleZa.GoToMoblieWizard
 
         Public Sub New()
-            Using k As RegistryKey = Registry.CurrentUser.CreateSubKey(SettingsKey)
-                For Each n As String In k.GetValueNames()
-                    Saved(n) = k.GetValue(n)
-                Next
-                SavedKeys.AddRange(k.GetSubKeyNames())
-                For Each n As String In New String() {"USERID", "USERPASSWORD", "IsAgreeService"}
-                    If k.GetValue(n) IsNot Nothing Then k.DeleteValue(n)
-                Next
-            End Using
-            Directory.CreateDirectory(Path.Combine(Folder, "Language"))
-            Using w As New ResXResourceWriter(Path.Combine(Folder, "Language", "en-us.resx"))
-                w.AddResource("FormLogin_Label_Loginfail", "login failed")
-                w.AddResource("FormSetAccountInfo_Label_Help5", "user too short")
-                w.AddResource("FormSetAccountInfo_Label_Help7", "password too short")
-                w.AddResource("FormSetAccountInfo_emailMsg", "bad e-mail")
-                w.AddResource("email_fields_are_not_identical_", "e-mails differ")
-                w.AddResource("URL_OTP_Unlock", "https://unlock.example/?v=")
-                w.AddResource("URL_Captcha_Unlock", "https://captcha.example/")
-            End Using
-            ClearWording()
-            PF = PublicFunction.GetPF(CStr(200809170900L), Folder)
+            PF = SavedSettings.NewPF(Folder, "FormLogin_Label_Loginfail", "login failed", "FormSetAccountInfo_Label_Help5", "user too short",
+                "FormSetAccountInfo_Label_Help7", "password too short", "FormSetAccountInfo_emailMsg", "bad e-mail",
+                "email_fields_are_not_identical_", "e-mails differ", "URL_OTP_Unlock", "https://unlock.example/?v=", "URL_Captcha_Unlock", "https://captcha.example/")
             PF.SetSettingValue("servicePortalURL", Server.Url)
             PF.SetPassSslError(Server.Url)
             Dim host As String = Server.Url.Substring("https://".Length)
@@ -55,29 +33,14 @@ Namespace CyleZa
             Server.Reply("/member/selfactivation/", "<selfactivation><status>2</status></selfactivation>")
         End Sub
 
-        ''' <summary>The wording table is shared by every PublicFunction: emptied, the next one to read it loads its own.</summary>
-        Private Shared Sub ClearWording()
-            CType(GetType(PublicFunction).GetField("Language_String", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), Hashtable).Clear()
-        End Sub
-
         Public Sub Dispose() Implements IDisposable.Dispose
             Try
                 If Wizard IsNot Nothing AndAlso Not Wizard.IsDisposed Then Wizard.Close()
             Catch ex As Exception
             End Try
-            ClearWording()
+            SavedSettings.ClearWording()
             Server.Dispose()
-            Using k As RegistryKey = Registry.CurrentUser.CreateSubKey(SettingsKey)
-                For Each n As String In k.GetValueNames()
-                    If Not Saved.ContainsKey(n) Then k.DeleteValue(n)
-                Next
-                For Each kv In Saved
-                    k.SetValue(kv.Key, kv.Value)
-                Next
-                For Each n As String In k.GetSubKeyNames()
-                    If Not SavedKeys.Contains(n) Then k.DeleteSubKeyTree(n)
-                Next
-            End Using
+            Saved.Restore()
             Try
                 Directory.Delete(Folder, True)
             Catch ex As Exception

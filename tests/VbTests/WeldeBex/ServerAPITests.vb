@@ -7,7 +7,6 @@ Imports System.Security.Cryptography.X509Certificates
 Imports System.Text
 Imports System.Threading
 Imports System.Xml
-Imports Microsoft.Win32
 Imports WeldeBex
 Imports Xunit
 
@@ -131,22 +130,13 @@ End Class
 Public Class ServerAPITests
     Implements IDisposable
 
-    Private Const SettingsKey As String = "SOFTWARE\OBSAZA\OmniStore\YoStore"
-    Private ReadOnly Saved As New Dictionary(Of String, Object)
-    Private ReadOnly SavedKeys As New List(Of String)
+    Private ReadOnly Saved As New SavedSettings
     Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "sapitest-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly Server As New FixedReplyServer
     Private ReadOnly PF As PublicFunction
 
     Public Sub New()
-        Using k As RegistryKey = Registry.CurrentUser.CreateSubKey(SettingsKey)
-            For Each n As String In k.GetValueNames()
-                Saved(n) = k.GetValue(n)
-            Next
-            SavedKeys.AddRange(k.GetSubKeyNames())
-        End Using
-        Directory.CreateDirectory(Folder)
-        PF = PublicFunction.GetPF(CStr(200809170900L), Folder)
+        PF = SavedSettings.NewPF(Folder)
         PF.SetSettingValue("servicePortalURL", Server.Url)
         ' The program's own way to accept the self-signed certificate of a host it was given.
         PF.SetPassSslError(Server.Url)
@@ -156,17 +146,7 @@ Public Class ServerAPITests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Server.Dispose()
-        Using k As RegistryKey = Registry.CurrentUser.CreateSubKey(SettingsKey)
-            For Each n As String In k.GetValueNames()
-                If Not Saved.ContainsKey(n) Then k.DeleteValue(n)
-            Next
-            For Each kv In Saved
-                k.SetValue(kv.Key, kv.Value)
-            Next
-            For Each n As String In k.GetSubKeyNames()
-                If Not SavedKeys.Contains(n) Then k.DeleteSubKeyTree(n)
-            Next
-        End Using
+        Saved.Restore()
         Try
             Directory.Delete(Folder, True)
         Catch ex As Exception
