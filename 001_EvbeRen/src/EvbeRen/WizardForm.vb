@@ -664,7 +664,7 @@ Public Class WizardForm
         '同步UID
         Try
             Dim _UID As String = PF.GetUID
-            Dim OmniStoreRegPath As String = "SOFTWARE\ECAREME\OmniStore\YoStore\"
+            Dim OmniStoreRegPath As String = "SOFTWARE\OBSAZA\OmniStore\YoStore"
             Dim key As Microsoft.Win32.RegistryKey = PF.OpenCurrentUserReg(OmniStoreRegPath, True)
             key.SetValue("CurrentUser", _UID)
         Catch ex As Exception
