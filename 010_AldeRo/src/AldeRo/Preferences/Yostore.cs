@@ -169,8 +169,7 @@ namespace AldeRo.Preferences
                         case "Y":
                             ServicePointManager.Expect100Continue = false; // 如果沒加的話，使用代理伺服器的上傳的功能會卡死
                             proxy = new WebProxy("http://" + ProxyUrl + ":" + ProxyPort + "/");
-                            // A missing ProxyUID value is null, so Length throws here.
-                            if (ProxyUID.Length > 0)
+                            if (!String.IsNullOrEmpty(ProxyUID))
                             {
                                 ICredentials credentials = new NetworkCredential(ProxyUID, ProxyPassword);
                                 proxy.Credentials = credentials;
