@@ -32,6 +32,7 @@ namespace TorviNia
             LogHandler logger = new LogHandler(pf.ProductFullName);
             OverBulkProcessData obpd = new OverBulkProcessData();
             ServerURL surl = new ServerURL();
+            BaseReg.PCID2 = pf.GetPC_ID2();
 
             AAA aaa = AAA.getInstance();
             while (aaa.requestToken() != "0")
@@ -61,7 +62,8 @@ namespace TorviNia
             BackupSetting.tokenString = aaa.tokenString;
             bp.getAccountInfo();
 
-            bp.mainSyncFolder = BackupSetting.MainSyncFolder ?? "";
+            // The client stores only MySyncFolderPath (MainSyncFolder is its older name for it).
+            bp.mainSyncFolder = BackupSetting.MainSyncFolder ?? BackupSetting.MySyncFolderPath ?? "";
             bp.mainSyncFolderPath = BackupSetting.MySyncFolderPath ?? "";
             bp.ComputerSeq = BackupSetting.ComputerSeq ?? "";
             bp.BackupFolderName = BackupSetting.BackupFolderName ?? BackupSetting.ComputerNickname ?? Environment.MachineName;
@@ -89,11 +91,17 @@ namespace TorviNia
         /// <summary>
         /// The backup rules: the client keeps them as value names under the user's BackupRule key,
         /// "0" for a backed-up folder or file and "1" for a synced one. The engine finds or creates
-        /// the server folder of each backed-up path under the PC's backup folder.
+        /// the server folder of each backed-up path under the PC's backup folder. The engine
+        /// uploads only paths under a rule, and the client stores none for its sync folder, so its
+        /// "1" rule is written when missing.
         /// </summary>
         private static void LoadBackupRules()
         {
             RegistryKey rules = Registry.CurrentUser.CreateSubKey(@"Software\OBSAZA\OmniStore\YoStore\" + bp.userID + @"\BackupRule");
+            if (bp.mainSyncFolderPath != "" && rules.GetValue(bp.mainSyncFolderPath) == null)
+            {
+                rules.SetValue(bp.mainSyncFolderPath, "1");
+            }
             foreach (string path in rules.GetValueNames())
             {
                 if ((string)rules.GetValue(path) == "0" && bp.backupFolderListCount < bp.backupFolderLocalPathList.Length)

@@ -175,5 +175,23 @@ namespace CsTests.AldeRo
             Registry.CurrentUser.CreateSubKey(@"Software\OBSAZA\OmniStore\YoStore\" + user + @"\BackupSetting").SetValue("DisableSync", "1");
             Assert.Equal("1", global::AldeRo.Preferences.User.BackupSetting.DisableSync);
         }
+
+        [Fact]
+        public void PasswordStoredByTheClientUnderTheSecondMachineIdIsReadPlain()
+        {
+            RegistryKey root = Registry.CurrentUser.CreateSubKey(@"Software\OBSAZA\OmniStore\YoStore");
+            object previous = root.GetValue("USERPASSWORD", "");
+            CRijndael aes = new CRijndael();
+            global::AldeRo.Preferences.BaseReg.PCID2 = "0011AABBCCDD";
+            root.SetValue("USERPASSWORD", "Encrypt2:" + aes.StringEncrypt(aes.StringEncrypt("Secret123", ""), "0011AABBCCDD"));
+            try
+            {
+                Assert.Equal("Secret123", global::AldeRo.Preferences.Yostore.password);
+            }
+            finally
+            {
+                root.SetValue("USERPASSWORD", previous);
+            }
+        }
     }
 }

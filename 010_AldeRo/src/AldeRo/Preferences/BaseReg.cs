@@ -15,6 +15,11 @@ namespace AldeRo.Preferences
     {
         protected static RegistryKey _regKeyAppRoot;
         private static string _PCID;
+        /// <summary>
+        /// The client's second machine id (PF.GetPC_ID2, the key webUpload takes for the same
+        /// values), which the host sets: the client stores its logins as "Encrypt2:" under it.
+        /// </summary>
+        internal static string PCID2 = "";
         private static string _RegStr { get; set; }
         /// <summary>
         /// When _RegStr is non-empty the subkey under HKEY_CURRENT_USER is created or opened again
@@ -135,8 +140,9 @@ namespace AldeRo.Preferences
             }
         }
         /// <summary>
-        /// Reverses the double encryption: strips the "Encrypt:" prefix (8 chars), decrypts with
-        /// PCID, then decrypts again without a key.
+        /// Reverses the double encryption: strips the "Encrypt2:" prefix and decrypts with PCID2,
+        /// or strips the "Encrypt:" prefix (8 chars) and decrypts with PCID, then decrypts again
+        /// without a key.
         /// </summary>
         protected static String RegistryDecode(String value)
         {
@@ -145,7 +151,12 @@ namespace AldeRo.Preferences
             {
                 // Values of 8 chars or fewer have no payload after the prefix, so they decode to
                 // "".
-                if (value.Length > 8)
+                if (value.StartsWith("Encrypt2:"))
+                {
+                    SimpleEncrypt se = new SimpleEncrypt();
+                    re = se.StringDecrypt(se.StringDecrypt(value.Substring("Encrypt2:".Length), PCID2));
+                }
+                else if (value.Length > 8)
                 {
                     value = value.Substring("Encrypt:".Length);
                     SimpleEncrypt se = new SimpleEncrypt();
