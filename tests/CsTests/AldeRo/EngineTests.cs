@@ -179,18 +179,17 @@ namespace CsTests.AldeRo
         [Fact]
         public void PasswordStoredByTheClientUnderTheSecondMachineIdIsReadPlain()
         {
-            RegistryKey root = Registry.CurrentUser.CreateSubKey(@"Software\OBSAZA\OmniStore\YoStore");
-            object previous = root.GetValue("USERPASSWORD", "");
+            string previous = global::AldeRo.Preferences.Yostore.USERPASSWORD ?? "";
             CRijndael aes = new CRijndael();
             global::AldeRo.Preferences.BaseReg.PCID2 = "0011AABBCCDD";
-            root.SetValue("USERPASSWORD", "Encrypt2:" + aes.StringEncrypt(aes.StringEncrypt("Secret123", ""), "0011AABBCCDD"));
+            global::AldeRo.Preferences.Yostore.USERPASSWORD = "Encrypt2:" + aes.StringEncrypt(aes.StringEncrypt("Secret123", ""), "0011AABBCCDD");
             try
             {
                 Assert.Equal("Secret123", global::AldeRo.Preferences.Yostore.password);
             }
             finally
             {
-                root.SetValue("USERPASSWORD", previous);
+                global::AldeRo.Preferences.Yostore.USERPASSWORD = previous;
             }
         }
     }
