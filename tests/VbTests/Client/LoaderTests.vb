@@ -25,6 +25,7 @@ Namespace Client
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
+            SavedSettings.ClearWording()
             Saved.Restore()
         End Sub
 

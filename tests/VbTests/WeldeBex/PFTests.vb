@@ -26,6 +26,7 @@ Public Class PFFixture
         For Each n As String In {"ClientDB", "ClientDBI", "ClientDB_B", "ClientDBI_B"}
             GetType(PublicFunction).GetField(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
         Next
+        SavedSettings.ClearWording()
         PF = PublicFunction.GetPF(CStr(200809170900L), Folder)
     End Sub
 
