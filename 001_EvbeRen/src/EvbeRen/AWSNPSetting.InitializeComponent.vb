@@ -209,6 +209,7 @@ Partial Class AWSNPSetting
         SettingsLayout.SetLabel(Me.Label_UsedSpace, "Label_UsedSpace", 15, 50)
         SettingsLayout.SetLabel(Me.Label_TotalSpace, "Label_TotalSpace", 15, 75)
         SettingsLayout.SetLabel(Me.Label_ExpireDate, "Label_ExpireDate", 15, 100)
+        Me.Label_ExpireDate.Visible = False ' the window's code only ever hides it
         SettingsLayout.SetLabel(Me.LinkLabel_MoreInfo, "LinkLabel_MoreInfo", 15, 125)
         Me.PictureBox_BuyNow.Location = New System.Drawing.Point(15, 149) : Me.PictureBox_BuyNow.Name = "PictureBox_BuyNow"
         Me.PictureBox_BuyNow.Size = New System.Drawing.Size(16, 16) : Me.PictureBox_BuyNow.TabStop = False
