@@ -26,8 +26,11 @@ Friend Class SavedSettings
         End Using
     End Sub
 
-    ''' <summary>Puts the values back; each subkey added since goes to drop, or is deleted when none is given.</summary>
-    Public Sub Restore(Optional ByVal drop As Action(Of RegistryKey, String) = Nothing)
+    ''' <summary>
+    ''' Puts the values back (each subkey added since goes to drop, or is deleted when none is
+    ''' given), empties the wording table and deletes the test's work folder.
+    ''' </summary>
+    Public Sub Restore(ByVal folder As String, Optional ByVal drop As Action(Of RegistryKey, String) = Nothing)
         Using k As RegistryKey = Registry.CurrentUser.CreateSubKey(Key)
             For Each n As String In k.GetValueNames()
                 If Not Values.ContainsKey(n) Then k.DeleteValue(n)
@@ -40,6 +43,11 @@ Friend Class SavedSettings
                 If drop Is Nothing Then k.DeleteSubKeyTree(n) Else drop(k, n)
             Next
         End Using
+        ClearWording()
+        Try
+            Directory.Delete(folder, True)
+        Catch ex As Exception
+        End Try
     End Sub
 
     ''' <summary>The wording table is shared by every PublicFunction: emptied, the next one to read it loads its own.</summary>

@@ -25,8 +25,7 @@ Namespace Client
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
-            SavedSettings.ClearWording()
-            Saved.Restore()
+            Saved.Restore(Folder)
         End Sub
 
         ''' <summary>Pumps messages until exitFlag turns False, done is set, or 20 seconds pass.</summary>

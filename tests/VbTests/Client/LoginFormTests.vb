@@ -49,13 +49,8 @@ Namespace Client
                 If Form IsNot Nothing AndAlso Not Form.IsDisposed Then Form.Dispose()
             Catch ex As Exception
             End Try
-            SavedSettings.ClearWording()
             Server.Dispose()
-            Saved.Restore()
-            Try
-                Directory.Delete(Folder, True)
-            Catch ex As Exception
-            End Try
+            Saved.Restore(Folder)
         End Sub
 
         Private Function TokenReply(ByVal status As String, Optional ByVal extra As String = "") As String

@@ -85,17 +85,12 @@ Namespace Client
                 Catch ex As Exception
                 End Try
             Next
-            SavedSettings.ClearWording()
             Server.Dispose()
             exitFlag = True
-            Saved.Restore(AddressOf ClearValues)
+            Saved.Restore(Folder, AddressOf ClearValues)
             Using k As RegistryKey = Registry.CurrentUser.CreateSubKey(SettingsKey)
                 ClearValues(k, User)
             End Using
-            Try
-                Directory.Delete(Folder, True)
-            Catch ex As Exception
-            End Try
         End Sub
 
         Private Sub SignIn(Optional ByVal info As String = "<package><id>1</id><display>basic</display><capacity>102400</capacity><expire>2099/01/01</expire><maxbackuppc>2</maxbackuppc><featurelist><feature name=""ransomware_detection"" enable=""1""/></featurelist></package><usedcapacity>1024</usedcapacity>")

@@ -109,11 +109,7 @@ Public Class UpdateTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Server.Dispose()
-        Saved.Restore()
-        Try
-            Directory.Delete(Folder, True)
-        Catch ex As Exception
-        End Try
+        Saved.Restore(Folder)
     End Sub
 
     Private Shared Function Md5Hex(ByVal data As Byte()) As String

@@ -38,13 +38,8 @@ Namespace CyleZa
                 If Wizard IsNot Nothing AndAlso Not Wizard.IsDisposed Then Wizard.Close()
             Catch ex As Exception
             End Try
-            SavedSettings.ClearWording()
             Server.Dispose()
-            Saved.Restore()
-            Try
-                Directory.Delete(Folder, True)
-            Catch ex As Exception
-            End Try
+            Saved.Restore(Folder)
         End Sub
 
         Private Function TokenReply(ByVal status As String, Optional ByVal token As String = "") As String

@@ -146,11 +146,7 @@ Public Class ServerAPITests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Server.Dispose()
-        Saved.Restore()
-        Try
-            Directory.Delete(Folder, True)
-        Catch ex As Exception
-        End Try
+        Saved.Restore(Folder)
     End Sub
 
     Private Function TokenReply(ByVal status As String, Optional ByVal token As String = "", Optional ByVal more As String = "") As String
