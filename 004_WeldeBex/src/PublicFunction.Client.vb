@@ -185,6 +185,20 @@ Partial Public Class PublicFunction
         End Set
     End Property
 
+    ''' <summary>The Keycloak server of the Google / Facebook sign-in, read as servicePortalURL is; "" when none is set.</summary>
+    Public ReadOnly Property Keycloak_URL() As String
+        Get
+            Return GetSettingValue("keycloakURL", "")
+        End Get
+    End Property
+
+    ''' <summary>The client id that sign-in names at the Keycloak server, "" when none is stored.</summary>
+    Public ReadOnly Property Keycloak_ClientID() As String
+        Get
+            Return GetSettingValue("keycloakClientID", "")
+        End Get
+    End Property
+
     ''' <summary>The client's names of the sign-in values ServerAPI stores (OpenID*, LastToken).</summary>
     Public Property NATT_RegReflashTicket() As String
         Get

@@ -734,6 +734,8 @@ Partial Public Class ServerAPI
 
     Public Structure RestMemberLogin_Return
         Public status As String
+        Public userid As String
+        Public refreshticket As String
     End Structure
 
     Public Structure Keycloak_CodeToToken_SP_Return
@@ -742,6 +744,7 @@ Partial Public Class ServerAPI
 
     Public Structure Keycloak_GetUserInfo_SP_Return
         Public status As String
+        Public email As String
     End Structure
 
     Public Structure previewaccountReturn
@@ -811,6 +814,12 @@ Partial Public Class ServerAPI
     ''' when none came back.
     ''' </summary>
     Private Function PortalStatus(ByVal action As String, ByVal ParamArray elements() As String) As String
+        Dim reply As XmlNode = PortalReply(action, elements)
+        Return If(reply Is Nothing, "", reply.SelectSingleNode("status").InnerText)
+    End Function
+
+    ''' <summary>The reply's root element of PortalStatus's call, Nothing when none with a status came back.</summary>
+    Private Function PortalReply(ByVal action As String, ByVal ParamArray elements() As String) As XmlNode
         Try
             Dim doc As New XmlDocument
             doc.XmlResolver = Nothing
@@ -822,10 +831,10 @@ Partial Public Class ServerAPI
             Dim rdoc As New XmlDocument
             rdoc.XmlResolver = Nothing
             rdoc.LoadXml(postData(PF.servicePortalURL & "/member/" & action & "/", doc.OuterXml, 30, "", True, makeAuthorizeString(), Nothing).Return_XML)
-            Return rdoc.SelectSingleNode(action & "/status").InnerText
+            Return If(rdoc.SelectSingleNode(action & "/status") Is Nothing, Nothing, rdoc.DocumentElement)
         Catch ex As Exception
             PF.debugLog2("ServerAPI", action & ":" & ex.Message, PublicFunction.LogLevel.isError)
-            Return ""
+            Return Nothing
         End Try
     End Function
 
@@ -857,6 +866,20 @@ Partial Public Class ServerAPI
             "autouserid", If(String.IsNullOrEmpty(AutoUID), Nothing, AutoUID), "autouserpwd", If(String.IsNullOrEmpty(AutoPWD), Nothing, AutoPWD))}
     End Function
 
+    ''' <summary>
+    ''' The portal's sign-in with a Keycloak access token (the RestMember API, openid authType): status
+    ''' "0" with the account's user id and a refresh ticket for the gateway's sign-in, "7" when no
+    ''' account has this identity yet; with register it opens the account UID first.
+    ''' </summary>
+    Public Function API_RestMemberLogin(ByVal UID As String, ByVal keycloak As String, ByVal accessToken As String, ByVal register As Boolean, ByVal country As String, ByVal birthday As String) As RestMemberLogin_Return
+        Dim auth As String() = MemberAuth(UID, "", RestMember_authType_Type.openid_openId_authType, keycloak, accessToken)
+        Dim reply As XmlNode = PortalReply("restmemberlogin", auth(0), auth(1), auth(2), auth(3), auth(4), auth(5), "register", If(register, "1", Nothing),
+            "country", If(register, country, Nothing), "birthday", If(register, birthday, Nothing), "language", PF.LanguageSetForServer)
+        If reply Is Nothing Then Return New RestMemberLogin_Return With {.status = "", .userid = "", .refreshticket = ""}
+        Return New RestMemberLogin_Return With {.status = reply.SelectSingleNode("status").InnerText,
+            .userid = If(reply.SelectSingleNode("userid")?.InnerText, ""), .refreshticket = If(reply.SelectSingleNode("refreshticket")?.InnerText, "")}
+    End Function
+
     ''' <summary>Opens a free account: the portal's status code (0 done), -999 without reply.</summary>
     Public Function API_CreateNewFreeAccount(ByVal UID As String, ByVal PWD As String, ByVal Email As String) As Integer
         Return StatusCode(PortalStatus("createnewfreeaccount", "userid", UID, "hashpwd", PWD, "email", Email, "language", PF.LanguageSetForServer, "service", "1"))
@@ -886,14 +909,14 @@ Partial Public Class ServerAPI
         Return ret
     End Function
 
-    ''' <summary>The realm's userinfo endpoint with the access token; status "0" when it answered.</summary>
+    ''' <summary>The realm's userinfo endpoint with the access token; status "0" when it answered, with the user's e-mail address.</summary>
     Public Function Keycloak_GetUserInfo_SP(ByVal Url_keycloak As String, ByVal access_token As String) As Keycloak_GetUserInfo_SP_Return
-        Dim ret As New Keycloak_GetUserInfo_SP_Return With {.status = ""}
+        Dim ret As New Keycloak_GetUserInfo_SP_Return With {.status = "", .email = ""}
         Try
             Using wc As New Net.WebClient
                 PF.AutoProxy(wc)
                 wc.Headers.Add("Authorization", "Bearer " & access_token)
-                Newtonsoft.Json.Linq.JObject.Parse(wc.DownloadString(Url_keycloak & "/auth/realms/omnistor/protocol/openid-connect/userinfo"))
+                ret.email = If(CStr(Newtonsoft.Json.Linq.JObject.Parse(wc.DownloadString(Url_keycloak & "/auth/realms/omnistor/protocol/openid-connect/userinfo"))("email")), "")
                 ret.status = "0"
             End Using
         Catch ex As Exception
