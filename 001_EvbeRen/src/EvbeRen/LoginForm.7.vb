@@ -233,14 +233,14 @@ Partial Public Class LoginForm
         ShowLoginStep(LoginStepType.MFA, data)
     End Sub
 
-    ''' <summary>Stops waiting for the browser's OpenID sign-in and goes back to the first step.</summary>
+    ''' <summary>Stops waiting for the browser's OpenID sign-in and goes back to the step it came from.</summary>
     Private Sub Button_Wait_OpenID_Login_Cancel_Click(sender As Object, e As EventArgs) Handles Button_Wait_OpenID_Login_Cancel.Click
         Timer_OPENID.Stop()
         Timer_OPENID_CheckServer.Stop()
         OPENID_CheckServer_State = ""
         OPENID_CheckServer_Q.Clear()
         Panel_Wait_OpenID_Login.Visible = False
-        ShowLoginStep(LoginStepType.BeforeLogin, Nothing)
+        ShowLoginStep(OPENID_FromStep, Nothing)
     End Sub
 
     Private Sub Button_OpenIdReg_Back_Click(sender As Object, e As EventArgs) Handles Button_OpenIdReg_Back.Click
