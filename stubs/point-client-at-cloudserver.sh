@@ -6,7 +6,8 @@
 # to this user's Mono trust store. It also sets the client's manual proxy (UseProxy "Y", ProxyUrl
 # 127.0.0.1, ProxyPort <port> under the OBSAZA key, where PF keeps it): the server tunnels a CONNECT to
 # itself, so the update feeds and downloads the client names by fixed host (/gus/AWS/...) reach it, while
-# Mono sends loopback calls past the proxy. The Mono-run programs then reach https://127.0.0.1:<port>; no
+# Mono sends loopback calls past the proxy. keycloakURL (same key) is the server's Keycloak stand-in, which
+# the Google / Facebook sign-in uses. The Mono-run programs then reach https://127.0.0.1:<port>; no
 # URL in the code is changed.
 # Usage: stubs/point-client-at-cloudserver.sh <port> <data folder the server was started with>
 set -e
@@ -33,6 +34,7 @@ using (var key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(@"SOFTWARE\OB
     key.SetValue("UseProxy", "Y");
     key.SetValue("ProxyUrl", "127.0.0.1");
     key.SetValue("ProxyPort", "$port");
+    key.SetValue("keycloakURL", "$url");
 }
 CS
 csharp "$script"

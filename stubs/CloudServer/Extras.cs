@@ -1,6 +1,7 @@
 // Part of the stand-in cloud server (stubs/CloudServer): the chameleon message store, the country list,
 // the mail queue, the captcha image, and the plain stand-ins for the sign-in providers (SAML, OpenID and
-// Keycloak with its Google/Facebook hints, the MFA one-time ticket mail); the update feeds are in Updates.cs.
+// Keycloak with its Google/Facebook hints and the page it sends back to, the MFA one-time ticket mail); the
+// update feeds are in Updates.cs.
 // The sign-in stand-ins show one plain form that checks the accounts of this server.
 using System.IO.Compression;
 using System.Net;
@@ -29,6 +30,7 @@ namespace CloudServer
             r.Add(Oidc + "auth/", KeycloakAuth);
             r.Add(Oidc + "token/", KeycloakToken);
             r.Add(Oidc + "userinfo/", KeycloakUserInfo);
+            r.Add("/omniutils/close.html/", OpenIdClose);
             r.Add("/mfa/ticket/", MfaTicket);
             r.Add("/mfa/verify/", MfaVerify);
         }
@@ -279,8 +281,8 @@ namespace CloudServer
             }
         }
 
-        /// <summary>Keycloak code flow: the form (kc_idp_hint google or facebook only changes its title), then a
-        /// redirect to redirect_uri with a one-time code.</summary>
+        /// <summary>Keycloak code flow: the form (with kc_idp_hint google or facebook the provider's, for any e-mail
+        /// address), then a redirect to redirect_uri with a one-time code.</summary>
         static Task KeycloakAuth(Req r)
         {
             bool post = r.Http.Request.Method == "POST";
@@ -292,9 +294,10 @@ namespace CloudServer
             if (!post) return r.Html(Form(r, title, keep));
             lock (r.Store.Sync)
             {
-                var a = CheckForm(r, f);
-                if (a == null) return r.Html(Form(r, title, keep, "Wrong user ID or password."));
-                var code = new OneTime { Code = Store.NewSecret(), UserId = a.UserId, Purpose = "code", Extra = keep["redirect_uri"], Expires = DateTime.UtcNow.AddMinutes(5) };
+                // With a provider's hint the form stands for the provider's own sign-in: any e-mail address is its identity.
+                string who = hint == "" ? CheckForm(r, f)?.UserId : f.GetValueOrDefault("userid", "").Trim();
+                if (string.IsNullOrEmpty(who) || (hint != "" && !who.Contains('@'))) return r.Html(Form(r, title, keep, "Wrong user ID or password."));
+                var code = new OneTime { Code = Store.NewSecret(), UserId = who, Purpose = "code", Extra = keep["redirect_uri"], Expires = DateTime.UtcNow.AddMinutes(5) };
                 r.Store.S.OneTimes[code.Code] = code;
                 r.Store.Save();
                 string sep = keep["redirect_uri"].Contains('?') ? "&" : "?";
@@ -329,10 +332,31 @@ namespace CloudServer
             bearer = bearer.StartsWith("Bearer ", StringComparison.OrdinalIgnoreCase) ? bearer.Substring(7).Trim() : FormFields(r).GetValueOrDefault("access_token", "");
             lock (r.Store.Sync)
             {
-                Account a = r.Store.S.OneTimes.TryGetValue(bearer, out var t) && t.Purpose == "access" && t.Expires > DateTime.UtcNow ? r.Store.FindAccount(t.UserId) : null;
-                if (a == null) { r.Http.Response.StatusCode = 401; return r.Send("{\"error\":\"invalid_token\"}", "application/json"); }
-                var body = new JsonObject { ["sub"] = a.UserId, ["email"] = a.Email, ["email_verified"] = a.EmailConfirmed, ["preferred_username"] = a.UserId };
+                string who = r.Store.S.OneTimes.TryGetValue(bearer, out var t) && t.Purpose == "access" && t.Expires > DateTime.UtcNow ? t.UserId : null;
+                Account a = r.Store.FindAccount(who);
+                if (who == null) { r.Http.Response.StatusCode = 401; return r.Send("{\"error\":\"invalid_token\"}", "application/json"); }
+                var body = new JsonObject { ["sub"] = who, ["email"] = a?.Email ?? who, ["email_verified"] = a?.EmailConfirmed ?? true, ["preferred_username"] = a?.UserId ?? who };
                 return r.Send(body.ToJsonString(), "application/json");
+            }
+        }
+
+        /// <summary>The page Keycloak sends the browser back to (the client names it by a fixed host, which reaches this
+        /// server through the proxy setting): it keeps the code under its state; asked with the state alone (by the
+        /// waiting client), it hands that code over once, or "" while there is none.</summary>
+        static Task OpenIdClose(Req r)
+        {
+            lock (r.Store.Sync)
+            {
+                string key = "state:" + r.Q("state");
+                if (r.Q("code") != "")
+                {
+                    r.Store.S.OneTimes[key] = new OneTime { Code = r.Q("code"), Purpose = "state", Expires = DateTime.UtcNow.AddMinutes(5) };
+                    r.Store.Save();
+                    return r.Html("<p>Signed in. You can close this window.</p>");
+                }
+                if (!r.Store.S.OneTimes.Remove(key, out var c) || c.Expires < DateTime.UtcNow) return r.Send("", "text/plain");
+                r.Store.Save();
+                return r.Send(c.Code, "text/plain");
             }
         }
 

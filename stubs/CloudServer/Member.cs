@@ -29,6 +29,7 @@ namespace CloudServer
             r.Add("/member/getinfo/", GetInfo);
             r.Add("/member/getrefreshticket/", GetRefreshTicket);
             r.Add("/member/getuserstate/", GetUserState);
+            r.Add("/member/restmemberlogin/", RestMemberLogin);
         }
 
         static string Password(Req r) => r.Has("hashpwd") ? r.V("hashpwd") : r.V("password");
@@ -52,7 +53,8 @@ namespace CloudServer
             lock (r.Store.Sync)
             {
                 var a = r.Store.FindAccount(r.V("userid"));
-                if (!Store.PasswordMatches(a, Password(r)))
+                // An account that signs in through Keycloak has no password here: the gateway checks its refresh ticket.
+                if (!Store.PasswordMatches(a, Password(r)) && (a == null || a.OpenId == ""))
                     return r.Reply(r.Root("requestservicegateway"), "2");
                 // The client shows the new terms once; its sign-in after that is the user's agreement.
                 if (a.NeedConsent || a.NeedPrivacy)
@@ -378,6 +380,36 @@ namespace CloudServer
                 r.Store.S.RefreshTickets[t.Value] = t;
                 r.Store.Save();
                 return r.Reply(r.Root("getrefreshticket"), "0", Req.E("refreshticket", t.Value), Req.E("timetoliveindays", "30"));
+            }
+        }
+
+        /// <summary>Sign-in with a Keycloak access token: the account linked to its identity (or holding its e-mail
+        /// address, which links it), or with register=1 a new one under the e-mail-form userid; "7" when there is none.
+        /// Answers the user id and a refresh ticket for the gateway's sign-in.</summary>
+        static Task RestMemberLogin(Req r)
+        {
+            string root = r.Root("restmemberlogin"), uid = r.V("userid");
+            lock (r.Store.Sync)
+            {
+                var st = r.Store.S;
+                if (!st.OneTimes.TryGetValue(r.V("accessToken"), out var t) || t.Purpose != "access" || t.Expires < DateTime.UtcNow) return r.Reply(root, "2");
+                var a = st.Accounts.Values.FirstOrDefault(x => string.Equals(x.OpenId, t.UserId, StringComparison.OrdinalIgnoreCase))
+                    ?? r.Store.FindAccount(t.UserId) ?? st.Accounts.Values.FirstOrDefault(x => string.Equals(x.Email, t.UserId, StringComparison.OrdinalIgnoreCase));
+                if (a == null && r.V("register") != "1") return r.Reply(root, "7");
+                if (a == null)
+                {
+                    if (!EmailFormat.IsMatch(uid)) return r.Reply(root, "213");
+                    if (r.Store.FindAccount(uid) != null) return r.Reply(root, "234");
+                    a = new Account { UserId = uid, Email = uid, EmailConfirmed = true, ConfirmCode = Store.NewSecret(8), Country = r.V("country"), Birthday = r.V("birthday") };
+                    if (r.V("language") != "") a.Language = r.V("language");
+                    st.Accounts[uid.ToLowerInvariant()] = a;
+                    r.Store.MySyncFolder(a);
+                }
+                a.OpenId = t.UserId;
+                var ticket = new Ticket { Value = Store.NewSecret(), UserId = a.UserId, Expires = DateTime.UtcNow.AddDays(30) };
+                st.RefreshTickets[ticket.Value] = ticket;
+                r.Store.Save();
+                return r.Reply(root, "0", Req.E("userid", a.UserId), Req.E("refreshticket", ticket.Value));
             }
         }
 

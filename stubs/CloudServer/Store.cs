@@ -26,6 +26,8 @@ namespace CloudServer
         public Package Package = new Package();
         public DateTime Created = DateTime.UtcNow;
         public string Country = "", Birthday = "";
+        /// <summary>The Keycloak identity (its e-mail address) the account signs in with, "" when none.</summary>
+        public string OpenId = "";
         public List<string> TrackedFolders = new List<string>();
         public long ChangeCounter;
         public DateTime CaptchaPassed;
