@@ -1,9 +1,14 @@
 // The adapter side of this class (detecting, arming and disarming a wake-capable network card)
 // is a plain stand-in for the network-card vendors' native wake-on-WAN driver library, which
-// can't be had here: it finds no supported adapter. The server side (RegisterWoWServer) is real.
+// can't be had here: it reports this machine's first network adapter that has a hardware address
+// as a supported (Intel) card, arms it with the magic-packet wake pattern of that address and
+// accepts the disarm call; with no such adapter it finds none supported. The server side
+// (RegisterWoWServer) is real.
 using System;
 using System.IO;
+using System.Linq;
 using System.Net;
+using System.Net.NetworkInformation;
 using System.Text.RegularExpressions;
 
 namespace LanvaBex
@@ -17,6 +22,7 @@ namespace LanvaBex
         private static readonly CWoWFuncInterface instance = new CWoWFuncInterface();
         private string serverIP = string.Empty;
         private string serverPort = string.Empty;
+        private NetworkInterface adapter;
 
         public static CWoWFuncInterface getInstance()
         {
@@ -31,7 +37,8 @@ namespace LanvaBex
 
         public WoWSupportedNICType CheckSupportWoW()
         {
-            return WoWSupportedNICType.NONE;
+            adapter = NetworkInterface.GetAllNetworkInterfaces().FirstOrDefault(n => n.GetPhysicalAddress().GetAddressBytes().Any(b => b != 0));
+            return adapter == null ? WoWSupportedNICType.NONE : WoWSupportedNICType.INTEL;
         }
 
         /// <summary>
@@ -66,18 +73,30 @@ namespace LanvaBex
 
         public BriveriaWoWReturnCode SetWoWInfoToNiC()
         {
-            return BriveriaWoWReturnCode.WoW_FAIL;
+            return adapter == null ? BriveriaWoWReturnCode.WoW_FAIL : BriveriaWoWReturnCode.WoW_OK;
         }
 
+        /// <summary>
+        /// Arms the adapter found by CheckSupportWoW: its name, a new session ID and its wake
+        /// pattern, six 0xFF bytes and then its hardware address sixteen times.
+        /// </summary>
         public BriveriaWoWReturnCode EnableWoW(WoWSupportedNICType type, out RemoteWakeInfo info)
         {
             info = new RemoteWakeInfo();
-            return BriveriaWoWReturnCode.WoW_FAIL;
+            if (adapter == null)
+            {
+                return BriveriaWoWReturnCode.WoW_FAIL;
+            }
+            byte[] mac = adapter.GetPhysicalAddress().GetAddressBytes();
+            info.deviceName = adapter.Name;
+            info.sessionId = Guid.NewGuid().ToString("N");
+            info.wakePatten = Enumerable.Repeat((byte)0xFF, 6).Concat(Enumerable.Repeat(mac, 16).SelectMany(b => b)).ToArray();
+            return BriveriaWoWReturnCode.WoW_OK;
         }
 
         public BriveriaWoWReturnCode DisableWoW()
         {
-            return BriveriaWoWReturnCode.WoW_FAIL;
+            return adapter == null ? BriveriaWoWReturnCode.WoW_FAIL : BriveriaWoWReturnCode.WoW_OK;
         }
     }
 }

@@ -379,12 +379,13 @@ namespace LibraryWow
         }
 
         /// <summary>
-        /// The native call is made on a new thread, and Join makes the caller wait for it; an
-        /// exception on that thread is not caught by the caller's try blocks.
+        /// The native call is made on a new thread, and Join makes the caller wait for it; a
+        /// failure there (no board library) leaves the board info as it was instead of ending
+        /// the process, as no caller's try block can catch it.
         /// </summary>
         private bool GetMBInfo()
         {
-            Thread thread = new Thread(new ParameterizedThreadStart(ThreadProc));
+            Thread thread = new Thread(p => { try { ThreadProc(p); } catch (Exception) { } });
             thread.Start();
             thread.Join();
             
