@@ -124,12 +124,19 @@ Partial Public Class LoginForm
 
     ''' <summary>
     ''' The user agrees to the new terms or privacy policy: the sign-in is made again with the ID
-    ''' and password of the step (Load fills them when the tray opens this step).
+    ''' and password of the step (Load fills them when the tray opens this step). An image code it
+    ''' asks for is shown on the Login step with that step's Next/Back.
     ''' </summary>
     Private Sub Button_ConsentTerms_NEXT_Click(sender As Object, e As EventArgs) Handles Button_ConsentTerms_NEXT.Click
         UID = TextBox_ID.Text.Trim
         PWD = TextBox_Password.Text.Trim
         Login(False, True)
+        If NowStep = LoginStepType.Captcha Then
+            Button_Op_Next.Text = PF.GetWording("Btn_Login", True)
+            Button_Op_Next.Tag = "Button_Login"
+            Button_Op_Back.Text = PF.GetWording("Btn_back", True)
+            Button_Op_Back.Tag = "Button_Login_Back"
+        End If
     End Sub
 
     ''' <summary>"view_terms": opens the terms page in the browser.</summary>
