@@ -213,6 +213,7 @@ Partial Public Class AWSNPSetting
                             Button_BackupPC.Text = PF.GetWording("selective_sync_setting_btn")
                             TabPage_Backup.Enabled = True
                             TabPage_Backup.Visible = True
+                            MoveGroupBoxInPage(Me.TabPage_Backup)
                         Else
                             Button_BackupPC.Text = PF.GetWording("open_backup")
                             TabPage_Backup.Enabled = False
