@@ -64,6 +64,12 @@ Partial Public Class PublicFunction
             '/* Check current user has language set
             '/******* WARNING this method is dodgy because it uses English endonyms ********************\
             '\******* until we have a common language set whatever we do we need to use culture codes **/
+            '/* The user's choice comes first where its file is there, as the service's GetLanguageSet reads it
+            If UserLanguage <> "" AndAlso File.Exists(WorkFolder & "Language\" & UserLanguage & ".resx") Then
+                LanguageSet = UserLanguage.ToLower
+                Return LanguageSet
+            End If
+            LanguageSet = ""
             Try
                 Dim strLanguageSet As String = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Internet Explorer\International").GetValue("AcceptLanguage", "")
                 Dim seperator As Char() = New Char(0) {}
@@ -449,7 +455,7 @@ Partial Public Class PublicFunction
     ''' resx and url resx into the hashtable
     ''' </summary>
     ''' <param name="ReloadLang">Reload from XML even if already got</param>
-    Private Sub CheckAndLoadLanguage(Optional ByVal ReloadLang As Boolean = False)
+    Public Sub CheckAndLoadLanguage(Optional ByVal ReloadLang As Boolean = False)
 
         Dim oDictionaryEntry As DictionaryEntry
         '/* check the language_String hash is loaded
