@@ -188,24 +188,84 @@ Public Module PublicModule
         selSync = PF.GetWording("selective_sync", True)
     End Sub
 
-    ' No form for these exists in any file: nothing is changed and the callers' change paths stay out.
+    ''' <summary>The backup window on its schedule page; True when its OK stored another schedule.</summary>
     Public Function ShowScheduleBackupForm() As Boolean
-        Return False
+        Dim before As String = ScheduleState()
+        Using f As New BackupSetting With {.ShowTabInFirstRun = BackupSetting.ShowTabKind.Schedule}
+            f.ShowDialog()
+        End Using
+        Return ScheduleState() <> before
     End Function
+
+    Private Function ScheduleState() As String
+        Return PF.DisableBackupAutomation & "|" & PF.Schedule_BackupDay & "|" & PF.Schedule_BackupStartTime & "|" & PF.Schedule_BackupStopTime
+    End Function
+
+    ''' <summary>The language dialog; its OK stores PF.UserLanguage, and PF reads its wording again.</summary>
     Public Function ShowChangeLanguageForm() As Boolean
-        Return False
+        Dim before As String = PF.UserLanguage
+        Using f As New ChangeLanguageForm
+            If f.ShowDialog() <> DialogResult.OK Then Return False
+        End Using
+        PF.CheckAndLoadLanguage(True)
+        Return PF.UserLanguage <> before
     End Function
+
+    ''' <summary>As MySyncFolderSetting changes the sync folder: not while a scan runs; the engine is stopped so that it starts again on the new folder.</summary>
     Public Function ShowChangeMySyncFolderForm() As Boolean
-        Return False
+        Dim picked As String = PickFolder(PF.MySyncFolderState_MySyncFolderPath)
+        If picked = "" Then Return False
+        If PF.Sync_SyncScanStatus = PublicFunction.ScanFolderStatus.Running Then
+            MsgBox(PF.GetWording("MySync_ChangeMySyncButSyncing", True), MsgBoxStyle.OkOnly, PF.PRODUCT_NAME & " " & AP_Name)
+            Return False
+        End If
+        PF.MySyncFolderState_MySyncFolderPath = picked
+        PF.KillRunningAWSservice()
+        Return True
     End Function
+
     Public Function ShowChangeTeamFolderForm() As Boolean
-        Return False
+        Dim picked As String = PickFolder(PF.TeamFolder_TeamFolderPath)
+        If picked = "" Then Return False
+        PF.TeamFolder_TeamFolderPath = picked
+        PF.KillRunningAWSservice()
+        Return True
     End Function
+
     Public Function ShowChangeMyCollaborationForm() As Boolean
-        Return False
+        Dim old As String = PF.Collaboration_MyCollaborationPath
+        Dim picked As String = PickFolder(old)
+        If picked = "" Then Return False
+        PF.Collaboration_MyCollaborationOldPath = old
+        PF.Collaboration_MyCollaborationPath = picked
+        PF.KillRunningAWSservice()
+        Return True
     End Function
+
     Public Function ShowChangeBusinessFolderForm() As Boolean
-        Return False
+        Dim picked As String = PickFolder(PF.Business_BusinessFolderPath)
+        If picked = "" Then Return False
+        PF.Business_BusinessFolderPath = picked
+        PF.KillRunningAWSservice()
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' The folder dialog and checks of the wizard and MySyncFolderSetting: an existing folder,
+    ''' not a drive root, in no backup rule. "" when cancelled, refused or the same as inCurrent.
+    ''' </summary>
+    Private Function PickFolder(ByVal inCurrent As String) As String
+        Dim picked As String = ""
+        Using fb As New FolderBrowserDialog
+            If fb.ShowDialog() = DialogResult.OK Then picked = fb.SelectedPath
+        End Using
+        If Not IO.Directory.Exists(picked) OrElse picked.Length <= 3 Then Return ""
+        If PF.Backup_IsInRule(picked, False) Then
+            MsgBox(PF.GetWording("Form_backup_notsync", True), MsgBoxStyle.OkOnly, PF.PRODUCT_NAME & " " & AP_Name)
+            Return ""
+        End If
+        If String.Equals(picked.TrimEnd("\"c, "/"c), (inCurrent & "").TrimEnd("\"c, "/"c), StringComparison.OrdinalIgnoreCase) Then Return ""
+        Return picked
     End Function
 
     ''' <summary>Team folders: the subfolders of the team folder, True unless excluded by the UnSyncTeamRule.</summary>
