@@ -360,7 +360,8 @@ namespace CloudServer
                     var (used, free) = Capacity(r.Store, a);
                     content = new object[] { Req.E("account", a.Package.Display), PackageXml(a.Package), Req.E("usedcapacity", used), Req.E("freecapacity", free),
                         Req.E("isemailconfirmed", a.EmailConfirmed ? "1" : "0"),
-                        new XElement("accountinfo", Req.E("activateddate", a.Created.ToString("yyyy/MM/dd")), Req.E("usedcapacity", used), Req.E("freecapacity", free)) };
+                        new XElement("accountinfo", Req.E("activateddate", a.Created.ToString("yyyy/MM/dd")), Req.E("usedcapacity", used), Req.E("freecapacity", free)),
+                        a.TeamFolderId == "" ? null : Req.E("teamfolderid", a.TeamFolderId) };
                 }
                 if (!panel) return r.Reply("getinfo", status, content);
                 var x = new XElement("getinfo", Req.E("status", status), content);

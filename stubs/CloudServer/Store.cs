@@ -29,6 +29,8 @@ namespace CloudServer
         public List<string> TrackedFolders = new List<string>();
         public long ChangeCounter;
         public DateTime CaptchaPassed;
+        /// <summary>The team folder: the id of one of the account's folders, named in getinfo (set in state.json while the server is stopped).</summary>
+        public string TeamFolderId = "";
     }
 
     class Session { public string Token, UserId; public DateTime Issued; }
