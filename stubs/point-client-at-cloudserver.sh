@@ -1,10 +1,10 @@
 #!/bin/sh
 # Settings step for runs against the stand-in cloud server (stubs/CloudServer); not part of the client.
 # Writes the client's own settings for the current user into Mono's registry (~/.mono/registry/CurrentUser):
-# servicePortalURL and serviceGatewayURL under HKCU\SOFTWARE\OBSAZA\OmniStore\YoStore (client and panel)
-# and HKCU\Software\ECAREME\OmniStore\YoStore (sync engine), and adds the server's self-made certificate
-# to this user's Mono trust store. It also sets the client's manual proxy (UseProxy "Y", ProxyUrl
-# 127.0.0.1, ProxyPort <port> under the OBSAZA key, where PF keeps it): the server tunnels a CONNECT to
+# servicePortalURL and serviceGatewayURL under HKCU\SOFTWARE\OBSAZA\OmniStore\YoStore (client, panel and
+# sync engine), and adds the server's self-made certificate to this user's Mono trust store. It also sets
+# the client's manual proxy (UseProxy "Y", ProxyUrl 127.0.0.1, ProxyPort <port> under the OBSAZA key,
+# where PF keeps it and the engine reads it): the server tunnels a CONNECT to
 # itself, so the update feeds and downloads the client names by fixed host (/gus/AWS/...) reach it, while
 # Mono sends loopback calls past the proxy. The Mono-run programs then reach https://127.0.0.1:<port>; no
 # URL in the code is changed.
@@ -20,16 +20,10 @@ url="https://127.0.0.1:$port"
 script=$(mktemp --suffix=.cs)
 trap 'rm -f "$script"' EXIT
 cat > "$script" <<CS
-foreach (var path in new[] { @"SOFTWARE\OBSAZA\OmniStore\YoStore", @"Software\ECAREME\OmniStore\YoStore" })
-{
-    using (var key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(path))
-    {
-        key.SetValue("servicePortalURL", "$url");
-        key.SetValue("serviceGatewayURL", "$url");
-    }
-}
 using (var key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(@"SOFTWARE\OBSAZA\OmniStore\YoStore"))
 {
+    key.SetValue("servicePortalURL", "$url");
+    key.SetValue("serviceGatewayURL", "$url");
     key.SetValue("UseProxy", "Y");
     key.SetValue("ProxyUrl", "127.0.0.1");
     key.SetValue("ProxyPort", "$port");

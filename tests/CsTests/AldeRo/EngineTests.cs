@@ -56,7 +56,7 @@ namespace CsTests.AldeRo
         {
             server.Dispose();
             Registry.CurrentUser.CreateSubKey(@"Software\OBSAZA\OmniStore\YoStore").SetValue("CurrentUser", previousUser);
-            RegistryKey shared = Registry.CurrentUser.CreateSubKey(@"Software\ECAREME\OmniStore\YoStore");
+            RegistryKey shared = Registry.CurrentUser.CreateSubKey(@"Software\OBSAZA\OmniStore\YoStore");
             shared.DeleteValue("NeedResetPassword", false);
             shared.DeleteValue("PasswordTimeout", false);
         }
@@ -161,7 +161,7 @@ namespace CsTests.AldeRo
 
             Assert.Equal("", bp.getMySyncFolderID());
 
-            Assert.Equal("1", Registry.CurrentUser.CreateSubKey(@"Software\ECAREME\OmniStore\YoStore").GetValue(flag));
+            Assert.Equal("1", Registry.CurrentUser.CreateSubKey(@"Software\OBSAZA\OmniStore\YoStore").GetValue(flag));
             Assert.Equal("", UserKey(@"\BackupSetting").GetValue("Token"));
         }
         [Fact]

@@ -90,7 +90,7 @@ namespace Obsaza.Utility
         private String GetRealProductCurrentUserRegPath(String RegPath)
         {
             String cp = RegPath;
-            String Left = "software\\ecareme\\omnistore";
+            String Left = "software\\obsaza\\omnistore";
             if (strProductName.Length > 0)
             {
                 if (RegPath.ToLower().IndexOf(Left + "\\" + strProductName) >= 0)
@@ -286,7 +286,7 @@ namespace Obsaza.Utility
                 string proxyPort = "";
                 string proxyDomain = "";
 
-                Microsoft.Win32.RegistryKey regkeyx = Reg_GetCurrentUser("Software\\ECAREME\\OmniStore\\YoStore");
+                Microsoft.Win32.RegistryKey regkeyx = Reg_GetCurrentUser("Software\\OBSAZA\\OmniStore\\YoStore");
 
                 try
                 {
@@ -315,7 +315,7 @@ namespace Obsaza.Utility
                     // because this setting is global to ServicePointManager.
                     ServicePointManager.Expect100Continue = false;
                     WebProxy wp = new WebProxy("http://" + proxyUrl + ":" + proxyPort + "/");
-                    if (proxyUID.Length > 0)
+                    if (!String.IsNullOrEmpty(proxyUID))
                     {
                         NetworkCredential nc = new NetworkCredential(proxyUID, proxyPassword);
                         if (proxyDomain.Length > 0)
@@ -612,7 +612,7 @@ namespace Obsaza.Utility
             Microsoft.Win32.RegistryKey regkeyrr = null;
             try
             {
-                regkeyrr = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore"), Microsoft.Win32.RegistryKeyPermissionCheck.ReadWriteSubTree);
+                regkeyrr = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore"), Microsoft.Win32.RegistryKeyPermissionCheck.ReadWriteSubTree);
                 // Read failures are ignored. tpw then stays "", so a SAML login without a readable
                 // value falls through to clearing only the token.
                 tpw = RegistryDecode(GetPcId(), (String)regkeyrr.GetValue("OIDRR", ""));
@@ -623,7 +623,7 @@ namespace Obsaza.Utility
             }
             if (this.PrivateOpenIDLogin || (this.PrivateSAMLLogin && !String.IsNullOrEmpty(tpw)))
             {
-                regkeyrr = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore"), Microsoft.Win32.RegistryKeyPermissionCheck.ReadWriteSubTree);
+                regkeyrr = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore"), Microsoft.Win32.RegistryKeyPermissionCheck.ReadWriteSubTree);
                 regkeyrr.SetValue("OIDRR", "");
                 regkeyrr.SetValue("USERPASSWORD", "");
                 regkeyrr = null;
@@ -651,7 +651,7 @@ namespace Obsaza.Utility
         {
             try
             {
-                Microsoft.Win32.RegistryKey regkeyrr = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore"), Microsoft.Win32.RegistryKeyPermissionCheck.ReadWriteSubTree);
+                Microsoft.Win32.RegistryKey regkeyrr = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore"), Microsoft.Win32.RegistryKeyPermissionCheck.ReadWriteSubTree);
                 regkeyrr.SetValue("OIDRR", "");
                 regkeyrr.SetValue("USERPASSWORD", "");
                 if (inType == "22")
@@ -684,7 +684,7 @@ namespace Obsaza.Utility
         /// </summary>
         public void AddProxy(ref HttpWebRequest wc)
         {
-            Microsoft.Win32.RegistryKey regkey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore"));
+            Microsoft.Win32.RegistryKey regkey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore"));
             string useProxy = "";
             string proxyUID = "";
             string proxyPassword = "";
@@ -714,7 +714,7 @@ namespace Obsaza.Utility
                 ServicePointManager.Expect100Continue = false;
                 String pura = "http://" + proxyUrl + ":" + proxyPort + "/";
                 this.proxy = new WebProxy(pura);
-                if (proxyUID.Length > 0)
+                if (!String.IsNullOrEmpty(proxyUID))
                 {
                     NetworkCredential nc = new NetworkCredential(proxyUID, proxyPassword);
                     if (proxyDomain.Length > 0)
@@ -737,7 +737,7 @@ namespace Obsaza.Utility
         }
         public void AddProxy(ref WebClient wc)
         {
-            Microsoft.Win32.RegistryKey regkey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore"));
+            Microsoft.Win32.RegistryKey regkey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore"));
 
             string useProxy = "";
             string proxyUID = "";
@@ -768,7 +768,7 @@ namespace Obsaza.Utility
                 ServicePointManager.Expect100Continue = false;
                 String pura = "http://" + proxyUrl + ":" + proxyPort + "/";
                 this.proxy = new WebProxy(pura);
-                if (proxyUID.Length > 0)
+                if (!String.IsNullOrEmpty(proxyUID))
                 {
                     NetworkCredential nc = new NetworkCredential(proxyUID, proxyPassword);
                     if (proxyDomain.Length > 0)
@@ -1414,7 +1414,7 @@ namespace Obsaza.Utility
             Boolean result = false;
             try
             {
-                String islocalaccess = (String)(Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore")).GetValue("HCLA"));
+                String islocalaccess = (String)(Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore")).GetValue("HCLA"));
                 if (islocalaccess == "1")
                 {
                     result = true;
@@ -1456,7 +1456,7 @@ namespace Obsaza.Utility
                     webrequest.Method = "GET";
                 }
 
-                Microsoft.Win32.RegistryKey regkey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore"));
+                Microsoft.Win32.RegistryKey regkey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore"));
 
                 // Browse, change-sequence and lookup calls do not refresh SystemTrayStatus. Only
                 // other operations count as activity.
@@ -1511,7 +1511,7 @@ namespace Obsaza.Utility
                 {
                     ServicePointManager.Expect100Continue = false;
                     WebProxy proxy = new WebProxy("http://" + proxyUrl + ":" + proxyPort + "/");
-                    if (proxyUID.Length > 0)
+                    if (!String.IsNullOrEmpty(proxyUID))
                     {
                         NetworkCredential nc = new NetworkCredential(proxyUID, proxyPassword);
                         if (proxyDomain.Length > 0)
@@ -1853,7 +1853,7 @@ namespace Obsaza.Utility
                 webrequest.Timeout = -1;
                 this.AddProxy(ref webrequest);
                 int uploadSpeedInKbps = 0;
-                Microsoft.Win32.RegistryKey regkey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore"));
+                Microsoft.Win32.RegistryKey regkey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore"));
                 try
                 {
                     uploadSpeedInKbps = Convert.ToInt32((String)regkey.GetValue("UploadSpeedInKbps"));
@@ -2234,7 +2234,7 @@ namespace Obsaza.Utility
 
             try
             {
-                Microsoft.Win32.RegistryKey regkey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\BackupSetting"));
+                Microsoft.Win32.RegistryKey regkey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\BackupSetting"));
 
                 String v = (String)(regkey.GetValue("BackupEnable"));
                 if (v != null && v == "1")
@@ -2255,7 +2255,7 @@ namespace Obsaza.Utility
 
             try
             {
-                Microsoft.Win32.RegistryKey regkey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\BackupSetting"));
+                Microsoft.Win32.RegistryKey regkey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\" + userID + "\\BackupSetting"));
                 returnValue = (String)(regkey.GetValue("DisableSync"));
                 regkey.Close();
             }
@@ -2318,7 +2318,7 @@ namespace Obsaza.Utility
 
             if (this.getAutomation("DisableBackupAutomation") == "1")
             {
-                Microsoft.Win32.RegistryKey regkey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\BackupSetting"));
+                Microsoft.Win32.RegistryKey regkey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\" + userID + "\\BackupSetting"));
                 String BackupDay;
                 String BackupStartTime;
                 String BackupStopTime;
@@ -2453,7 +2453,7 @@ namespace Obsaza.Utility
 
             if (this.getAutomation("DisableBackupAutomation") == "1")
             {
-                Microsoft.Win32.RegistryKey regkey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\BackupSetting"));
+                Microsoft.Win32.RegistryKey regkey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\" + userID + "\\BackupSetting"));
                 String BackupDay;
                 String BackupStartTime;
                 String BackupStopTime;
@@ -2524,7 +2524,7 @@ namespace Obsaza.Utility
         }
         private string getAutomation(string type)
         {
-            Microsoft.Win32.RegistryKey regkey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\BackupSetting"));
+            Microsoft.Win32.RegistryKey regkey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\" + userID + "\\BackupSetting"));
             String re = (String)regkey.GetValue(type);
             regkey.Close();
             return re;
@@ -2590,7 +2590,7 @@ namespace Obsaza.Utility
                 string proxyUrl = "";
                 string proxyPort = "";
                 string proxyDomain = "";
-                Microsoft.Win32.RegistryKey regkeyx = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore"));
+                Microsoft.Win32.RegistryKey regkeyx = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore"));
                 try
                 {
                     int uploadSpeedInKbps = Convert.ToInt32((String)regkeyx.GetValue("UploadSpeedInKbps"));
@@ -2613,7 +2613,7 @@ namespace Obsaza.Utility
                 {
                     ServicePointManager.Expect100Continue = false;
                     WebProxy proxy = new WebProxy("http://" + proxyUrl + ":" + proxyPort + "/");
-                    if (proxyUID.Length > 0)
+                    if (!String.IsNullOrEmpty(proxyUID))
                     {
                         NetworkCredential nc = new NetworkCredential(proxyUID, proxyPassword);
                         if (proxyDomain.Length > 0)

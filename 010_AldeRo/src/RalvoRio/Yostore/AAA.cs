@@ -71,7 +71,7 @@ namespace RalvoRio.Yostore
         {
             try
             {
-                RegistryKey regEntry = Registry.CurrentUser.CreateSubKey(reg_prefix + "ECAREME" + "\\" + "OmniStore" + "\\" + "YoStore");
+                RegistryKey regEntry = Registry.CurrentUser.CreateSubKey(reg_prefix + "OBSAZA" + "\\" + "OmniStore" + "\\" + "YoStore");
                 versionString = (string)regEntry.GetValue("Version");
                 regEntry.Close();
                 regEntry = null;
@@ -371,7 +371,7 @@ namespace RalvoRio.Yostore
 				else
 				{ myRequest.Method = "GET"; }
 
-                RegistryKey regEntry = Registry.CurrentUser.CreateSubKey(reg_prefix + "ECAREME" + "\\" + "OmniStore" + "\\" + "YoStore");
+                RegistryKey regEntry = Registry.CurrentUser.CreateSubKey(reg_prefix + "OBSAZA" + "\\" + "OmniStore" + "\\" + "YoStore");
 				regEntry.SetValue("SystemTrayStatus", System.DateTime.Now.Year+"/"+System.DateTime.Now.Month+"/"+ System.DateTime.Now.Day + " " +System.DateTime.Now.Hour+":"+System.DateTime.Now.Minute+":"+System.DateTime.Now.Second);
 					
 				try

@@ -1194,7 +1194,7 @@ namespace RalvoRio.Yostore
             {
                 try
                 {
-                    Microsoft.Win32.RegistryKey HKCU = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + this.userID), Microsoft.Win32.RegistryKeyPermissionCheck.ReadWriteSubTree);
+                    Microsoft.Win32.RegistryKey HKCU = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\" + this.userID), Microsoft.Win32.RegistryKeyPermissionCheck.ReadWriteSubTree);
                     // A missing value defaults to 0. A value that is not a DWORD makes the cast
                     // throw; that is logged and 0 is returned.
                     iRetVal = (int)HKCU.GetValue(regKey, 0);

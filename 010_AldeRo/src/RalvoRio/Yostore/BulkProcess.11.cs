@@ -78,8 +78,9 @@ namespace RalvoRio.Yostore
                 // Stored under the product root, not under a user key, so the last writer wins for
                 // every user.
                 Microsoft.Win32.RegistryKey TMP_REG1 = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath(@"Software\OBSAZA\OmniStore\YoStore"), Microsoft.Win32.RegistryKeyPermissionCheck.ReadWriteSubTree);
+                // Left open: under Mono closing it also closes the handle on the same key that a
+                // download holds while it sets this tooltip, and the download then fails.
                 TMP_REG1.SetValue("Smsg", msg);
-                TMP_REG1.Close();
             }
             catch (Exception ex)
             {

@@ -188,7 +188,7 @@ namespace RalvoRio.Yostore
 			string val = "";
 			if (!string.IsNullOrEmpty(userID))
 			{
-				Microsoft.Win32.RegistryKey theKey = Reg_GetCurrentUser(@GetRealProductCurrentUserRegPath(@"Software\ECAREME\OmniStore\YoStore\" + userID + @"\BackupSetting"));
+				Microsoft.Win32.RegistryKey theKey = Reg_GetCurrentUser(@GetRealProductCurrentUserRegPath(@"Software\OBSAZA\OmniStore\YoStore\" + userID + @"\BackupSetting"));
 				val = (string)theKey.GetValue(type);
 				theKey.Close();
 			}
@@ -584,7 +584,7 @@ namespace RalvoRio.Yostore
 				string proxyUrl = "";
 				string proxyPort = "";
 				string proxyDomain = "";
-				RegistryKey registryKey = Reg_GetCurrentUser(this.GetRealProductCurrentUserRegPath(@"Software\ECAREME\OmniStore\YoStore"));
+				RegistryKey registryKey = Reg_GetCurrentUser(this.GetRealProductCurrentUserRegPath(@"Software\OBSAZA\OmniStore\YoStore"));
 				try
 				{
 					// The parsed number is discarded. A non-numeric UploadSpeedInKbps throws and
@@ -627,7 +627,7 @@ namespace RalvoRio.Yostore
 				{
 					ServicePointManager.Expect100Continue = false;
 					webproxy = new WebProxy("http://" + proxyUrl + ":" + proxyPort + "/");
-					if (proxyUid.Length > 0)
+					if (!string.IsNullOrEmpty(proxyUid))
 					{
 						NetworkCredential networkCredential = new NetworkCredential(proxyUid, proxyPassword);
 						if (proxyDomain.Length > 0)

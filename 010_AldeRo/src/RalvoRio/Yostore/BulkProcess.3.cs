@@ -619,7 +619,7 @@ namespace RalvoRio.Yostore
                 HKCU.Close();
                 HKCU = null;
 
-                HKCU = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath(@"Software\ECAREME\OmniStore\YoStore\" + userID + @"\BackupSetting"));
+                HKCU = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath(@"Software\OBSAZA\OmniStore\YoStore\" + userID + @"\BackupSetting"));
                 HKCU.SetValue("PCFolderID", "NOT_EXIST");
                 HKCU.SetValue("DBNeedReload", "0");
                 PCFolderID = "-10000";

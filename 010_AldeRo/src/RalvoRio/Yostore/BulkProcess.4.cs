@@ -951,7 +951,7 @@ namespace RalvoRio.Yostore
                 {
                     filePath = filePath.Substring(0, 100);
                 }
-                RegistryKey registryKey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\" + userID + "\\UploadTransaction"));
+                RegistryKey registryKey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\UploadTransaction"));
                 registryKey.DeleteSubKeyTree(filePath + hashValue);
                 registryKey.Close();
             }

@@ -94,7 +94,7 @@ namespace RalvoRio.Yostore
         {
             try
             {
-                RegistryKey r = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\BackupSetting"));
+                RegistryKey r = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\" + userID + "\\BackupSetting"));
                 string name = (string)r.GetValue("ComputerNickname");
                 r.Close();
                 if (name == null)
@@ -399,7 +399,7 @@ namespace RalvoRio.Yostore
         {
             try
             {
-                RegistryKey r = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\BackupSetting"));
+                RegistryKey r = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\BackupSetting"));
                 if (enabled == false)
                 {
                     r.SetValue("BackupEnable", "0");
@@ -457,7 +457,7 @@ namespace RalvoRio.Yostore
             bool r = false;
             try
             {
-                RegistryKey z = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\BackupSetting"));
+                RegistryKey z = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\BackupSetting"));
                 string re = (string)z.GetValue("BackupEnable");
                 if ((re != null) && (re == "1"))
                 {
@@ -502,7 +502,7 @@ namespace RalvoRio.Yostore
 
         private string getBackupSettingValue(string name)
         {
-            RegistryKey z = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\BackupSetting"));
+            RegistryKey z = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\" + userID + "\\BackupSetting"));
             string re = (string)z.GetValue(name);
             z.Close();
             return re;

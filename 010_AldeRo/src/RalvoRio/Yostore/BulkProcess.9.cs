@@ -377,7 +377,7 @@ namespace RalvoRio.Yostore
                 // With no user ID, no registry read happens and the result is false.
                 if (!string.IsNullOrEmpty(userID))
                 {
-                    RegistryKey regDisableSync = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath(@"Software\ECAREME\OmniStore\YoStore\" + userID + @"\BackupSetting"));
+                    RegistryKey regDisableSync = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath(@"Software\OBSAZA\OmniStore\YoStore\" + userID + @"\BackupSetting"));
                     strDisableSync = (String)regDisableSync.GetValue(@"DisableSync");
                     regDisableSync.Close();
                 }
@@ -398,7 +398,7 @@ namespace RalvoRio.Yostore
             try
             {
                 // Any registry failure is swallowed, so the setting may quietly stay unchanged.
-                RegistryKey Disable = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath(@"Software\ECAREME\OmniStore\YoStore\" + userID + @"\BackupSetting"), RegistryKeyPermissionCheck.ReadWriteSubTree);
+                RegistryKey Disable = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath(@"Software\OBSAZA\OmniStore\YoStore\" + userID + @"\BackupSetting"), RegistryKeyPermissionCheck.ReadWriteSubTree);
                 if (value)
                 {
                     Disable.SetValue(@"DisableSync", "1");
@@ -423,7 +423,7 @@ namespace RalvoRio.Yostore
             {
                 // The same message is written to two registry keys and to the Application event
                 // log. Each write has its own try, so one failing does not block the others.
-                RegistryKey Eggsetting = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath(@"Software\ECAREME\OmniStore\YoStore\"), RegistryKeyPermissionCheck.ReadWriteSubTree);
+                RegistryKey Eggsetting = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath(@"Software\OBSAZA\OmniStore\YoStore\"), RegistryKeyPermissionCheck.ReadWriteSubTree);
                 Eggsetting.SetValue("NewPop", message);
                 Eggsetting.Close();
             }
@@ -458,7 +458,7 @@ namespace RalvoRio.Yostore
                 {
                     string nowCurrentUser = getCurrentUser();
 
-                    RegistryKey regUIKey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath(@"Software\ECAREME\OmniStore\YoStore\" + nowCurrentUser + @"\BackupSetting"));
+                    RegistryKey regUIKey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath(@"Software\OBSAZA\OmniStore\YoStore\" + nowCurrentUser + @"\BackupSetting"));
                     TeamFolderID = (string)regUIKey.GetValue("MyTeamFolderID", "");
                 }
                 long nowsize = 0;

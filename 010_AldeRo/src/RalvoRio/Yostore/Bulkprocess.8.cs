@@ -16,7 +16,7 @@ namespace RalvoRio.Yostore
         {
             try
             {
-                RegistryKey reg = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\ChangeSeq"));
+                RegistryKey reg = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\" + userID + "\\ChangeSeq"));
                 // The main sync folder's change sequence is read without a default and can be
                 // null. Special folders default to "".
                 lastChangeSeq = (string)reg.GetValue("MySyncFolder");
@@ -189,7 +189,7 @@ namespace RalvoRio.Yostore
                             if (System.IO.File.Exists(backupFolderLocalPathList[i]) == false && System.IO.Directory.Exists(backupFolderLocalPathList[i]) == false)
                             {
                                 logger.debugLog("BACKUPINFO", "Scan a backup item(no id) " + backupFolderLocalPathList[i] + " not Exists");
-                                Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\BackupSetting\\BackupRule"), RegistryKeyPermissionCheck.ReadWriteSubTree).DeleteValue(backupFolderLocalPathList[i]);
+                                Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\" + userID + "\\BackupRule"), RegistryKeyPermissionCheck.ReadWriteSubTree).DeleteValue(backupFolderLocalPathList[i]);
 
                                 isok = true;
                             }
@@ -270,7 +270,7 @@ namespace RalvoRio.Yostore
                                 // so a failed delete is retried on the next scan.
                                 if (isok)
                                 {
-                                    Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\BackupSetting\\BackupRule"), RegistryKeyPermissionCheck.ReadWriteSubTree).DeleteValue(backupFolderLocalPathList[i]);
+                                    Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\" + userID + "\\BackupRule"), RegistryKeyPermissionCheck.ReadWriteSubTree).DeleteValue(backupFolderLocalPathList[i]);
                                     logger.debugLog("BACKUPINFO", "Scan a backup item " + backupFolderLocalPathList[i] + " not Exists,del OK");
                                 }
                             }
