@@ -140,8 +140,8 @@ namespace TorviNia
         }
 
         /// <summary>
-        /// Hands deletions and renames in the sync folder to the engine, which a folder scan cannot
-        /// see; new and changed files are found by the scan.
+        /// Hands deletions, renames and moves in the sync folder to the engine, which a folder scan
+        /// cannot see; new and changed files are found by the scan.
         /// </summary>
         private static FileSystemWatcher WatchSyncFolder(string path)
         {
@@ -152,7 +152,21 @@ namespace TorviNia
             FileSystemWatcher watcher = new FileSystemWatcher(path);
             watcher.IncludeSubdirectories = true;
             watcher.Deleted += (s, e) => { lock (bp) { bp.deleteProcess(EnginePath(path, e.FullPath), false); } };
-            watcher.Renamed += (s, e) => { lock (bp) { bp.renameProcess(EnginePath(path, e.FullPath), EnginePath(path, e.OldFullPath), false); } };
+            watcher.Renamed += (s, e) =>
+            {
+                lock (bp)
+                {
+                    // A rename stays in its folder; a move into another folder goes to the engine's moveProcess.
+                    if (Path.GetDirectoryName(e.FullPath) == Path.GetDirectoryName(e.OldFullPath))
+                    {
+                        bp.renameProcess(EnginePath(path, e.FullPath), EnginePath(path, e.OldFullPath), false);
+                    }
+                    else
+                    {
+                        bp.moveProcess(EnginePath(path, e.OldFullPath), EnginePath(path, e.FullPath));
+                    }
+                }
+            };
             watcher.EnableRaisingEvents = true;
             return watcher;
         }

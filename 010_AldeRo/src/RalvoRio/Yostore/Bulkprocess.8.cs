@@ -1034,6 +1034,7 @@ namespace RalvoRio.Yostore
             }
             catch
             { }
+            string newPath = toPath;
 
             try
             {
@@ -1043,11 +1044,37 @@ namespace RalvoRio.Yostore
             }
             catch { }
 
-            // The server ID of the deleted folder, stored when the delete event was queued.
+            // The server ID of the deleted folder, stored when the delete event was queued; a
+            // move the host hands on as it happens takes the folder's or file's ID from the mirror.
             oldparentID = (string)tempDeletePathID[path];
+            string type = "FOLDER";
+            if (oldparentID == null)
+            {
+                oldparentID = getMirrorValue("FOLDER_ID", path);
+                if (oldparentID == "")
+                {
+                    type = "FILE";
+                    oldparentID = getMirrorValue("FILE_ID", path);
+                }
+            }
 
             string oldUserID = GetspecialFolderUerId(path);
-            MoveFolderFile("FOLDER", oldparentID, getMirrorValue("FOLDER_ID", toPath), oldUserID);
+            if (MoveFolderFile(type, oldparentID, getMirrorValue("FOLDER_ID", toPath), oldUserID))
+            {
+                // The mirror entries follow the item to its new path, as a rename moves them.
+                if (type == "FOLDER")
+                {
+                    renameMirror(path, newPath);
+                }
+                else
+                {
+                    setMirrorValue("FILE_MODIFIEDTIME", newPath, getMirrorValue("FILE_MODIFIEDTIME", path));
+                    setMirrorValue("FILE_MODIFIEDTIME", path, "");
+                }
+                setMirrorValue(type + "_ID", newPath, oldparentID);
+                setMirrorValue(type + "_ID", path, "");
+                logger.addHistory("move:" + path + " -> " + newPath, "OK", false);
+            }
 
 
             // Both pending-delete tables are cleared so a later event cannot run the same move a
