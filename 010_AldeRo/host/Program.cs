@@ -28,7 +28,8 @@ namespace TorviNia
         [STAThread]
         static void Main()
         {
-            PublicFunction pf = new PublicFunction("0", true);
+            // The client gives PF its startup path as its work folder; the engine runs from the same folder.
+            PublicFunction pf = PublicFunction.GetPF("0", Application.StartupPath);
             LogHandler logger = new LogHandler(pf.ProductFullName);
             OverBulkProcessData obpd = new OverBulkProcessData();
             ServerURL surl = new ServerURL();
