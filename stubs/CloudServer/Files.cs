@@ -81,7 +81,7 @@ namespace CloudServer
                 Req.E("id", e.Id), Req.E("display", B64(e.Name)), Req.E(e.IsFolder ? "rawfoldername" : "rawfilename", e.Name),
                 Attribute(e), Req.E("privilege", Privilege(e, a)), Req.E("contributor", e.Owner),
                 Req.E("isencrypted", e.IsEncrypted ? "1" : "0"), Req.E("isbackup", e.IsBackup ? "1" : "0"),
-                Req.E("createdtime", e.Created.ToString("yyyy-MM-dd HH:mm:ss")), Req.E("lastmodifiedtime", e.Modified.ToString("yyyy-MM-dd HH:mm:ss")));
+                Req.E("createdtime", Epoch(e.Created)), Req.E("lastmodifiedtime", Epoch(e.Modified)));
             if (!e.IsFolder)
                 x.Add(Req.E("size", e.Size), Req.E("isinfected", "0"), Req.E("isprivacyrisk", "0"), Req.E("isprivacysuspect", "0"), Req.E("headversion", e.HeadVersion));
             return x;
@@ -174,8 +174,8 @@ namespace CloudServer
             return Ok(r, a, "getentryinfo", Req.E("isfolder", e.IsFolder ? "1" : "0"), Req.E("display", B64(e.Name)), Req.E("parent", e.Parent),
                 Req.E("isbackup", e.IsBackup ? "1" : "0"), Attribute(e), Req.E("mimetype", e.IsFolder ? "" : Mime(e.Name)),
                 Req.E("isinfected", "0"), Req.E("filesize", e.Size), Req.E("size", e.Size), Req.E("ishidden", "0"),
-                Req.E("headversion", e.HeadVersion), Req.E("createdtime", e.Created.ToString("yyyy-MM-dd HH:mm:ss")),
-                Req.E("lastmodifiedtime", e.Modified.ToString("yyyy-MM-dd HH:mm:ss")));
+                Req.E("headversion", e.HeadVersion), Req.E("createdtime", Epoch(e.Created)),
+                Req.E("lastmodifiedtime", Epoch(e.Modified)));
         }
 
         static string Mime(string name) => Path.GetExtension(name ?? "").ToLowerInvariant() switch

@@ -147,6 +147,9 @@ namespace CloudServer
             e.HeadVersion++;
             e.IsBackup = up.Backup;
             if (!string.IsNullOrEmpty(up.Attribute)) e.Attribute = up.Attribute;
+            // A file's modified time is the last write time its client sent (seconds since 1970), else the upload's.
+            string write = string.IsNullOrEmpty(up.Attribute) ? null : Files.Attribute(e).Element("lastwritetime")?.Value;
+            e.Modified = long.TryParse(write, out long seconds) ? DateTime.UnixEpoch.AddSeconds(seconds) : DateTime.UtcNow;
             r.Store.Touch(r.Store.Parent(e) ?? e);
             return e;
         }
