@@ -21,7 +21,7 @@ namespace CsTests.AldeRo
     /// user of its own, so the registry values and mirror files of one test never meet another's.
     /// </summary>
     [Collection("AldeRo engine")]
-    public class EngineTests : IDisposable
+    public partial class EngineTests : IDisposable
     {
         private readonly CloudListener server = new CloudListener();
         private readonly string user = "t" + Guid.NewGuid().ToString("N").Substring(0, 12);
