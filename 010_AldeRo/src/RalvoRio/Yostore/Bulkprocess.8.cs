@@ -16,7 +16,7 @@ namespace RalvoRio.Yostore
         {
             try
             {
-                RegistryKey reg = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\ChangeSeq"));
+                RegistryKey reg = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\" + userID + "\\ChangeSeq"));
                 // The main sync folder's change sequence is read without a default and can be
                 // null. Special folders default to "".
                 lastChangeSeq = (string)reg.GetValue("MySyncFolder");
@@ -189,7 +189,7 @@ namespace RalvoRio.Yostore
                             if (System.IO.File.Exists(backupFolderLocalPathList[i]) == false && System.IO.Directory.Exists(backupFolderLocalPathList[i]) == false)
                             {
                                 logger.debugLog("BACKUPINFO", "Scan a backup item(no id) " + backupFolderLocalPathList[i] + " not Exists");
-                                Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\BackupSetting\\BackupRule"), RegistryKeyPermissionCheck.ReadWriteSubTree).DeleteValue(backupFolderLocalPathList[i]);
+                                Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\" + userID + "\\BackupRule"), RegistryKeyPermissionCheck.ReadWriteSubTree).DeleteValue(backupFolderLocalPathList[i]);
 
                                 isok = true;
                             }
@@ -270,7 +270,7 @@ namespace RalvoRio.Yostore
                                 // so a failed delete is retried on the next scan.
                                 if (isok)
                                 {
-                                    Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\BackupSetting\\BackupRule"), RegistryKeyPermissionCheck.ReadWriteSubTree).DeleteValue(backupFolderLocalPathList[i]);
+                                    Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\" + userID + "\\BackupRule"), RegistryKeyPermissionCheck.ReadWriteSubTree).DeleteValue(backupFolderLocalPathList[i]);
                                     logger.debugLog("BACKUPINFO", "Scan a backup item " + backupFolderLocalPathList[i] + " not Exists,del OK");
                                 }
                             }
@@ -1034,6 +1034,7 @@ namespace RalvoRio.Yostore
             }
             catch
             { }
+            string newPath = toPath;
 
             try
             {
@@ -1043,11 +1044,37 @@ namespace RalvoRio.Yostore
             }
             catch { }
 
-            // The server ID of the deleted folder, stored when the delete event was queued.
+            // The server ID of the deleted folder, stored when the delete event was queued; a
+            // move the host hands on as it happens takes the folder's or file's ID from the mirror.
             oldparentID = (string)tempDeletePathID[path];
+            string type = "FOLDER";
+            if (oldparentID == null)
+            {
+                oldparentID = getMirrorValue("FOLDER_ID", path);
+                if (oldparentID == "")
+                {
+                    type = "FILE";
+                    oldparentID = getMirrorValue("FILE_ID", path);
+                }
+            }
 
             string oldUserID = GetspecialFolderUerId(path);
-            MoveFolderFile("FOLDER", oldparentID, getMirrorValue("FOLDER_ID", toPath), oldUserID);
+            if (MoveFolderFile(type, oldparentID, getMirrorValue("FOLDER_ID", toPath), oldUserID))
+            {
+                // The mirror entries follow the item to its new path, as a rename moves them.
+                if (type == "FOLDER")
+                {
+                    renameMirror(path, newPath);
+                }
+                else
+                {
+                    setMirrorValue("FILE_MODIFIEDTIME", newPath, getMirrorValue("FILE_MODIFIEDTIME", path));
+                    setMirrorValue("FILE_MODIFIEDTIME", path, "");
+                }
+                setMirrorValue(type + "_ID", newPath, oldparentID);
+                setMirrorValue(type + "_ID", path, "");
+                logger.addHistory("move:" + path + " -> " + newPath, "OK", false);
+            }
 
 
             // Both pending-delete tables are cleared so a later event cannot run the same move a
