@@ -12,7 +12,12 @@ Public Module PublicModule
     ''' <summary>MainClass.Main pumps messages while this is True.</summary>
     Public exitFlag As Boolean = True
 
-    Public Show_Business_Tab As Boolean = False
+    ''' <summary>The Business (project space) tab and rules: the business account getinfo names.</summary>
+    Public ReadOnly Property Show_Business_Tab As Boolean
+        Get
+            Return SAPI.Business_IsBusinessAccount
+        End Get
+    End Property
     Public projectspace_ListACLs_Return As ServerAPI.ListACLsReturn
     Public flag_HadNewVersion As Boolean = False
     Public url_HadNewVersion As String = ""
