@@ -312,10 +312,11 @@ namespace CloudServer
             return Ok(r, a, "getsharedfolderlist", shared.ToArray());
         }
 
-        /// <summary>Folders shared with this account by others.</summary>
+        /// <summary>Folders shared with this account by others; with clientset projectspace, the account's project spaces.</summary>
         static Task ListAcls(Req r, Account a)
         {
-            var list = r.Store.S.Entries.Values.Where(e => e.SharedWith.Contains(a.UserId)).Select(e => new XElement("entry",
+            bool projects = r.V("clientset") == "projectspace";
+            var list = r.Store.S.Entries.Values.Where(e => projects ? a.ProjectSpaceIds.Contains(e.Id) : e.SharedWith.Contains(a.UserId)).Select(e => new XElement("entry",
                 Req.E("userid", e.Owner), Req.E("entryid", e.Id), Req.E("isfolder", e.IsFolder ? "1" : "0"), Req.E("rawentryname", e.Name),
                 Req.E("ispasswordaccess", "0"), Req.E("nonmemberprivilege", "0"), Req.E("privilege", Privilege(e, a)),
                 Req.E("rootfolderid", e.Id), Req.E("isbulletin", "0"), Req.E("markid", ""), Req.E("alias", e.Name),

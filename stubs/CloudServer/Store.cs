@@ -33,6 +33,8 @@ namespace CloudServer
         public DateTime CaptchaPassed;
         /// <summary>The team folder: the id of one of the account's folders, named in getinfo (set in state.json while the server is stopped).</summary>
         public string TeamFolderId = "";
+        /// <summary>The project spaces (business accounts): ids of folders, listed by listacls with clientset projectspace (set in state.json while the server is stopped).</summary>
+        public List<string> ProjectSpaceIds = new List<string>();
     }
 
     class Session { public string Token, UserId; public DateTime Issued; }
