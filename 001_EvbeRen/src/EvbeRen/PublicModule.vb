@@ -230,27 +230,26 @@ Public Module PublicModule
     End Function
 
     Public Function ShowChangeTeamFolderForm() As Boolean
-        Dim picked As String = PickFolder(PF.TeamFolder_TeamFolderPath)
-        If picked = "" Then Return False
-        PF.TeamFolder_TeamFolderPath = picked
-        PF.KillRunningAWSservice()
-        Return True
+        Return ChangeFolder(PF.TeamFolder_TeamFolderPath, Sub(picked) PF.TeamFolder_TeamFolderPath = picked)
     End Function
 
     Public Function ShowChangeMyCollaborationForm() As Boolean
         Dim old As String = PF.Collaboration_MyCollaborationPath
-        Dim picked As String = PickFolder(old)
-        If picked = "" Then Return False
-        PF.Collaboration_MyCollaborationOldPath = old
-        PF.Collaboration_MyCollaborationPath = picked
-        PF.KillRunningAWSservice()
-        Return True
+        Return ChangeFolder(old, Sub(picked)
+                                     PF.Collaboration_MyCollaborationOldPath = old
+                                     PF.Collaboration_MyCollaborationPath = picked
+                                 End Sub)
     End Function
 
     Public Function ShowChangeBusinessFolderForm() As Boolean
-        Dim picked As String = PickFolder(PF.Business_BusinessFolderPath)
+        Return ChangeFolder(PF.Business_BusinessFolderPath, Sub(picked) PF.Business_BusinessFolderPath = picked)
+    End Function
+
+    ''' <summary>A folder picked in place of inCurrent is stored, and the engine is stopped so that it starts again with it.</summary>
+    Private Function ChangeFolder(ByVal inCurrent As String, ByVal store As Action(Of String)) As Boolean
+        Dim picked As String = PickFolder(inCurrent)
         If picked = "" Then Return False
-        PF.Business_BusinessFolderPath = picked
+        store(picked)
         PF.KillRunningAWSservice()
         Return True
     End Function
