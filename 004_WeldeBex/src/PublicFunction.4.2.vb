@@ -134,11 +134,11 @@ Partial Public Class PublicFunction
                 For i As Integer = 0 To Backup_RuleReg.GetValueNames.Length - 1
                     If Backup_RuleReg.GetValue(Backup_RuleReg.GetValueNames.GetValue(i)) = "0" Then
                         Try
-                            ' A rule's value name with backslashes replaced by underscores names
+                            ' A rule's value name with backslashes and slashes made underscores names
                             ' its subkey under Stat, so a rule named "C:\Data" reads Stat\C:_Data.
                             ' If that subkey is missing, or its value cannot be added, the
                             ' exception is swallowed here and the rule adds nothing.
-                            Backup_ProcessedFiles += Backup_StateReg.OpenSubKey(Backup_RuleReg.GetValueNames.GetValue(i).ToString.Replace("\", "_")).GetValue("ProcessedFiles", 0)
+                            Backup_ProcessedFiles += Backup_StateReg.OpenSubKey(Backup_RuleReg.GetValueNames.GetValue(i).ToString.Replace("\", "_").Replace("/", "_")).GetValue("ProcessedFiles", 0)
                         Catch ex As Exception
 
                         End Try
@@ -180,7 +180,7 @@ Partial Public Class PublicFunction
                 For i As Integer = 0 To Backup_RuleReg.GetValueNames.Length - 1
                     If Backup_RuleReg.GetValue(Backup_RuleReg.GetValueNames.GetValue(i)) = "0" Then
                         Try
-                            Backup_ProcessedSize += Backup_StateReg.OpenSubKey(Backup_RuleReg.GetValueNames.GetValue(i).ToString.Replace("\", "_")).GetValue("ProcessedSize", 0)
+                            Backup_ProcessedSize += Backup_StateReg.OpenSubKey(Backup_RuleReg.GetValueNames.GetValue(i).ToString.Replace("\", "_").Replace("/", "_")).GetValue("ProcessedSize", 0)
                         Catch ex As Exception
 
                         End Try
@@ -221,7 +221,7 @@ Partial Public Class PublicFunction
                 For i As Integer = 0 To Backup_RuleReg.GetValueNames.Length - 1
                     If Backup_RuleReg.GetValue(Backup_RuleReg.GetValueNames.GetValue(i)) = "0" Then
                         Try
-                            Backup_TotalFiles += Backup_StateReg.OpenSubKey(Backup_RuleReg.GetValueNames.GetValue(i).ToString.Replace("\", "_")).GetValue("TotalFiles", 0)
+                            Backup_TotalFiles += Backup_StateReg.OpenSubKey(Backup_RuleReg.GetValueNames.GetValue(i).ToString.Replace("\", "_").Replace("/", "_")).GetValue("TotalFiles", 0)
                         Catch ex As Exception
 
                         End Try
@@ -263,7 +263,7 @@ Partial Public Class PublicFunction
                 For i As Integer = 0 To Backup_RuleReg.GetValueNames.Length - 1
                     If Backup_RuleReg.GetValue(Backup_RuleReg.GetValueNames.GetValue(i)) = "0" Then
                         Try
-                            Backup_TotalSize += Backup_StateReg.OpenSubKey(Backup_RuleReg.GetValueNames.GetValue(i).ToString.Replace("\", "_")).GetValue("TotalSize", 0)
+                            Backup_TotalSize += Backup_StateReg.OpenSubKey(Backup_RuleReg.GetValueNames.GetValue(i).ToString.Replace("\", "_").Replace("/", "_")).GetValue("TotalSize", 0)
                         Catch ex As Exception
 
                         End Try

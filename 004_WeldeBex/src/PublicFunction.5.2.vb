@@ -76,12 +76,12 @@ Partial Public Class PublicFunction
                 For Each SubUserRegItemName In SubUserRegNames
                     '判斷是否有勾選
                     If SubUserRegKey.GetValue(SubUserRegItemName, "") = "1" Then
-                        ' A backslash is the registry path separator, so each rule's counters live
-                        ' under a Stat subkey named with "_" in its place. The same name is used
+                        ' A backslash or slash is a registry path separator, so each rule's counters live
+                        ' under a Stat subkey named with "_" in their place. The same name is used
                         ' to open it below.
-                        SyncFileArrList.Add(SubUserRegItemName.Replace("\", "_"))
+                        SyncFileArrList.Add(SubUserRegItemName.Replace("\", "_").Replace("/", "_"))
                     Else
-                        BackupFileArrList.Add(SubUserRegItemName.Replace("\", "_"))
+                        BackupFileArrList.Add(SubUserRegItemName.Replace("\", "_").Replace("/", "_"))
                     End If
                 Next
 

@@ -440,7 +440,7 @@ Partial Public Class PublicFunction
         Get
             Try
                 'rule 有可能是檔案為單位
-                Return CLng(OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore\" + GetUID + "\Stat\" + rule.Replace("\", "_"), False).GetValue("ProcessedSize", 0))
+                Return CLng(OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore\" + GetUID + "\Stat\" + rule.Replace("\", "_").Replace("/", "_"), False).GetValue("ProcessedSize", 0))
             Catch ex As Exception
                 Return 0
             End Try
@@ -450,7 +450,7 @@ Partial Public Class PublicFunction
         Get
             Try
                 'rule 有可能是檔案為單位
-                Return CLng(OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore\" + GetUID + "\Stat\" + rule.Replace("\", "_"), False).GetValue("TotalSize", 0))
+                Return CLng(OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore\" + GetUID + "\Stat\" + rule.Replace("\", "_").Replace("/", "_"), False).GetValue("TotalSize", 0))
             Catch ex As Exception
                 Return 0
             End Try

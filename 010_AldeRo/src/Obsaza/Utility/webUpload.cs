@@ -1811,7 +1811,7 @@ namespace Obsaza.Utility
         }
         private void setBandWidth(string key, string value)
         {
-            Microsoft.Win32.RegistryKey regkey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\Stat"));
+            Microsoft.Win32.RegistryKey regkey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\" + userID + "\\Stat"));
 
             regkey.SetValue(key, value);
             regkey.Close();

@@ -132,7 +132,7 @@ namespace RalvoRio.Yostore
 		{
 			try
 			{
-				Microsoft.Win32.RegistryKey theKey = Reg_GetCurrentUser(@GetRealProductCurrentUserRegPath(@"Software\ECAREME\OmniStore\YoStore\" + userID + @"\Stat"));
+				Microsoft.Win32.RegistryKey theKey = Reg_GetCurrentUser(@GetRealProductCurrentUserRegPath(@"Software\OBSAZA\OmniStore\YoStore\" + userID + @"\Stat"));
 
 
 				if (string.IsNullOrEmpty(status) == true)
@@ -158,7 +158,7 @@ namespace RalvoRio.Yostore
 			string val = "";
 			try
 			{
-				Microsoft.Win32.RegistryKey theKey = Reg_GetCurrentUser(@GetRealProductCurrentUserRegPath(@"Software\ECAREME\OmniStore\YoStore\" + userID + @"\Stat"));
+				Microsoft.Win32.RegistryKey theKey = Reg_GetCurrentUser(@GetRealProductCurrentUserRegPath(@"Software\OBSAZA\OmniStore\YoStore\" + userID + @"\Stat"));
 				val = theKey.GetValue(type, "").ToString();
 				theKey.Close();
 			}
@@ -197,7 +197,7 @@ namespace RalvoRio.Yostore
 
 		private void setBackupFirstRun(string status)
 		{
-			Microsoft.Win32.RegistryKey theKey = Reg_GetCurrentUser(@GetRealProductCurrentUserRegPath(@"Software\ECAREME\OmniStore\YoStore\" + userID + @"\Stat"));
+			Microsoft.Win32.RegistryKey theKey = Reg_GetCurrentUser(@GetRealProductCurrentUserRegPath(@"Software\OBSAZA\OmniStore\YoStore\" + userID + @"\Stat"));
 
 
 			if (status == "")
@@ -211,7 +211,7 @@ namespace RalvoRio.Yostore
 
 		private void setBandWidth(string key, string value)
 		{
-			Microsoft.Win32.RegistryKey theKey = Reg_GetCurrentUser(@GetRealProductCurrentUserRegPath(@"Software\ECAREME\OmniStore\YoStore\" + userID + @"\Stat"));
+			Microsoft.Win32.RegistryKey theKey = Reg_GetCurrentUser(@GetRealProductCurrentUserRegPath(@"Software\OBSAZA\OmniStore\YoStore\" + userID + @"\Stat"));
 
 			theKey.SetValue(key, value);
 			theKey.Close();
@@ -270,7 +270,7 @@ namespace RalvoRio.Yostore
 
 				// Backslashes become underscores so the whole folder path forms a single subkey
 				// name, for example "C:\Sync" becomes "C:_Sync".
-				Microsoft.Win32.RegistryKey theKey1 = Reg_GetCurrentUser(@GetRealProductCurrentUserRegPath(@"Software\ECAREME\OmniStore\YoStore\" + userID + @"\Stat\" + installFolderKey.Replace(@"\", "_").Replace("/", "_")));
+				Microsoft.Win32.RegistryKey theKey1 = Reg_GetCurrentUser(@GetRealProductCurrentUserRegPath(@"Software\OBSAZA\OmniStore\YoStore\" + userID + @"\Stat\" + installFolderKey.Replace(@"\", "_").Replace("/", "_")));
 
 				theKey1.SetValue(key, Convert.ToString(value));
 				theKey1.Close();
@@ -334,7 +334,7 @@ namespace RalvoRio.Yostore
 				else
 					installFolderKey = "";
 
-				Microsoft.Win32.RegistryKey theKey = Reg_GetCurrentUser(@GetRealProductCurrentUserRegPath(@"Software\ECAREME\OmniStore\YoStore\" + userID + @"\Stat\" + installFolderKey.Replace(@"\", "_").Replace("/", "_")));
+				Microsoft.Win32.RegistryKey theKey = Reg_GetCurrentUser(@GetRealProductCurrentUserRegPath(@"Software\OBSAZA\OmniStore\YoStore\" + userID + @"\Stat\" + installFolderKey.Replace(@"\", "_").Replace("/", "_")));
 				// Convert.ToInt64(null) gives 0, so a missing counter starts from value. A
 				// non-numeric stored value throws, is logged, and leaves the counter unchanged.
 				lVal = Convert.ToInt64((string)theKey.GetValue(key)) + value;
@@ -355,7 +355,7 @@ namespace RalvoRio.Yostore
 			{
 				// Despite the name, this writes under Stat, while updateOnProcessingFileValue
 				// writes under File.
-				Microsoft.Win32.RegistryKey theKey = Reg_GetCurrentUser(@GetRealProductCurrentUserRegPath(@"Software\ECAREME\OmniStore\YoStore\" + userID + @"\Stat\" + key));
+				Microsoft.Win32.RegistryKey theKey = Reg_GetCurrentUser(@GetRealProductCurrentUserRegPath(@"Software\OBSAZA\OmniStore\YoStore\" + userID + @"\Stat\" + key));
 				long lVal = Convert.ToInt64((string)theKey.GetValue(name)) + value;
 				theKey.SetValue(name, Convert.ToString(lVal));
 

@@ -510,7 +510,7 @@ namespace RalvoRio.Yostore
 
         private string getBackupFirstRun()
         {
-            RegistryKey z = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\Stat"));
+            RegistryKey z = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\" + userID + "\\Stat"));
             string re = (string)z.GetValue("BackupFirstRun");
             z.Close();
             return re;

@@ -56,7 +56,7 @@ namespace RalvoRio.Yostore
 
             // Every stat subkey under the user's Stat key is removed. This throws if the key
             // cannot be opened, because this method catches nothing.
-            RegistryKey reg = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\Stat"), RegistryKeyPermissionCheck.ReadWriteSubTree);
+            RegistryKey reg = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\" + userID + "\\Stat"), RegistryKeyPermissionCheck.ReadWriteSubTree);
             string[] subkeylist = reg.GetSubKeyNames();
             for (int i = 0; i < subkeylist.Length; i++)
             {
