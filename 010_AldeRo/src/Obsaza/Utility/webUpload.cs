@@ -1694,7 +1694,7 @@ namespace Obsaza.Utility
         /// </summary>
         private void updateOnProcessingFileValue(string key, string name, string value)
         {
-            Microsoft.Win32.RegistryKey regkey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\ECAREME\\OmniStore\\YoStore\\" + userID + "\\File\\" + key));
+            Microsoft.Win32.RegistryKey regkey = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore\\" + userID + "\\File\\" + key));
 
             if (value == "")
             {

@@ -168,7 +168,7 @@ namespace RalvoRio.Yostore
 
 		private void updateOnProcessingFileValue(string key, string name, string value)
 		{
-			Microsoft.Win32.RegistryKey theKey = Reg_GetCurrentUser(@GetRealProductCurrentUserRegPath(@"Software\ECAREME\OmniStore\YoStore\" + userID + @"\File\" + key));
+			Microsoft.Win32.RegistryKey theKey = Reg_GetCurrentUser(@GetRealProductCurrentUserRegPath(@"Software\OBSAZA\OmniStore\YoStore\" + userID + @"\File\" + key));
 
 			if (value == "")
 				theKey.SetValue(name, "");
