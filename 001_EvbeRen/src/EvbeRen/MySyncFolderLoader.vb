@@ -68,9 +68,10 @@ Public Class MySyncFolderLoader
     ''' <summary>
     ''' The first-run wizard for a signed-in user who has not finished it (or, after it, only its
     ''' ransomware page); finished, both are marked run. RunAWSServiceS starts the engine only then.
+    ''' A refused silent sign-in leaves no one signed in, so no wizard.
     ''' </summary>
     Private Sub ShowWizard()
-        If PF.USERID_Is_Null OrElse (PF.CheckFunctionWizardHadRun(RegKey_Name, AP_Name, "") AndAlso PF.CheckFunctionWizardHadRun(RegKey_Name, "ransomware_detection", "")) Then Return
+        If PF.USERID_Is_Null OrElse Not SAPI.IsConnected() OrElse (PF.CheckFunctionWizardHadRun(RegKey_Name, AP_Name, "") AndAlso PF.CheckFunctionWizardHadRun(RegKey_Name, "ransomware_detection", "")) Then Return
         Using w As New WizardForm
             If w.ShowDialog() <> DialogResult.OK Then Return
         End Using

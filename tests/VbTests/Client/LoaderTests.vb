@@ -90,7 +90,7 @@ Namespace Client
         End Sub
 
         <Fact>
-        Public Sub FirstRunWizard_ShownUntilFinished_ThenMarkedRun()
+        Public Sub FirstRunWizard_ShownOnlySignedIn_UntilFinished_ThenMarkedRun()
             Dim uid As String = "wiz" & Guid.NewGuid().ToString("N").Substring(0, 8) & "@x.io"
             PublicModule.PF.USERID = uid
             PublicModule.SAPI = ServerAPI.GetServerAPI(PublicModule.PF, False, "")
@@ -110,7 +110,12 @@ Namespace Client
             t.Start()
             Try
                 Using loader As New MySyncFolderLoader
+                    ' Not signed in (no token): no wizard.
+                    showWizard.Invoke(loader, Nothing)
+                    Assert.Equal(0, shown)
                     For i As Integer = 1 To 3
+                        ' Signed in (the offline wizard's own calls drop the token again).
+                        GetType(ServerAPI).GetField("tokenString", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(PublicModule.SAPI, "T1")
                         showWizard.Invoke(loader, Nothing)
                     Next
                 End Using
