@@ -132,9 +132,9 @@ Partial Public Class LoginForm
         PWD = TextBox_Password.Text.Trim
         Login(False, True)
         If NowStep = LoginStepType.Captcha Then
-            Button_Op_Next.Text = PF.GetWording("Btn_Login", True)
+            Button_Op_Next.Text = Button_Login.Text
             Button_Op_Next.Tag = "Button_Login"
-            Button_Op_Back.Text = PF.GetWording("Btn_back", True)
+            Button_Op_Back.Text = Button_Login_Back.Text
             Button_Op_Back.Tag = "Button_Login_Back"
         End If
     End Sub
