@@ -104,6 +104,8 @@ Partial Public Class PublicFunction
                     SubKey.SetValue("UserID", AclReturn.UserID)
                 Next
             End If
+            ' The list's sequence, which the tray's check compares with the server's next one.
+            Business_RuleChangeSeq = ListAclReturn.ChangeSeqSetting
 
         Else
             Return False

@@ -101,7 +101,7 @@ Public Class MySyncFolderLoader
             If Not SystemTaryUI(NotifyIcon_Panel) Then
                 Status1300Check(NotifyIcon_Panel)
                 EulaCheck(NotifyIcon_Panel)
-                If Business_GetBusinessRuleList().NeedReStart Then PF.KillRunningAWSservice()
+                If Update_AclFolder_Right(False) Then PF.KillRunningAWSservice()
                 Shows_Selective_sync_reminder(NotifyIcon_Panel)
                 ProjectSpace_NotEnough_Popup(NotifyIcon_Panel)
                 Dim spaceMsg As String = CheckStatus_For_Package()

@@ -9,7 +9,7 @@ Namespace Client
         ''' <summary>
         ''' A business account (getinfo's package attrs, third letter b) gets the Business tab, and
         ''' the business-rule job of the engine start lists its project spaces for the selective
-        ''' dialog; a free account gets neither.
+        ''' dialog (once, while the list stays the same); a free account gets neither.
         ''' </summary>
         <Fact>
         Public Sub BusinessTab_AndProjectSpaces_FollowTheAccountGetInfoNamesBusiness()
@@ -24,6 +24,7 @@ Namespace Client
                 Dim tab As LidorSystems.IntegralUI.Containers.TabPage = Ctl(Of LidorSystems.IntegralUI.Containers.TabPage)(OpenSettings(), "TabPage_Business")
                 Assert.Equal(business, tab.Visible)
                 Assert.Equal(business, Update_AclFolder_Right(False))
+                Assert.False(Update_AclFolder_Right(False)) ' the stored rules' sequence: the same list asks for no restart
                 LoadSelectiveBusinessFolderList()
                 Assert.Equal(If(business, New String() {"ProjA"}, New String() {}), SelectiveBusinessFolderList.Keys.Cast(Of String)().ToArray())
             Next
