@@ -76,6 +76,7 @@ namespace TorviNia
             }
             bp.lostFileList = new List<string>();
             LoadBackupRules();
+            LoadSpecialFolders();
 
             int seconds;
             if (!int.TryParse(BackupSetting.SyncScanInterval, out seconds) || seconds <= 0)
@@ -83,10 +84,15 @@ namespace TorviNia
                 seconds = DefaultSyncScanSeconds;
             }
             System.Threading.Timer syncTimer = new System.Threading.Timer(SyncTick, null, 0, seconds * 1000);
-            FileSystemWatcher watcher = WatchSyncFolder(bp.mainSyncFolderPath);
+            List<FileSystemWatcher> watchers = new List<FileSystemWatcher> { WatchSyncFolder(bp.mainSyncFolderPath) };
+            for (int i = 0; i < bp.specialFolderListCount; i++)
+            {
+                Directory.CreateDirectory(bp.specialFolderLocalPathList[i]);
+                watchers.Add(WatchSyncFolder(bp.specialFolderLocalPathList[i]));
+            }
             Application.Run();
             GC.KeepAlive(syncTimer);
-            GC.KeepAlive(watcher);
+            GC.KeepAlive(watchers);
         }
 
         /// <summary>
@@ -111,6 +117,79 @@ namespace TorviNia
                     bp.backupFolderDisplayList[bp.backupFolderListCount] = Path.GetFileName(path);
                     bp.backupFolderIDList[bp.backupFolderListCount] = "";
                     bp.backupFolderListCount++;
+                }
+            }
+        }
+
+        /// <summary>
+        /// The special folders the engine syncs beside the sync folder, from what the client
+        /// stores under BackupSetting: the team folder (MyTeamFolderID), each collaboration rule
+        /// (owner;entry id;is folder;raw name;password access;non-member privilege;privilege;root
+        /// folder id;bulletin;mark id;local folder name) and each project space marked to sync
+        /// (UnSyncBusinessRule "0"), with its size limit and its "+>ext" / "->ext" lists. Each goes
+        /// under its local folder, which the engine takes from the client's path or its default.
+        /// </summary>
+        private static void LoadSpecialFolders()
+        {
+            string settings = @"Software\OBSAZA\OmniStore\YoStore\" + bp.userID + @"\BackupSetting";
+            string teamFolderID = (string)Registry.CurrentUser.CreateSubKey(settings).GetValue("MyTeamFolderID", "");
+            if (teamFolderID != "")
+            {
+                string teamPath = LocalFolder(bp.mainLocalTeamFolderPath());
+                AddSpecialFolder(teamFolderID, Path.GetFileName(teamPath), bp.userID, teamPath, "FF", 0, "");
+            }
+            RegistryKey collaboration = Registry.CurrentUser.CreateSubKey(settings + @"\SyncRule\CollaborationRule");
+            foreach (string name in collaboration.GetValueNames())
+            {
+                string[] rule = ((string)collaboration.GetValue(name)).Split(';');
+                if (rule.Length > 10)
+                {
+                    AddSpecialFolder(rule[1], rule[10], rule[0], Path.Combine(LocalFolder(bp.mainLocalCollaborationPath()), rule[10]), rule[6], 0, "");
+                }
+            }
+            bp.Business_BusinessFolderPath = LocalFolder(bp.mainLocalBusinessFolderPath()) + Path.DirectorySeparatorChar;
+            RegistryKey spaces = Registry.CurrentUser.CreateSubKey(settings + @"\Business\Rule");
+            foreach (string name in spaces.GetSubKeyNames())
+            {
+                RegistryKey space = spaces.OpenSubKey(name);
+                if ((string)space.GetValue("UnSyncBusinessRule", "") == "0")
+                {
+                    long sizeLimit;
+                    long.TryParse((string)space.GetValue("FileSizeLimit", "0"), out sizeLimit);
+                    // The engine takes the first rule's sign as the default: the allowed list goes first.
+                    string ext = ((string)space.GetValue("ExtPositive", "") + ":" + (string)space.GetValue("ExtNegative", "")).Trim(':');
+                    string spaceName = (string)space.GetValue("EntryNameOrAlias", name);
+                    AddSpecialFolder((string)space.GetValue("EntryID", ""), spaceName, (string)space.GetValue("UserID", bp.userID),
+                        bp.Business_BusinessFolderPath + spaceName, (string)space.GetValue("Privilege", "FF"), sizeLimit, ext);
+                }
+            }
+        }
+
+        /// <summary>A folder the engine gives with '\' separators and a trailing one, in this system's form, as the sync folder is given.</summary>
+        private static string LocalFolder(string enginePath)
+        {
+            return enginePath.TrimEnd('\\').Replace('\\', Path.DirectorySeparatorChar);
+        }
+
+        private static void AddSpecialFolder(string id, string display, string owner, string localPath, string privilege, long sizeLimit, string ext)
+        {
+            int i = bp.specialFolderListCount;
+            if (i < bp.specialFolderIDList.Length)
+            {
+                bp.specialFolderIDList[i] = id;
+                bp.specialFolderDisplayList[i] = display;
+                bp.specialFolderUserIDList[i] = owner;
+                bp.specialFolderLocalPathList[i] = localPath;
+                bp.specialFolderPrivilegeList[i] = privilege;
+                bp.specialFolderFileSizeLimitList[i] = sizeLimit;
+                bp.specialFolderExtList[i] = ext;
+                bp.specialFolderUnSyncList[i] = "";
+                bp.specialFolderListCount++;
+                // The engine uploads only under a rule: a special folder gets its "1" rule when missing, as the sync folder does.
+                RegistryKey rules = Registry.CurrentUser.CreateSubKey(@"Software\OBSAZA\OmniStore\YoStore\" + bp.userID + @"\BackupRule");
+                if (rules.GetValue(localPath) == null)
+                {
+                    rules.SetValue(localPath, "1");
                 }
             }
         }
@@ -141,8 +220,8 @@ namespace TorviNia
         }
 
         /// <summary>
-        /// Hands deletions, renames and moves in the sync folder to the engine, which a folder scan
-        /// cannot see; new and changed files are found by the scan.
+        /// Hands deletions, renames and moves in the sync folder or a special folder to the engine,
+        /// which a folder scan cannot see; new and changed files are found by the scan.
         /// </summary>
         private static FileSystemWatcher WatchSyncFolder(string path)
         {

@@ -73,7 +73,9 @@ namespace CloudServer
 
         public static string AttributeText(XElement attr) => attr == null ? "" : string.Concat(attr.Nodes().Select(n => n.ToString(SaveOptions.DisableFormatting)));
 
-        static string Privilege(Entry e, Account a) => e.Owner == a.UserId ? "F" : "4";
+        /// <summary>Two hex digits, create/read/write/delete bits for one's own entries and for others': a member
+        /// of a shared folder has all rights on what it puts there and may read the rest.</summary>
+        static string Privilege(Entry e, Account a) => e.Owner == a.UserId ? "FF" : "F4";
 
         public static XElement EntryXml(Entry e, Account a)
         {
@@ -320,7 +322,9 @@ namespace CloudServer
                 Req.E("userid", e.Owner), Req.E("entryid", e.Id), Req.E("isfolder", e.IsFolder ? "1" : "0"), Req.E("rawentryname", e.Name),
                 Req.E("ispasswordaccess", "0"), Req.E("nonmemberprivilege", "0"), Req.E("privilege", Privilege(e, a)),
                 Req.E("rootfolderid", e.Id), Req.E("isbulletin", "0"), Req.E("markid", ""), Req.E("alias", e.Name),
-                Req.E("quota", "0"), Req.E("used", r.Store.Sum(e).bytes), Req.E("filesizelimit", "0"),
+                Req.E("quota", "0"), Req.E("used", r.Store.Sum(e).bytes), Req.E("filesizelimit", e.FileSizeLimit),
+                e.ExtPositive.Select(x => new XElement("bind", Req.E("fileext", x), Req.E("ispositive", "1"))),
+                e.ExtNegative.Select(x => new XElement("bind", Req.E("fileext", x), Req.E("ispositive", "0"))),
                 Req.E("projectexpiredtime", "2050/01/01")));
             return Ok(r, a, "listacls", list.ToArray());
         }

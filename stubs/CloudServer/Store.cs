@@ -50,6 +50,10 @@ namespace CloudServer
         public int HeadVersion;
         public DateTime Created = DateTime.UtcNow, Modified = DateTime.UtcNow;
         public List<string> SharedWith = new List<string>();
+        /// <summary>A project space's limits, listed by listacls (set in state.json while the server is stopped): the largest
+        /// file in bytes (0 none) and the extensions allowed or refused ("bind" with ispositive 1 or 0).</summary>
+        public long FileSizeLimit;
+        public List<string> ExtPositive = new List<string>(), ExtNegative = new List<string>();
     }
 
     class Upload
@@ -183,8 +187,9 @@ namespace CloudServer
 
         public Entry FindAnyOwner(string id) => S.Entries.TryGetValue(id ?? "", out var e) ? e : null;
 
+        /// <summary>A system folder holds its owner's entries only; another folder also holds what the members it is shared with put in it.</summary>
         public IEnumerable<Entry> Children(Entry folder) =>
-            S.Entries.Values.Where(e => e.Owner == folder.Owner && e.Parent == folder.Id && !IsSystemId(e.Id));
+            S.Entries.Values.Where(e => (e.Owner == folder.Owner || !IsSystemId(folder.Id)) && e.Parent == folder.Id && !IsSystemId(e.Id));
 
         public Entry ChildNamed(Entry folder, string name, bool? isFolder = null) =>
             Children(folder).FirstOrDefault(e => string.Equals(e.Name, name, StringComparison.OrdinalIgnoreCase) && (isFolder == null || e.IsFolder == isFolder));

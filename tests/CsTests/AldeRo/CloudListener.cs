@@ -138,6 +138,9 @@ namespace CsTests.AldeRo
                 case "/folder/setchangeseq/":
                     r = "<setchangeseq>" + ok + "</setchangeseq>";
                     break;
+                case "/folder/getchangeseq/":
+                    r = "<getchangeseq>" + ok + "<changeseq>" + changeSeq + "</changeseq></getchangeseq>";
+                    break;
                 case "/folder/getallchangeseq/":
                     r = "<getallchangeseq>" + ok + "<syncinterval>60</syncinterval><syncfolder><folderid>" + SyncRootId + "</folderid><changeseq>" + changeSeq + "</changeseq></syncfolder></getallchangeseq>";
                     break;

@@ -286,7 +286,7 @@ namespace RalvoRio.Yostore
         /// ends with a backslash. If an exception occurs, the cache stays empty and the next call
         /// tries again.
         /// </summary>
-        string mainLocalBusinessFolderPath()
+        public string mainLocalBusinessFolderPath()
         {
             if (!string.IsNullOrEmpty(inMainLocalBusinessFolderPath))
                 return inMainLocalBusinessFolderPath;
@@ -330,7 +330,7 @@ namespace RalvoRio.Yostore
         /// <summary>
         /// Resolves the same way as the business folder, but does not create the directory.
         /// </summary>
-        string mainLocalTeamFolderPath()
+        public string mainLocalTeamFolderPath()
         {
             if (!string.IsNullOrEmpty(inMainLocalTeamFolderPath))
                 return inMainLocalTeamFolderPath;
@@ -365,7 +365,7 @@ namespace RalvoRio.Yostore
             return inMainLocalTeamFolderPath;
         }
 
-        string mainLocalCollaborationPath()
+        public string mainLocalCollaborationPath()
         {
             if (!string.IsNullOrEmpty(inMainLocalCollaborationPath))
                 return inMainLocalCollaborationPath;
