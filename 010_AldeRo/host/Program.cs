@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Linq;
 using System.Threading;
 using System.Windows.Forms;
 using Microsoft.Win32;
@@ -75,8 +76,8 @@ namespace TorviNia
                 bp.PCFolderID = bp.getCurrentFolderID(bp.BackupFolderName, "-3", true, bp.userID);
             }
             bp.lostFileList = new List<string>();
-            LoadBackupRules();
             LoadSpecialFolders();
+            LoadBackupRules();
 
             int seconds;
             if (!int.TryParse(BackupSetting.SyncScanInterval, out seconds) || seconds <= 0)
@@ -99,15 +100,18 @@ namespace TorviNia
         /// The backup rules: the client keeps them as value names under the user's BackupRule key,
         /// "0" for a backed-up folder or file and "1" for a synced one. The engine finds or creates
         /// the server folder of each backed-up path under the PC's backup folder. The engine
-        /// uploads only paths under a rule, and the client stores none for its sync folder, so its
-        /// "1" rule is written when missing.
+        /// uploads only paths under a rule, and the client stores none for its sync folder or the
+        /// special folders, so their "1" rules are written when missing.
         /// </summary>
         private static void LoadBackupRules()
         {
             RegistryKey rules = Registry.CurrentUser.CreateSubKey(@"Software\OBSAZA\OmniStore\YoStore\" + bp.userID + @"\BackupRule");
-            if (bp.mainSyncFolderPath != "" && rules.GetValue(bp.mainSyncFolderPath) == null)
+            foreach (string synced in new[] { bp.mainSyncFolderPath }.Concat(bp.specialFolderLocalPathList.Take(bp.specialFolderListCount)))
             {
-                rules.SetValue(bp.mainSyncFolderPath, "1");
+                if (synced != "" && rules.GetValue(synced) == null)
+                {
+                    rules.SetValue(synced, "1");
+                }
             }
             foreach (string path in rules.GetValueNames())
             {
@@ -185,12 +189,6 @@ namespace TorviNia
                 bp.specialFolderExtList[i] = ext;
                 bp.specialFolderUnSyncList[i] = "";
                 bp.specialFolderListCount++;
-                // The engine uploads only under a rule: a special folder gets its "1" rule when missing, as the sync folder does.
-                RegistryKey rules = Registry.CurrentUser.CreateSubKey(@"Software\OBSAZA\OmniStore\YoStore\" + bp.userID + @"\BackupRule");
-                if (rules.GetValue(localPath) == null)
-                {
-                    rules.SetValue(localPath, "1");
-                }
             }
         }
 

@@ -36,7 +36,10 @@ namespace CsTests.AldeRo
 
             Type host = Type.GetType("TorviNia.Program, TorviNia");
             host.GetField("bp", BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, bp);
-            host.GetMethod("LoadSpecialFolders", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
+            foreach (string load in new[] { "LoadSpecialFolders", "LoadBackupRules" })
+            {
+                host.GetMethod(load, BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
+            }
             bp.syncFromServer(false);
 
             Assert.Equal("team", File.ReadAllText(Path.Combine(root, "team", "t.txt")));

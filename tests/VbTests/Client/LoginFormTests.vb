@@ -109,13 +109,18 @@ Namespace Client
 
         ''' <summary>From the first page of a new PC (no stored account) to the Login step.</summary>
         Private Sub ToLogin()
+            FromFirstPage("RadioButton_HadID", "Login")
+        End Sub
+
+        ''' <summary>From the first page of a new PC, the choice of the BeforeLogin step, up to the step it leads to.</summary>
+        Private Sub FromFirstPage(ByVal choice As String, ByVal stepName As String)
             Open()
             WaitFor(Function() CStr(Ctl(Of Button)("Button_Op_Next").Tag) = "Button_StartAWS")
             ClickNext()
             WaitFor(Function() StepShown = "BeforeLogin")
-            Ctl(Of RadioButton)("RadioButton_HadID").Checked = True
+            Ctl(Of RadioButton)(choice).Checked = True
             ClickNext()
-            WaitFor(Function() StepShown = "Login")
+            WaitFor(Function() StepShown = stepName)
         End Sub
 
         Private Sub SignIn(ByVal id As String, ByVal pwd As String)

@@ -45,13 +45,7 @@ Namespace Client
         <Fact>
         Public Sub FacebookRegistration_NewAccount_OpenIdRegStepThenNextRegistersAndSignsIn()
             Server.Reply("/member/restmemberlogin/", "<restmemberlogin><status>0</status><userid>carol@example.com</userid><refreshticket>rt1</refreshticket></restmemberlogin>")
-            Open()
-            WaitFor(Function() CStr(Ctl(Of Button)("Button_Op_Next").Tag) = "Button_StartAWS")
-            ClickNext()
-            WaitFor(Function() StepShown = "BeforeLogin")
-            Ctl(Of RadioButton)("RadioButton_NotHave").Checked = True
-            ClickNext()
-            WaitFor(Function() StepShown = "ChcekCountryYears")
+            FromFirstPage("RadioButton_NotHave", "ChcekCountryYears")
             ' The designer hides the Facebook buttons.
             OpenIdClick("Button_Reg_FB", "code2")
             WaitFor(Function() StepShown = "OpenIdReg")
