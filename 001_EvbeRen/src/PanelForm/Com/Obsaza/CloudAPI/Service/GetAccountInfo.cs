@@ -65,7 +65,7 @@ namespace PanelForm.Com.Obsaza.CloudAPI.Service
             }
             catch
             {
-
+                if (Error != null) Error(this);
             }
         }
 
