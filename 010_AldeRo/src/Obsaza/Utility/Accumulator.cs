@@ -120,15 +120,29 @@ namespace Obsaza.Utility
 	    }
         public void AddFitemList(System.DateTime time, string Path)
         {
-            while (updateInLimitSecFromSecFItemsA_Lock) { Thread.Sleep(50); };
-            inosfiA._inter_AddFitemList(time, Path);
+            while (true)
+            {
+                lock (updateInLimitSecFromSecFItemsA_Sync)
+                {
+                    if (!updateInLimitSecFromSecFItemsA_Lock)
+                    {
+                        inosfiA._inter_AddFitemList(time, Path);
+                        return;
+                    }
+                }
+                Thread.Sleep(50);
+            }
         }
+        private readonly object updateInLimitSecFromSecFItemsA_Sync = new object();
         private bool updateInLimitSecFromSecFItemsA_Lock;
         public void updateInLimitSecFromSecFItemsA(System.DateTime Time)
         {
             // A call that arrives while another is running returns without updating.
-            if (updateInLimitSecFromSecFItemsA_Lock) { return; };
-            updateInLimitSecFromSecFItemsA_Lock = true;
+            lock (updateInLimitSecFromSecFItemsA_Sync)
+            {
+                if (updateInLimitSecFromSecFItemsA_Lock) { return; };
+                updateInLimitSecFromSecFItemsA_Lock = true;
+            }
             try
             {
                 obj_CountInSec tmpCountInSec = null;
