@@ -874,7 +874,7 @@ namespace RalvoRio.Yostore
                             }
                             catch (Exception ex)
                             {
-                                logger.debugLog("ERROR", "DownloadFolder Error, folders, folder:" + downloadPath + "\\" + Obsaza.Utility.SimpleBase64.Decode(folderNodes.Item(i).SelectNodes("display").Item(0).InnerText) + " message=" + ex.Message + "stack=" + ex.StackTrace);
+                                logger.debugLog("ERROR", "DownloadFolder Error, folders, folder:" + downloadPath + "\\" + (folderNodes.Item(i).SelectNodes("display").Count > 0 ? Obsaza.Utility.SimpleBase64.Decode(folderNodes.Item(i).SelectNodes("display").Item(0).InnerText) : folderNodes.Item(i).SelectNodes("rawfoldername").Item(0)?.InnerText) + " message=" + ex.Message + "stack=" + ex.StackTrace);
                                 hasDownloadError = true;
                             }
                         }
