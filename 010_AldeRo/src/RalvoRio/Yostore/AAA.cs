@@ -110,11 +110,11 @@ namespace RalvoRio.Yostore
 
                 if (isPrivate && PrivateDomain != "")
                 {
-                    st = "<requestservicegateway>" + "<userid>" + AldeRo.Preferences.Yostore.CurrentUser + "</userid>" + "<hashpwd>" + AldeRo.Preferences.Yostore.password + "</hashpwd>" + "<language>" + userLanguage + "</language>" + "<service>1</service>" + "<domain>" + PrivateDomain + "</domain>" + "<time>2008/1/1</time>" + strPackageDisplay + "</requestservicegateway>";
+                    st = "<requestservicegateway>" + "<userid>" + System.Security.SecurityElement.Escape(AldeRo.Preferences.Yostore.CurrentUser) + "</userid>" + "<hashpwd>" + System.Security.SecurityElement.Escape(AldeRo.Preferences.Yostore.password) + "</hashpwd>" + "<language>" + userLanguage + "</language>" + "<service>1</service>" + "<domain>" + PrivateDomain + "</domain>" + "<time>2008/1/1</time>" + strPackageDisplay + "</requestservicegateway>";
                 }
                 else
                 {
-                    st = "<requestservicegateway>" + "<userid>" + AldeRo.Preferences.Yostore.CurrentUser + "</userid>" + "<hashpwd>" + AldeRo.Preferences.Yostore.password + "</hashpwd>" + "<language>" + userLanguage + "</language>" + "<service>1</service>" + "<time>2008/1/1</time>" + strPackageDisplay + "</requestservicegateway>";
+                    st = "<requestservicegateway>" + "<userid>" + System.Security.SecurityElement.Escape(AldeRo.Preferences.Yostore.CurrentUser) + "</userid>" + "<hashpwd>" + System.Security.SecurityElement.Escape(AldeRo.Preferences.Yostore.password) + "</hashpwd>" + "<language>" + userLanguage + "</language>" + "<service>1</service>" + "<time>2008/1/1</time>" + strPackageDisplay + "</requestservicegateway>";
                 }
                 rs = postData(AldeRo.Preferences.Yostore.servicePortalURL + "/member/requestservicegateway/", st);
 
@@ -247,11 +247,11 @@ namespace RalvoRio.Yostore
 
                 if (isPrivate)
                 {
-                    st = "<aaa>" + "<userid>" + AldeRo.Preferences.Yostore.CurrentUser + "</userid>" + "<symmetrypwd>" + st33 + "</symmetrypwd>" + "<time>2008/1/1</time>" + "<progkey>" + stringProgKey + "</progkey>" + "<token>" + AldeRo.Preferences.UserID.LastTokenString + "</token>" + "</aaa>";
+                    st = "<aaa>" + "<userid>" + System.Security.SecurityElement.Escape(AldeRo.Preferences.Yostore.CurrentUser) + "</userid>" + "<symmetrypwd>" + st33 + "</symmetrypwd>" + "<time>2008/1/1</time>" + "<progkey>" + stringProgKey + "</progkey>" + "<token>" + AldeRo.Preferences.UserID.LastTokenString + "</token>" + "</aaa>";
                 }
                 else
                 {
-                    st = "<aaa>" + "<userid>" + AldeRo.Preferences.Yostore.CurrentUser + "</userid>" + "<password>" + strd + "</password>" + "<time>2008/1/1</time>" + "<progkey>" + stringProgKey + "</progkey>" + "<token>" + AldeRo.Preferences.UserID.LastTokenString + "</token>" + "</aaa>";
+                    st = "<aaa>" + "<userid>" + System.Security.SecurityElement.Escape(AldeRo.Preferences.Yostore.CurrentUser) + "</userid>" + "<password>" + strd + "</password>" + "<time>2008/1/1</time>" + "<progkey>" + stringProgKey + "</progkey>" + "<token>" + AldeRo.Preferences.UserID.LastTokenString + "</token>" + "</aaa>";
                 }
 
                 #endregion request
