@@ -1050,11 +1050,15 @@ namespace RalvoRio.Yostore
                             else
                             {
                                 //相同檔名不同FileId(可能是新檔) 繼續確認檔案長度
-                                if (fsize1 == fsize2 && GetFileHash(filePath) == GetFileHash(sFiles2[j]))
+                                string hash1 = fsize1 == fsize2 ? GetFileHash(filePath) : "";
+                                if (!String.IsNullOrEmpty(hash1) && hash1 == GetFileHash(sFiles2[j]))
                                 {
-                                    Microsoft.VisualBasic.FileIO.FileSystem.DeleteFile(filePath,
-                                     Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs,
-                                     Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin);
+                                    if (ClearErrorFileInFolder_Bool)
+                                    {
+                                        Microsoft.VisualBasic.FileIO.FileSystem.DeleteFile(filePath,
+                                         Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs,
+                                         Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin);
+                                    }
                                     logger.debugLog("INFO", "B64FILENAMEERR Delete File same size,Hash:" + ClearErrorFileInFolder_Bool.ToString() + " - " + filePath + "(original file:" + fname2 + ")");
 
                                     bIsdelete = true;
