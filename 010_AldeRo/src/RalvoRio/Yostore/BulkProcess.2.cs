@@ -706,6 +706,9 @@ namespace RalvoRio.Yostore
 						}));
 							fileFromWeb_Return.wr_err = wr_err;
 							fileFromWeb_Return.status = BulkProcess.downloadFile_status.wr_error;
+							webResponse.Close();
+							webResponse = null;
+							registryKey.Close();
 							return fileFromWeb_Return;
 						}
 					}
