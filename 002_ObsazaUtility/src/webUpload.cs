@@ -2250,10 +2250,10 @@ namespace Obsaza.Utility
 				{
 					// Convert.ToInt16 needs text4 to be a digit, which the DayOfWeek mapping above
 					// ensures: "1" to "7".
-					int value = Convert.ToInt16(text4) + 1;
-					if (value == 8)
+					int value = Convert.ToInt16(text4) - 1;
+					if (value == 0)
 					{
-						value = 1;
+						value = 7;
 					}
 					if (text.Contains(Convert.ToString(value)))
 					{

@@ -2417,13 +2417,13 @@ namespace Obsaza.Utility
                     {
                         if (String.Compare(currentWeekHour, BackupStopTime) <= 0)
                         {
-                            int nextWeekDay = Convert.ToInt16(currentWeekDay) + 1;
-                            if (nextWeekDay == 8)
+                            int previousWeekDay = Convert.ToInt16(currentWeekDay) - 1;
+                            if (previousWeekDay == 0)
                             {
-                                nextWeekDay = 1;
+                                previousWeekDay = 7;
                             }
 
-                            if (BackupDay.Contains(Convert.ToString(nextWeekDay)) == true)
+                            if (BackupDay.Contains(Convert.ToString(previousWeekDay)) == true)
                             {
                                 return false;
                             }

@@ -101,17 +101,17 @@ namespace RalvoRio.Yostore
                     return true;
                 }
                 // In the early-morning part of a window that crosses midnight (for example 02:00
-                // with window 22:00–06:00), the code checks whether the day after today is in the
-                // list. It does not check the day the window opened.
+                // with window 22:00–06:00), the code checks whether the day before today, the day
+                // the window opened, is in the list.
                 if (string.Compare(now, stopTime) <= 0)
                 {
-                    // Days are numbered 1 to 7 with Sunday as 7, so 7 + 1 wraps to 1.
-                    int nextDay = Convert.ToInt16(today) + 1;
-                    if (nextDay == 8)
+                    // Days are numbered 1 to 7 with Sunday as 7, so 1 - 1 wraps to 7.
+                    int previousDay = Convert.ToInt16(today) - 1;
+                    if (previousDay == 0)
                     {
-                        nextDay = 1;
+                        previousDay = 7;
                     }
-                    if (backupDays.Contains(Convert.ToString(nextDay)))
+                    if (backupDays.Contains(Convert.ToString(previousDay)))
                     {
                         return false;
                     }
@@ -414,7 +414,7 @@ namespace RalvoRio.Yostore
                     {
                         logger.debugLog("INFO", "uploadFile Start 2 - " + fileName);
                     }
-                    if (string.IsNullOrEmpty(mirrorFileID) && getCurrentFileID(parentFolderID, Path.GetFileName(fileFullPath), folderUserId) != "")
+                    if (!string.IsNullOrEmpty(mirrorFileID) && currentFileID != "")
                     {
                         uploadFileID = mirrorFileID;
                     }
@@ -504,8 +504,8 @@ namespace RalvoRio.Yostore
                 int retryCount = 0;
                 string hashValue = "";
                 // Retries until the server gives any non-empty response. A stop request or the
-                // source file vanishing ends the loop. Once retryCount passes ErrMaxRetryCount it
-                // still retries, only without the sleep.
+                // source file vanishing ends the loop. Once retryCount passes ErrMaxRetryCount the
+                // upload is abandoned.
                 while (!uploaded)
                 {
                     webUpload webUpload = new webUpload(ref PF, ref logger);
@@ -565,6 +565,7 @@ namespace RalvoRio.Yostore
                         retryCount++;
                         if (isStopOpNow(isBackup))
                         {
+                            setLockedFile("", isBackup);
                             return -999;
                         }
                         if (!File.Exists(fileFullPath))
@@ -576,6 +577,11 @@ namespace RalvoRio.Yostore
                         if (retryCount <= ErrMaxRetryCount)
                         {
                             Thread.Sleep(ErrRetrySleepSec * 1000);
+                        }
+                        else
+                        {
+                            setLockedFile("", isBackup);
+                            return -999;
                         }
                     }
                 }
@@ -808,9 +814,10 @@ namespace RalvoRio.Yostore
                 {
                     foreach (string lostFile in lostFileList)
                     {
-                        if (lostFile == uploadFileID)
+                        if (lostFile == mirrorFileID)
                         {
-                            lostFileList.Remove(uploadFileID);
+                            lostFileList.Remove(mirrorFileID);
+                            break;
                         }
                     }
                 }
