@@ -879,11 +879,13 @@ namespace RalvoRio.Yostore
                     this.loadChangeSeq();
 
                     StringDictionary ht = this.getAllChangeSeq();
-                    // A null map means the request failed. Nothing is downloaded, and the status,
-                    // times and saved sequences are left untouched.
+                    // A null map means the request failed. Nothing is downloaded, the scan status
+                    // is reset, and the times and saved sequences are left untouched.
                     if (ht == null)
                     {
                         this.logger.debugLog("INFO", "syncFromServer ht == null!");
+                        this.setStatus("SyncScanStatus", "0");
+                        syncFromServerinProcess = false;
                     }
                     else
                     {
@@ -1001,6 +1003,9 @@ namespace RalvoRio.Yostore
                                         // saved.
                                         tempSeq = "";
                                         logger.debugLog("ERROR", "Sync From Server CanRead:false");
+                                        this.setStatus("SyncScanStatus", "0");
+                                        syncFromServerinProcess = false;
+                                        dropSyncFromServer = false;
                                         syncFromServer_Locking = false;
                                         return;
                                     }
