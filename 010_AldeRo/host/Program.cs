@@ -207,6 +207,10 @@ namespace TorviNia
                 bp.scanSyncFolders(false);
                 if (bp.backupFolderListCount > 0)
                 {
+                    if (bp.PCFolderID == "" || bp.PCFolderID == "system.notfund" || bp.PCFolderID == "NETWORK_ERROR")
+                    {
+                        bp.PCFolderID = bp.getCurrentFolderID(bp.BackupFolderName, "-3", true, bp.userID);
+                    }
                     bp.scanBackupRuleExist();
                     bp.scanBackupFolders();
                 }

@@ -352,9 +352,9 @@ namespace RalvoRio.Yostore
                                         currentFolderID = getCurrentFolderID(pathArray[j].Replace(":", ""), currentFolderID, true, userID);
                                     }
                                 }
-                                // The result is stored even when it is a failure marker, so the
-                                // list then holds that marker.
-                                backupFolderIDList[i] = currentFolderID;
+                                // A failure marker is not stored, so the list stays empty and the
+                                // lookup runs again on the next scan.
+                                backupFolderIDList[i] = (currentFolderID == "system.notfund" || currentFolderID == "NETWORK_ERROR") ? "" : currentFolderID;
 
                                 //only if exist
                                 if (currentFolderID != "" && currentFolderID != "system.notfund" && currentFolderID != "NETWORK_ERROR")
