@@ -49,9 +49,8 @@ namespace WebStorage.OmniStore.CloudApi
         #region functions
 
         /// <summary>
-        /// One WebClient is shared by every upload call and is built from whichever profile first
-        /// needs it. Its headers (cookie, sid, version) are not refreshed if a later call passes a
-        /// different profile.
+        /// The WebClient used by the upload calls is rebuilt from the caller's profile on each
+        /// call, so its headers (cookie, sid, version) follow that profile.
         /// </summary>
         private static WebClient wc = null;
         //For initial the upload file
@@ -62,11 +61,15 @@ namespace WebStorage.OmniStore.CloudApi
 
             try
             {
-                // requestServiceGateway does not set servicegateway on success, so this second
-                // check returns null unless the gateway was filled in some other way.
+                // requestServiceGateway does not set servicegateway on success, so it is taken
+                // from the reply here; the second check returns null if the lookup failed.
                 if (string.IsNullOrEmpty(clientProfile.servicegateway))
                 {
-                    requestServiceGateway(clientProfile);
+                    XmlDocument gatewayDoc = requestServiceGateway(clientProfile);
+                    if (gatewayDoc != null)
+                    {
+                        clientProfile.servicegateway = "https://" + gatewayDoc.DocumentElement.SelectSingleNode("servicegateway").InnerText;
+                    }
 
                     if (string.IsNullOrEmpty(clientProfile.servicegateway))
                     {
@@ -173,9 +176,9 @@ namespace WebStorage.OmniStore.CloudApi
 
             string offlineResponse = postData(clientProfile.inforelay + "/inforelay/browsefolder/", offlineRequest, clientProfile);
 
-            // Any reply without a literal <status>0</status> counts as a failure. A null reply
-            // from postData throws here instead of returning null.
-            if (offlineResponse.IndexOf("<status>0</status>") < 0)
+            // Any reply without a literal <status>0</status> counts as a failure, as does a null
+            // reply from postData.
+            if (offlineResponse == null || offlineResponse.IndexOf("<status>0</status>") < 0)
             {
                 log.Warn(offlineResponse);
                 return null;
@@ -195,7 +198,7 @@ namespace WebStorage.OmniStore.CloudApi
 
             // Only a reply containing status 0 is parsed; anything else is logged and null is
             // returned.
-            if (responseStr.IndexOf("<status>0</status>") < 0)
+            if (responseStr == null || responseStr.IndexOf("<status>0</status>") < 0)
             {
                 log.Warn(responseStr);
                 return null;
@@ -538,8 +541,7 @@ namespace WebStorage.OmniStore.CloudApi
             {
                 string request = getInitUploadUrl(userProfile, parent, fi);
 
-                if (wc == null)
-                    wc = GetWebClient(userProfile);
+                wc = GetWebClient(userProfile);
 
                 log.Info(request);
 
@@ -722,8 +724,7 @@ namespace WebStorage.OmniStore.CloudApi
 
                 log.Info(request);
 
-                if (wc == null)
-                    wc = GetWebClient(userProfile);
+                wc = GetWebClient(userProfile);
 
                 response = wc.DownloadString(request);
 
