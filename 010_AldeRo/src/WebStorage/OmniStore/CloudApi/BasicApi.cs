@@ -23,8 +23,8 @@ namespace WebStorage.OmniStore.CloudApi
         private static ILog log = log4net.LogManager.GetLogger(CLSNAME);
 
         /// <summary>
-        /// This WebClient is separate from the one in ApiProxy and is likewise fixed to the first
-        /// profile that is passed.
+        /// This WebClient is separate from the one in ApiProxy and is likewise rebuilt from the
+        /// caller's profile on each call.
         /// </summary>
         private static WebClient wc = null;
 
@@ -125,16 +125,13 @@ namespace WebStorage.OmniStore.CloudApi
 
         /// <summary>
         /// Downloads straight to the given path, overwriting an existing file. It returns false on
-        /// failure, and the whole URL, token included, is logged.
+        /// failure, and the relay, sid and fileid are logged.
         /// </summary>
         public static bool downloadAFile(ClientProfile clientProfile, string fileid, string savedFullPath)
         {
             bool pattern = false;
 
-            if (wc == null)
-            {
-                wc = ApiProxy.GetWebClient(clientProfile);
-            }
+            wc = ApiProxy.GetWebClient(clientProfile);
 
             try
             {
@@ -148,7 +145,7 @@ namespace WebStorage.OmniStore.CloudApi
 
                 {
 
-                    log.Error(clientProfile.webrelay + "/webrelay/directdownload/" + clientProfile.token + "/?dis=" + clientProfile.sid + "&fi=" + fileid);
+                    log.Error(clientProfile.webrelay + "/webrelay/directdownload/" + "/?dis=" + clientProfile.sid + "&fi=" + fileid);
                 }
                 catch (Exception exc)
                 {
@@ -166,8 +163,7 @@ namespace WebStorage.OmniStore.CloudApi
         /// </summary>
         public static bool uploadAFile(ClientProfile userProfile, string parent, FileInfo fileInfo)
         {
-            if (wc == null)
-                wc = ApiProxy.GetWebClient(userProfile);
+            wc = ApiProxy.GetWebClient(userProfile);
             bool result = false;
             string transactionID;
             string lastCheckSum;
