@@ -70,10 +70,15 @@ namespace WebStorage.OmniStore.CloudApi
             
 
             XmlNodeList[] listNodes = BasicApi.BrowseFolder(sourceFolderId, clientProfile);
-            // BrowseFolder returns null lists on failure. The foreach then throws a
-            // NullReferenceException, so a failed browse aborts the download.
+            // BrowseFolder returns null lists on failure. Such a folder is logged and skipped,
+            // so a failed browse does not abort the download.
             for (int i = 0; i < listNodes.Length; i++)
             {
+                if (listNodes[i] == null)
+                {
+                    log.Warn("Browse failed for folder " + sourceFolderId);
+                    continue;
+                }
                 foreach (XmlNode node in listNodes[i])
                 {
                     string id = node.SelectSingleNode("id").InnerText;
