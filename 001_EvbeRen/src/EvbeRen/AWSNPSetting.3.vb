@@ -129,7 +129,7 @@ Partial Public Class AWSNPSetting
 
         CheckBox_ShowPop.Width = TabPage_Sync.Width - CheckBox_ShowPop.Left
         CheckBox_AutoSync.Width = TabPage_Sync.Width - CheckBox_AutoSync.Left
-        CheckBox_ShowOverlayIcon.Width = TabPage_Sync.Width - CheckBox_AutoSync.Left
+        CheckBox_ShowOverlayIcon.Width = TabPage_Sync.Width - CheckBox_ShowOverlayIcon.Left
 
     End Sub
 
