@@ -52,6 +52,7 @@ Partial Public Class AWSNPSetting
 
         Dim leftPart As String = PF.GetWording("promote_ransomware", True) & " "
         Dim rightPart As String = PF.GetWording("introurl_ransomware", True)
+        Me.LinkLabel_VirusWarning.Links.Clear()
         Me.LinkLabel_VirusWarning.Text = leftPart & rightPart
         ' Only the URL part is clickable. The link starts right after the trailing space of
         ' leftPart. For example, if leftPart is "See " (length 4), the link starts at 4 and runs
@@ -557,8 +558,8 @@ Partial Public Class AWSNPSetting
 
         End Try
         Try
-            ' The Links folder is built under the Personal special folder path.
-            System.IO.File.Delete(System.Environment.GetFolderPath(System.Environment.SpecialFolder.Personal) & "\Links\MySyncFolder.lnk")
+            ' The Links folder sits beside the Personal (Documents) folder, as the shortcut code builds it.
+            System.IO.File.Delete(System.IO.Path.GetDirectoryName(System.Environment.GetFolderPath(System.Environment.SpecialFolder.Personal)) & "\Links\MySyncFolder.lnk")
         Catch ex As Exception
 
         End Try

@@ -384,7 +384,7 @@ Public Class AWSSetting
     End Sub
 
     ''' <summary>
-    ''' Removes the shortcut from the desktop and from the Links folder under Personal. Each delete
+    ''' Removes the shortcut from the desktop and from the Links folder beside Personal. Each delete
     ''' has its own Try, so a failure on one still attempts the other. File.Delete does not throw
     ''' when the file is absent.
     ''' </summary>
@@ -395,7 +395,7 @@ Public Class AWSSetting
 
         End Try
         Try
-            System.IO.File.Delete(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\Links\" & "MySyncFolder.lnk")
+            System.IO.File.Delete(Path.GetDirectoryName(Environment.GetFolderPath(Environment.SpecialFolder.Personal)) & "\Links\" & "MySyncFolder.lnk")
         Catch ex As Exception
 
         End Try

@@ -483,7 +483,7 @@ Partial Public Class MySyncFolderSetting
         ' Each shortcut has its own Try, so a failure on the desktop link does not skip the one in
         ' Links.
         Try
-            File.Delete(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\Links\MySyncFolder.lnk")
+            File.Delete(Path.GetDirectoryName(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)) & "\Links\MySyncFolder.lnk")
         Catch ex As Exception
 
         End Try
