@@ -320,6 +320,7 @@ Partial Public Class AWSNPSetting
                         End Try
                     End If
                 End If
+                If rKey IsNot Nothing Then rKey.Close()
                 rKey = Nothing
             Next
             ProblemFilesName.Clear()

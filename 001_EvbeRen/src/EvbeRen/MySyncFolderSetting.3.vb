@@ -202,6 +202,7 @@ Partial Public Class MySyncFolderSetting
                         Else
                             LinkLabel_ProblemFiles.Visible = False
                         End If
+                        regProblemFile.Close()
                     Else
                         LinkLabel_ProblemFiles.Visible = False
                     End If

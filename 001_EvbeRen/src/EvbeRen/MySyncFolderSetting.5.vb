@@ -296,6 +296,7 @@ Partial Public Class MySyncFolderSetting
                 Else
                     LinkLabel_Collaboration_LogView.Visible = False
                 End If
+                reg.Close()
             Else
                 LinkLabel_Collaboration_LogView.Visible = False
             End If
