@@ -659,7 +659,9 @@ Public Class AWSSetting
 
     Private Sub Button_SettingApply_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_OK.Click
         '一般設定中的值
-        PF.UserLanguage = ComboBox_LanguageV.Items(ComboBox_Language.SelectedIndex)
+        If ComboBox_Language.SelectedIndex >= 0 Then
+            PF.UserLanguage = ComboBox_LanguageV.Items(ComboBox_Language.SelectedIndex)
+        End If
 
 
         ' Manual proxy with a blank URL is saved as automatic, matching the rule used on load. In
