@@ -17,7 +17,7 @@ Public Class AdvForm
             End If
         Catch ex As Exception
         End Try
-        PF.ChangeFormControlsToSystemDefaultFont(Me)
+        If PF IsNot Nothing Then PF.ChangeFormControlsToSystemDefaultFont(Me)
 
 
         Try
@@ -149,7 +149,7 @@ Public Class AdvForm
     End Sub
 
 
-    Private Sub TreeView_SelSync_AfterCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs)
+    Private Sub TreeView_SelSync_AfterCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeView_SelSync.AfterCheck
 
         ' Setting Checked in ChangeCheckMode raises AfterCheck again. This flag stops that
         ' nesting.
@@ -174,7 +174,7 @@ Public Class AdvForm
 
     End Sub
 
-    Private Sub TreeView_SelSync_BeforeCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs)
+    Private Sub TreeView_SelSync_BeforeCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles TreeView_SelSync.BeforeCheck
 
         ' Nodes tagged "N" cannot have their check changed.
         If e.Node.Tag = "N" Then
