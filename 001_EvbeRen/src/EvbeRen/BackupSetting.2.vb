@@ -387,8 +387,8 @@ Partial Public Class BackupSetting
 
                 End Try
 
+                Dim tkey As Microsoft.Win32.RegistryKey = Nothing
                 Try
-                    Dim tkey As Microsoft.Win32.RegistryKey
                     ' One value per problem file under the current user's key; the value name is
                     ' the file path.
                     tkey = PF.OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore\" & PF.GetUID & "\ProblemFiles\Backup", False)
@@ -518,6 +518,10 @@ Partial Public Class BackupSetting
 
                     End If
                 Catch ex As Exception
+                Finally
+                    If Not tkey Is Nothing Then
+                        tkey.Close()
+                    End If
                 End Try
             End If
         End If
