@@ -284,7 +284,7 @@ Partial Public Class BackupSetting
                     End If
 
                     If sBackupFromFolder.Length > sNewFile.Length Then
-                        If sBackupFromFolder.IndexOf(sNewFile) = 0 Then
+                        If sBackupFromFolder.IndexOf(sNewFile & "\") = 0 Then
                             alItemToDel.Add(it)
                         End If
                     End If
@@ -380,6 +380,9 @@ Partial Public Class BackupSetting
 
 
                 Dim sBackupFromFolder As String = DirectCast(lvyItem.SubItems(1), LidorSystems.IntegralUI.Lists.ListBaseSubItem).Text.Trim()
+                If lvyItem.ToolTip <> "" Then
+                    sBackupFromFolder = lvyItem.ToolTip.Trim()
+                End If
 
                 Try
                     If PF.Backup_AddRule(sBackupFromFolder) Then
@@ -397,7 +400,10 @@ Partial Public Class BackupSetting
                         Try
                             Dim sFromSl As String = sl.GetByIndex(iNum).ToString().Trim()
 
-                            If sFromSl.ToLower(System.Globalization.CultureInfo.InvariantCulture).IndexOf(sBackupFromFolder.ToLower(System.Globalization.CultureInfo.InvariantCulture)) = 0 Then
+                            Dim sFromSlLower As String = sFromSl.ToLower(System.Globalization.CultureInfo.InvariantCulture).TrimEnd("\"c)
+                            Dim sEntryLower As String = sBackupFromFolder.ToLower(System.Globalization.CultureInfo.InvariantCulture).TrimEnd("\"c)
+
+                            If sFromSlLower = sEntryLower OrElse sFromSlLower.IndexOf(sEntryLower & "\") = 0 Then
                                 sl.SetByIndex(iNum, "")
                             End If
 
@@ -518,7 +524,7 @@ Partial Public Class BackupSetting
         End Try
 
         Try
-            If ListView_Rules.Width > ListView_Rules.Columns(0).Width - ListView_Rules.Columns(2).Width - ListView_Rules.Columns(1).Width - ListView_Rules.Columns(4).Width - 10 Then
+            If ListView_Rules.Width > ListView_Rules.Columns(0).Width + ListView_Rules.Columns(2).Width + ListView_Rules.Columns(1).Width + ListView_Rules.Columns(4).Width + 10 Then
                 ListView_Rules.Columns(3).Width = ListView_Rules.Width - ListView_Rules.Columns(0).Width - ListView_Rules.Columns(2).Width - ListView_Rules.Columns(1).Width - ListView_Rules.Columns(4).Width - 10
             Else
                 ' In this branch, columns 0, 1, 2 and 4 are reset to their default widths before
