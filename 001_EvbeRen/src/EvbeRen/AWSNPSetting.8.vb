@@ -399,12 +399,13 @@ Partial Public Class AWSNPSetting
     Private Sub LinkLabel_ProblemFiles_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabel_ProblemFiles.LinkClicked
 
         Try
-            Dim f As New LogForm
+            Using f As New LogForm
             f.PF = PF
             Dim result As DialogResult = f.ShowDialog()
             If (result = System.Windows.Forms.DialogResult.Yes) Then
 
             End If
+            End Using
         Catch ex As Exception
 
         End Try

@@ -140,7 +140,7 @@ Partial Public Class BackupSetting
     Private Sub Label_W_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles Label_W.LinkClicked
         ' Any tag other than "LOG" opens the upgrade page.
         If Label_W.Tag = "LOG" Then
-            Dim lf As New LogForm
+            Using lf As New LogForm
             ' Case-insensitive substring match, so any package name containing "gold plus" counts.
             If SAPI.Package_display.ToLower.IndexOf("gold plus") >= 0 Then
                 lf.PackageIsGoldPlus = True
@@ -150,6 +150,7 @@ Partial Public Class BackupSetting
             If lf.ShowDialog = System.Windows.Forms.DialogResult.Yes Then
                 'no action
             End If
+            End Using
 
         Else
             Try

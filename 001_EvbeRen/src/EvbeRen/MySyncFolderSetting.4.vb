@@ -562,7 +562,7 @@ Partial Public Class MySyncFolderSetting
 
 
     Private Sub LinkLabel_ProblemFiles_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel_ProblemFiles.LinkClicked
-        Dim logF As New LogForm
+        Using logF As New LogForm
         ' The package name is lower-cased first, so the "gold plus" match ignores case.
         If SAPI.Package_display.ToLower.IndexOf("gold plus") >= 0 Then
             logF.PackageIsGoldPlus = True
@@ -572,6 +572,7 @@ Partial Public Class MySyncFolderSetting
         If logF.ShowDialog = Windows.Forms.DialogResult.Yes Then
 
         End If
+        End Using
 
     End Sub
 
@@ -699,7 +700,7 @@ Partial Public Class MySyncFolderSetting
     End Sub
 
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel_Collaboration_LogView.LinkClicked
-        Dim logF As New LogForm
+        Using logF As New LogForm
         If SAPI.Package_display.ToLower.IndexOf("gold plus") >= 0 Then
             logF.PackageIsGoldPlus = True
         Else
@@ -708,6 +709,7 @@ Partial Public Class MySyncFolderSetting
         If logF.ShowDialog = DialogResult.Yes Then
 
         End If
+        End Using
     End Sub
 
     ''' <summary>
