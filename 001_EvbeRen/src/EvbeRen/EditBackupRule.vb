@@ -99,6 +99,7 @@ Public Class EditBackupRule
 
             For Each oitem As IntegralUI.Lists.ListViewItem In Me.ListView_Rules.Items
                 Dim strPath As String = oitem.SubItems(0).Text.Trim
+                If oitem.ToolTip <> "" Then strPath = oitem.ToolTip.Trim
                 Try
                     PF.Backup_AddRule(strPath)
 
@@ -129,7 +130,9 @@ Public Class EditBackupRule
                         Try
                             Dim str_TestPath As String = list_path.GetByIndex(j).ToString.Trim
 
-                            If str_TestPath.ToLower(CultureInfo.InvariantCulture).IndexOf(strPath.ToLower(CultureInfo.InvariantCulture)) = 0 Then
+                            Dim str_TestLower As String = str_TestPath.ToLower(CultureInfo.InvariantCulture)
+                            Dim str_RuleLower As String = strPath.ToLower(CultureInfo.InvariantCulture)
+                            If str_TestLower = str_RuleLower OrElse str_TestLower.IndexOf(str_RuleLower.TrimEnd("\"c) & "\") = 0 Then
                                 list_path.SetByIndex(j, "")
                             End If
                         Catch ex As Exception
