@@ -32,8 +32,8 @@ Public Class LogForm
 
     Private Sub Button_SyncNow_Click(sender As Object, e As EventArgs) Handles Button_SyncNow.Click
         PF.debugLog(weldeBex.PublicFunction.debugType.message, "Button_SyncNow_Click !")
+        Dim Key As RegistryKey = Nothing
         Try
-            Dim Key As RegistryKey = Nothing
             ' Clearing deletes and recreates only the "sync" subkey; the SyncS and Backup lists
             ' are left as they are.
             Key = PF.OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore\" & PF.GetUID & "\ProblemFiles", True)
@@ -41,6 +41,8 @@ Public Class LogForm
             Key.CreateSubKey("sync")
         Catch ex As Exception
 
+        Finally
+            If Not Key Is Nothing Then Key.Close()
         End Try
         ' These steps run even when the registry step above threw, so a restart is attempted
         ' either way.
@@ -253,6 +255,7 @@ Public Class LogForm
                     End If
                 End If
             End If
+            If Not Key Is Nothing Then Key.Close()
         Next
         If uploding_count > 0 Then
             Label_Error.Text = PF.GetWording("File_log_general_sync", True).Replace("%value%", uploding_count)

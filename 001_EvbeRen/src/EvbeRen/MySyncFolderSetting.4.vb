@@ -454,6 +454,7 @@ Partial Public Class MySyncFolderSetting
                 keys = PF.OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore\" & PF.GetUID & "\ProblemFiles", True)
                 keys.DeleteSubKey("sync", False)
                 keys.CreateSubKey("sync")
+                keys.Close()
             Catch ex As Exception
 
             End Try
