@@ -31,8 +31,7 @@ Partial Public Class LoginForm
         ' The stored result starts as failed, so it never reads as success before a request has
         ' run.
         RTR.status = ServerAPI_AAA.RequestTokenStatus.Fail
-        PF.ChangeFormControlsToSystemDefaultFont(Me)
-        ChangeFormControlFontToSystemFortRateOrg(Me)
+
         ' Moving the control up and shrinking the tab strip hides the tab headers, so each page
         ' acts as a step that only code can switch to.
         TabControl_Login.Location = New Point(-3, -22)
@@ -45,12 +44,8 @@ Partial Public Class LoginForm
             End If
         Catch ex As Exception
         End Try
-        Try
-            ' The auth string is URL-encoded because it sits inside a query string. If anything
-            ' here throws, OpenIDLoginUrl stays Nothing.
-            OpenIDLoginUrl = PF.GetPrivateClient_OpenIDUrl & "proxyreturn=AWSSTART%23sAWSEND&r_mode=s&sid=" & PF.SID & "&auth=" & HttpUtility.UrlEncode(SAPI.makeAuthorizeString)
-        Catch ex As Exception
-        End Try
+        PF.ChangeFormControlsToSystemDefaultFont(Me)
+        ChangeFormControlFontToSystemFortRateOrg(Me)
         Try
             If SAPI Is Nothing Then
                 SAPI = ServerAPI.GetServerAPI(PF, False, "")
@@ -58,6 +53,12 @@ Partial Public Class LoginForm
             SAPI.isFromPanel = True
         Catch ex As Exception
 
+        End Try
+        Try
+            ' The auth string is URL-encoded because it sits inside a query string. If anything
+            ' here throws, OpenIDLoginUrl stays Nothing.
+            OpenIDLoginUrl = PF.GetPrivateClient_OpenIDUrl & "proxyreturn=AWSSTART%23sAWSEND&r_mode=s&sid=" & PF.SID & "&auth=" & HttpUtility.UrlEncode(SAPI.makeAuthorizeString)
+        Catch ex As Exception
         End Try
         Label_Version.Text = PF.ClientVersion
         Me.Text = PF.ProductUIFullName
@@ -170,8 +171,10 @@ Partial Public Class LoginForm
                         ' The timer is not restarted here, so the form waits on the unlock link.
                         Label_OPT_Lock.Visible = True
                         LinkLabel_Unlock.Visible = True
+                    ElseIf RTR.RequestToken_Status = ServerAPI_AAA.RequestTokenStatus.Fail Then
+                        ShowStandardLogin()
                     Else
-                        ' Any other status, such as Fail, goes back through this check on the next
+                        ' Any other status goes back through this check on the next
                         ' tick.
                         LoginTimer.Start()
                         LoginTimer.Enabled = True
