@@ -319,6 +319,7 @@ Partial Public Class LoginForm
                         Me.Close()
                     End If
                 End If
+                Exit Sub
             End If
             SelPage = GetLoginTabIndex(LoginStepType.Login)
             PF.debugLog2("LoginForm", "ShowBrowserFrom start", LogLevel.Debug)
@@ -381,6 +382,7 @@ Partial Public Class LoginForm
                     End If
                 Catch ex As Exception
                     PF.debugLog2("LoginForm", "educase login error:" & ex.Message, LogLevel.Error)
+                    Button_OpenIDLogin.Enabled = True
                 End Try
                 Application.UseWaitCursor = False
             End If
@@ -970,8 +972,10 @@ Partial Public Class LoginForm
             LinkLabel_EULA.Text = _S
             ' The link starts one character after the first "%" index and runs _T - _F - 3
             ' characters, measured on the stripped text. For example, markers at 4 and 20 give a
-            ' link from 5 that is 13 characters long.
-            LinkLabel_EULA.Links.Add(_F + 1, _T - _F - 3, "https://service.cloudstore.example/privacy/")
+            ' link from 5 that is 13 characters long. Without both markers no link is added.
+            If _T > _F + 3 Then
+                LinkLabel_EULA.Links.Add(_F + 1, _T - _F - 3, "https://service.cloudstore.example/privacy/")
+            End If
             LinkLabel_EULA.Text = LinkLabel_EULA.Text.Replace("%", "")
 
             _S = ""
