@@ -148,7 +148,9 @@ Partial Class LoginForm
                 Call LoginFailHandle(RTR)
             End If
         Catch ex As Exception
-
+            PF.debugLog2("LoginForm", "login captcha error:" + ex.Message, PublicFunction.LogLevel.Error2)
+            RTR.RequestToken_Status = weldeBex.ServerAPI_AAA.RequestTokenStatus._request_token_exception
+            Call LoginFailHandle(RTR)
         End Try
         TextBox_LoginCaptcha.Enabled = True
         Button_Login.Enabled = True
