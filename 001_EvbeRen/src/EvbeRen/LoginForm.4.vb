@@ -317,10 +317,12 @@ Partial Class LoginForm
 
         If PF.IsPrivateClient = False Then
 
-            ' Polls the account info once a second on the UI thread and does not return until the
-            ' server reports the email as confirmed. The window stays unresponsive while waiting.
+            ' Polls the account info once a second on the UI thread until the server reports the
+            ' email as confirmed; closing the window meanwhile ends the wait without signing in.
             Do While SAPI.Package_isemailconfirmed = 0
                 SAPI.API_GetInfo()
+                Application.DoEvents()
+                If Me.IsDisposed OrElse Not Me.Visible OrElse Me.DialogResult <> DialogResult.None Then Exit Sub
                 System.Threading.Thread.Sleep(1000)
                 PF.debugLog2("LoginForm", "Package_isemailconfirmed:" & SAPI.Package_isemailconfirmed, PublicFunction.LogLevel.Info)
             Loop

@@ -523,9 +523,13 @@ ByVal dwBufferLength As Integer) As Boolean
         If RTR.RequestToken_Status = weldeBex.ServerAPI_AAA.RequestTokenStatus.RequestToken_OK Then
             If Not PF.IsPrivateClient Then
                 ' Non-private clients keep polling API_GetInfo here until Package_isemailconfirmed
-                ' is non-zero; the form does not close before that.
+                ' is non-zero, pausing between calls; closing the form meanwhile ends the wait
+                ' without logging in.
                 While SAPI.Package_isemailconfirmed = 0
                     SAPI.API_GetInfo()
+                    Application.DoEvents()
+                    If Me.IsDisposed OrElse Not Me.Visible OrElse Me.DialogResult <> DialogResult.None Then Return False
+                    System.Threading.Thread.Sleep(1000)
                 End While
             End If
             ' Set on the success path only, before the form closes with DialogResult OK.
