@@ -161,6 +161,7 @@ Public Class MsgCenter
             If msgCenterMsg.ShowDialog() Then
                 MarkHadRead(selected_msg)
             End If
+            msgCenterMsg.Dispose()
         Else
             If PF.GetPrivateClientCollaborationEnable Then
                 'syncflder open
