@@ -22,8 +22,8 @@ Public Class FormPopup
         Label_Title.Text = Title
         Label_Msg.Text = Msg
         CheckBox_NotSHow.Text = strNotShowAgain
-        Me.Left = Screen.PrimaryScreen.WorkingArea.Width - Me.Width
-        Me.Top = Screen.PrimaryScreen.WorkingArea.Height - Me.Height
+        Me.Left = Screen.PrimaryScreen.WorkingArea.Right - Me.Width
+        Me.Top = Screen.PrimaryScreen.WorkingArea.Bottom - Me.Height
         ' The checkbox writes to the PopupNotShowAgain entry named by NotShowAgainSetting, so with
         ' no name there is nothing to store and it stays hidden.
         If String.IsNullOrEmpty(NotShowAgainSetting) = True Then

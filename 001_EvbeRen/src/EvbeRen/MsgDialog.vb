@@ -42,8 +42,8 @@ Public Class MsgDialog
 
         ' Runs after the font changes, so the lower-right placement on the primary screen uses the
         ' form's final size.
-        Me.Left = Screen.PrimaryScreen.WorkingArea.Width - Me.Width
-        Me.Top = Screen.PrimaryScreen.WorkingArea.Height - Me.Height
+        Me.Left = Screen.PrimaryScreen.WorkingArea.Right - Me.Width
+        Me.Top = Screen.PrimaryScreen.WorkingArea.Bottom - Me.Height
     End Sub
 
     Public Event Dialog_OK_Action()
