@@ -38,11 +38,11 @@ Partial Public Class MySyncFolderSetting
         PublicModule.ChangeFormControlFontToSystemFortRateOrg(Me)
 
 
-        ' ShowTabKind.General opens TabPage_Account, and any unlisted kind opens the status page.
+        ' ShowTabKind.General opens TabPage_General, and any unlisted kind opens the status page.
         If Me.ShowTabInFirstRun = ShowTabKind.Status Then
             TabControl_MySyncFolder.SelectedPage = TabPage_Status
         ElseIf Me.ShowTabInFirstRun = ShowTabKind.General Then
-            TabControl_MySyncFolder.SelectedPage = TabPage_Account
+            TabControl_MySyncFolder.SelectedPage = TabPage_General
         ElseIf Me.ShowTabInFirstRun = ShowTabKind.Advanced Then
             TabControl_MySyncFolder.SelectedPage = TabPage_AdvSetting
         ElseIf Me.ShowTabInFirstRun = ShowTabKind.Proxy Then
