@@ -96,9 +96,10 @@ Public Class SelectiveBusinessForm
                 Dim CNodes As TreeNodeCollection = PNode.Nodes
                 For Each Node As TreeNode In CNodes
                     Try
-                        ' Writes under the folder name plus a colon, so only keys of that form are
-                        ' updated; a SortedList adds any key it lacks.
-                        FolderList.Item(Node.Text & ":") = Node.Checked
+                        ' Writes to every key whose text before the first colon is the folder name.
+                        For i As Integer = 0 To FolderList.Count - 1
+                            If CStr(FolderList.GetKey(i)).Split(":"c)(0) = Node.Text Then FolderList.SetByIndex(i, Node.Checked)
+                        Next
                     Catch ex As Exception
                     End Try
                 Next
