@@ -86,13 +86,13 @@ Public Class SelectiveCollaborationForm
                         Next
 
                         If Me.localSettingFolderList.Count = 0 Then
-                            TmpNode.Checked = False
+                            TmpNode.Checked = True
                         End If
                     End If
                 End If
             Next
-            ' The root ends checked only when every child is checked. With no saved selection and
-            ' three shared folders, all three children stay unchecked, so the root is unchecked.
+            ' The root ends checked only when every child is checked. With no saved selection
+            ' every child is checked, so the root is checked too.
             ' With no shared folders from others, the root is checked.
             Dim ChangeChildFlag As Boolean = False
             For Each cNode As TreeNode In FNode
