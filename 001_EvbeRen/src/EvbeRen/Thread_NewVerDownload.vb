@@ -29,17 +29,18 @@ Public Class Thread_NewVerDownload
     ''' <summary>執行緒要做的工作</summary>
     Private Sub BkWorker_ToDo()
         Try
-            Dim wc As New System.Net.WebClient
+            Using wc As New System.Net.WebClient
             Dim url, port, username, password As String
-            If PF.OpenCurrentUserReg("SOFTWARE\ECAREME\OmniStore\YoStore", False).GetValue("UseProxy", "A") = "N" Then
+            Using regKey As Microsoft.Win32.RegistryKey = PF.OpenCurrentUserReg("SOFTWARE\ECAREME\OmniStore\YoStore", False)
+            If regKey.GetValue("UseProxy", "A") = "N" Then
                 wc.Proxy = Nothing
-            ElseIf PF.OpenCurrentUserReg("SOFTWARE\ECAREME\OmniStore\YoStore", False).GetValue("UseProxy", "A") = "A" Then
+            ElseIf regKey.GetValue("UseProxy", "A") = "A" Then
                 PF.AutoProxy(wc)
             Else
-                url = PF.OpenCurrentUserReg("SOFTWARE\ECAREME\OmniStore\YoStore", False).GetValue("ProxyUrl", "")
-                port = PF.OpenCurrentUserReg("SOFTWARE\ECAREME\OmniStore\YoStore", False).GetValue("ProxyPort", "")
-                username = PF.OpenCurrentUserReg("SOFTWARE\ECAREME\OmniStore\YoStore", False).GetValue("ProxyUID", "")
-                password = PF.OpenCurrentUserReg("SOFTWARE\ECAREME\OmniStore\YoStore", False).GetValue("ProxyPassword", "")
+                url = regKey.GetValue("ProxyUrl", "")
+                port = regKey.GetValue("ProxyPort", "")
+                username = regKey.GetValue("ProxyUID", "")
+                password = regKey.GetValue("ProxyPassword", "")
                 If url = "" Then
                     wc.Proxy = Nothing
                 Else
@@ -62,13 +63,14 @@ Public Class Thread_NewVerDownload
                     wc.Proxy = myProxy
                 End If
             End If
+            End Using
             If Environment.Version.Major >= 4 Then
                 wc.Headers("User-Agent") = "Mozilla/5.0 (Windows NT 10.0; WOW64; Trident/7.0; rv:11.0) like Gecko "
             Else
                 wc.Headers("User-Agent") = "Mozilla/5.0 (Windows NT 6.1; Trident/7.0; rv:11.0) like Gecko"
             End If
             wc.DownloadFile(NewVerUrl, downPath)
-            wc = Nothing
+            End Using
         Catch ex As Exception
         End Try
         RaiseEvent BkWorkerToDo()
