@@ -302,21 +302,23 @@ Module TimerActionModule
                                                 Case "download"
                                                     Dim showMsg As String = ""
                                                     showMsg = "↓ " & PF.GetNameFromPath(PF.MySyncFolderState_OnProcessingMySyncFolderFile)
-                                                    If showMsg.Length > maxlength Then
+                                                    Dim percentText As String = " " & showPercent & " %"
+                                                    If showMsg.Length + percentText.Length > maxlength Then
                                                         ' Long names keep the start and the last few
-                                                        ' characters around "...". For example, a
-                                                        ' 100-character text keeps 58 leading characters,
-                                                        ' then "...", then 5 characters from near the end.
-                                                        showMsg = showMsg.Substring(0, maxlength - 5) & "..." & showMsg.Substring(showMsg.Length - 6, 5)
+                                                        ' characters around "...", sized so the name and
+                                                        ' the percent together fit in maxlength, with
+                                                        ' 5 characters from near the end.
+                                                        showMsg = showMsg.Substring(0, maxlength - percentText.Length - 8) & "..." & showMsg.Substring(showMsg.Length - 6, 5)
                                                     End If
-                                                    NotifyIcon_Panel.Text = showMsg & " " & showPercent & " %"
+                                                    NotifyIcon_Panel.Text = showMsg & percentText
                                                 Case "upload"
                                                     Dim showMsg As String = ""
                                                     showMsg = "↑ " & PF.GetNameFromPath(PF.MySyncFolderState_OnProcessingMySyncFolderFile)
-                                                    If showMsg.Length > maxlength Then
-                                                        showMsg = showMsg.Substring(0, maxlength) & "..." & showMsg.Substring(showMsg.Length - 6, 5)
+                                                    Dim percentText As String = " " & showPercent & " %"
+                                                    If showMsg.Length + percentText.Length > maxlength Then
+                                                        showMsg = showMsg.Substring(0, maxlength - percentText.Length - 8) & "..." & showMsg.Substring(showMsg.Length - 6, 5)
                                                     End If
-                                                    NotifyIcon_Panel.Text = showMsg & " " & showPercent & " %"
+                                                    NotifyIcon_Panel.Text = showMsg & percentText
                                                 Case Else
                                                     NotifyIcon_Panel.Text = PF.GetHadSyncDownWording(False)
                                             End Select
@@ -411,6 +413,7 @@ Module TimerActionModule
             If VirusWarning_FirstTime = True Then
                 If inStatus <> TooManyDeleteEvent_Status.Normal Then
                     inStatus_FirstTish = True
+                    If inStatus = TooManyDeleteEvent_Status.FileExtChangeWarning_Warning Then Ransomware_Warning_Had_Show = True
                 End If
                 VirusWarning_FirstTime = False
             End If
@@ -427,7 +430,7 @@ Module TimerActionModule
                     End If
                     SystemTaryUI = True
                 End If
-            ElseIf inStatus = TooManyDeleteEvent_Status.FileExtChangeWarning_Warning AndAlso inStatus_FirstTish = False Then
+            ElseIf inStatus = TooManyDeleteEvent_Status.FileExtChangeWarning_Warning Then
                 If Ransomware_Warning_Had_Show = False Then
                     Ransomware_Warning_Had_Show = True
                     NotifyIcon_Panel.ShowBalloonTip(60000, GetShowBalloonTipTitle, PF.GetWording("panel_modify_files", True), System.Windows.Forms.ToolTipIcon.Warning)
@@ -1329,6 +1332,7 @@ Module TimerActionModule
                         ' The stored list version changes only after a verified download. The sync
                         ' service is then restarted so it can pick up the new list.
                         mySubkey.SetValue("VersionR", UpdateFn.UpdateDownloadVersion)
+                        mySubkey.Close()
                         PF.debugLog2("Panel", "UpdateCheck_Ransomware OK! restart sync service", LogLevel.PC_Panel_Info)
                         PF.KillRunningAWSservice()
                         PF.RunBackupService(True)
@@ -1433,13 +1437,14 @@ Module TimerActionModule
             End If
         Catch ex As Exception
             DeleteRansomwareList_TempErr = ex
+            NeedUpdate = False
         End Try
+        If NeedUpdate = False Then Return False
         Try
             Dim RansomwareListContent As String = ""
             Dim CheckListContent As String = ""
             ' The temp file reaches this point only if it exists and passed the signature check.
-            ' After a failed check it was deleted, so this read throws and the result stays False.
-            ' NeedUpdate is therefore decided here, whatever earlier steps set it to.
+            ' Any earlier failure has already returned False.
             RansomwareListContent = File.ReadAllText(RansomwareList_Temp_Path)
             If String.IsNullOrEmpty(RansomwareListContent) Then
                 PF.debugLog("UpdateRansomwareDownload Read temp file Error !", LogLevel.PC_Panel_UI)
