@@ -36,6 +36,8 @@ Class UCPopUpHandleClass
     Private SYS_MENU_Height As Integer = 230
     Private popup_dis_Height As Integer = 0
 
+    Private Declare Function DeleteObject Lib "gdi32" (hObject As IntPtr) As Boolean
+
     Public Sub New()
 
     End Sub
@@ -145,7 +147,6 @@ Class UCPopUpHandleClass
                 darkmod = Registry.GetValue("HKEY_CURRENT_USER\SOFTWARE\Microsoft\Windows\CurrentVersion\Themes\Personalize", "SystemUsesLightTheme", -1)
             Catch
             End Try
-            darkmod = 1
             If darkmod = 0 Then
                 If UserCustomColor Then
                     inColor_BG = inDarkMode.FromBg
@@ -174,12 +175,17 @@ Class UCPopUpHandleClass
             ' returns False.
             Dim _Bitmap As Bitmap = New Bitmap(IconPath)
             Dim _HBitmap As IntPtr = _Bitmap.GetHbitmap()
-            CustomControl1.icoTitle.Source =
-                System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(
-                    _HBitmap,
-                    IntPtr.Zero,
-                    System.Windows.Int32Rect.Empty,
-                    System.Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions())
+            Try
+                CustomControl1.icoTitle.Source =
+                    System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(
+                        _HBitmap,
+                        IntPtr.Zero,
+                        System.Windows.Int32Rect.Empty,
+                        System.Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions())
+            Finally
+                DeleteObject(_HBitmap)
+                _Bitmap.Dispose()
+            End Try
 
 
             CustomControl1.myPopupBorder.Background = New SolidColorBrush(inColor_BG)
@@ -194,8 +200,8 @@ Class UCPopUpHandleClass
             CustomControl1.txtContext.Text = inContext
             CustomControl1.btOK.Content = inButtonText
             AddHandler CustomControl1.CustomAction, AddressOf Me.CustomControl_CustomAction
-            CustomControl1.myPopup.IsOpen = True
             listPopup.Add(popID, CustomControl1)
+            CustomControl1.myPopup.IsOpen = True
             ' A Forms timer ticks on the UI thread, so its handler can touch the popup directly.
             ' Tag holds the seconds left, counted down once per 1000 ms tick.
             Dim NewTimer As New System.Windows.Forms.Timer
