@@ -285,6 +285,9 @@ Public Class WizardBackupForm
                 End If
             End If
         Catch ex As Exception
+            Me.DialogResult = Windows.Forms.DialogResult.Cancel
+            Me.Close()
+            Exit Sub
         End Try
 
         ' This runs whether or not a rule was added.
