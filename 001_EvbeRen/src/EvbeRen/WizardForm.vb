@@ -428,7 +428,7 @@ Public Class WizardForm
             Button_Op_Back.Visible = False
         Else
             PictureBox_PStep.Visible = True
-            Button_Op_Next.Visible = True
+            Button_Op_Next.Visible = (NowStep <> StepArray.Count - 1)
 
             PictureBox_PStep.Visible = True
             Button_Op_Back.Visible = True
@@ -665,8 +665,9 @@ Public Class WizardForm
         Try
             Dim _UID As String = PF.GetUID
             Dim OmniStoreRegPath As String = "SOFTWARE\OBSAZA\OmniStore\YoStore"
-            Dim key As Microsoft.Win32.RegistryKey = PF.OpenCurrentUserReg(OmniStoreRegPath, True)
-            key.SetValue("CurrentUser", _UID)
+            Using key As Microsoft.Win32.RegistryKey = PF.OpenCurrentUserReg(OmniStoreRegPath, True)
+                key.SetValue("CurrentUser", _UID)
+            End Using
         Catch ex As Exception
 
         End Try
@@ -708,7 +709,7 @@ Public Class WizardForm
         '同步BusinessFolderPath
         Try
             If SAPI.Business_IsBusinessAccount Then
-                Dim _myfolder As New IO.DirectoryInfo(TextBox_UserSelect.Text)
+                Dim _myfolder As New IO.DirectoryInfo(If(PF.IsPrivateClient, TextBox_omnistor_2_selSyncFolder.Text, TextBox_UserSelect.Text))
                 ' Business, collaboration and team folders are placed beside the sync folder, in
                 ' its parent. Example: "D:\Sync\MySyncFolder" gives "D:\Sync\CollaborationFolder".
                 PF.Business_BusinessFolderPath = _myfolder.Parent.FullName & "\" & PF.GetPrivateClientLocalBusinessDefaultName()
@@ -720,7 +721,7 @@ Public Class WizardForm
 
         '預設分享文件路徑CollaborationFolder
         Try
-            Dim _myfolder As New IO.DirectoryInfo(TextBox_UserSelect.Text)
+            Dim _myfolder As New IO.DirectoryInfo(If(PF.IsPrivateClient, TextBox_omnistor_2_selSyncFolder.Text, TextBox_UserSelect.Text))
             If PF.IsPrivateClient Then
                 PF.Collaboration_MyCollaborationPath = _myfolder.Parent.FullName & "\ShareToMeFolder"
             Else
@@ -733,7 +734,7 @@ Public Class WizardForm
 
         '預設TeamFolder路徑
         Try
-            Dim _myfolder As New IO.DirectoryInfo(TextBox_UserSelect.Text)
+            Dim _myfolder As New IO.DirectoryInfo(If(PF.IsPrivateClient, TextBox_omnistor_2_selSyncFolder.Text, TextBox_UserSelect.Text))
             Dim strFolder As String = _myfolder.Parent.FullName
             If PF.IsPrivateClient Then
                 ' The check avoids a doubled separator when the parent is a drive root:
