@@ -96,6 +96,7 @@ Public Class AsusNatThread
     Private OP_API_RequestToken_HomeCloudAPI As Boolean = False
     Private inAPI_RequestToken_HomeCloudAPI_Return As Int32 = 0
     Private inUserOPLogin As Boolean = False
+    Private ReadOnly RequestLock As New Object
     ''' <summary>
     ''' This only sets a flag, and OP1Timer performs the reset within about 500 ms. If no API object
     ''' exists yet, the flag stays set and the reset happens on the first tick after the object is
@@ -113,9 +114,11 @@ Public Class AsusNatThread
         End Try
         ' -1 marks the result as pending. It is set before the request flag so the wait below
         ' cannot pick up the result of an earlier request.
-        inAPI_RequestToken_HomeCloudAPI_Return = -1
-        inUserOPLogin = UserOPLogin
-        OP_API_RequestToken_HomeCloudAPI = True
+        SyncLock RequestLock
+            inAPI_RequestToken_HomeCloudAPI_Return = -1
+            inUserOPLogin = UserOPLogin
+            OP_API_RequestToken_HomeCloudAPI = True
+        End SyncLock
         Dim WaitCount As Int32 = 0
         Dim wt As Int32 = 300
         ' Polls every 300 ms until OP2Timer stores a result or WaitCount passes NatWaitTimeOut * 2
@@ -201,7 +204,12 @@ Public Class AsusNatThread
                 ' The result stays -1 (pending) while the worker runs, so the waiting caller keeps
                 ' waiting.
                 inAPI_RequestToken_HomeCloudAPI_Return = -1
-                inAPI_RequestToken_HomeCloudAPI_Return = inAPI_RequestToken_HomeCloudAPI(inUserOPLogin)
+                Dim rtn As Int32 = inAPI_RequestToken_HomeCloudAPI(inUserOPLogin)
+                SyncLock RequestLock
+                    If Not OP_API_RequestToken_HomeCloudAPI Then
+                        inAPI_RequestToken_HomeCloudAPI_Return = rtn
+                    End If
+                End SyncLock
             End If
         Catch ex As Exception
         End Try
@@ -263,6 +271,8 @@ Public Class AsusNatThread
                     Else
                         AsusHomeCloudAPI.clientProfile.asusid = inNowUserID
                         AsusHomeCloudAPI.clientProfile.password = inNowUserPassword
+                        LastHomeCloudAPILoginUser = inNowUserID
+                        LastHomeCloudAPILoginPwd = inNowUserPassword
                     End If
                 End If
                 needRunAsusNat = True
@@ -294,6 +304,8 @@ Public Class AsusNatThread
                                 Try
                                     AsusHomeCloudAPI.clientProfile.asusid = inNowUserID
                                     AsusHomeCloudAPI.clientProfile.password = inNowUserPassword
+                                    LastHomeCloudAPILoginUser = inNowUserID
+                                    LastHomeCloudAPILoginPwd = inNowUserPassword
                                 Catch ex As Exception
                                 End Try
                                 PF.debugLog(PublicFunction.debugType.Log_Info, "AsusHomeCloudAPI reset! (3)")
