@@ -44,7 +44,7 @@ Public Class BriveriaNatReflection
             Try
                 PF.debugLog(PublicFunction.debugType.Log_Error, "BriveriaNatReflection initNatDll Reflectistart!")
                 ' reflectionNAT is assigned before the type and instance. If a later step throws,
-                ' it stays set, later calls skip loading, and each fails inside its own Try.
+                ' it is cleared again, so a later call loads and creates the instance anew.
                 reflectionNAT = Reflection.Assembly.LoadFrom(Application.StartupPath & "\ASUSWSHomeCloudAPI.dll")
                 typeReflectionNAT = reflectionNAT.GetType("ASUSWSHomeCloudAPI.HomeCloudAPI")
                 ' Seven values in a fixed order. CreateInstance picks the constructor whose
@@ -61,6 +61,7 @@ Public Class BriveriaNatReflection
                 instanceReflectionNAT = Activator.CreateInstance(typeReflectionNAT, arr)
             Catch ex As Exception
                 PF.debugLog(PublicFunction.debugType.Log_Error, "BriveriaNatReflection initNatDll err:" & ex.Message)
+                reflectionNAT = Nothing
             End Try
         Else
             PF.debugLog(PublicFunction.debugType.Log_Info, "BriveriaNatReflection initNatDll Nat is existed")
