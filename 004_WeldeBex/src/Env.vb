@@ -4,16 +4,17 @@ Public Class Env
 
     Public Shared ReadOnly Property Is64bitOS() As Boolean
         Get
-            ' A missing key makes OpenSubKey return Nothing and the chained GetValue throw; the
+            ' A missing key makes OpenSubKey return Nothing and the following GetValue throw; the
             ' catch turns that, or any registry access error, into False.
             Try
                 Dim ProgramFilesDir64 As String = ""
 
-                ProgramFilesDir64 = _
+                Using key As Microsoft.Win32.RegistryKey = _
                     Microsoft.Win32.Registry.LocalMachine _
                         .OpenSubKey _
-                        ("SOFTWARE\Microsoft\Windows\CurrentVersion", False) _
-                        .GetValue("ProgramFilesDir (x86)", "")
+                        ("SOFTWARE\Microsoft\Windows\CurrentVersion", False)
+                    ProgramFilesDir64 = key.GetValue("ProgramFilesDir (x86)", "")
+                End Using
 
                 If ProgramFilesDir64 = "" Then
                     Return False
