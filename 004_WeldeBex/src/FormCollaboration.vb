@@ -108,6 +108,7 @@ Public Class FormCollaboration
                         End If
                     Else
                         Label_Collaboration_Help_Text.Text = PF.GetWording("share_description_collaboration", True) + vbCrLf + vbCrLf + PF.GetWording("window_reminder_no_joined_collaboration", True)
+                        Button_Op_Back.Enabled = True
                         Button_Op_Next.Enabled = False
                     End If
                 Else
