@@ -98,6 +98,12 @@ Public Class GadgetInstaller
             _SWStreamWriter = Nothing
         Catch ex As Exception
             SettingFileInit = False
+            If _StreamReader IsNot Nothing Then
+                _StreamReader.Close()
+            End If
+            If _SWStreamWriter IsNot Nothing Then
+                _SWStreamWriter.Close()
+            End If
             Exit Function
         End Try
         If _StreamReader IsNot Nothing Then
@@ -438,9 +444,9 @@ Public Class GadgetInstaller
             psi = Nothing
         Catch ex As Exception
 
+        Finally
+            IsInstalling = False
         End Try
-
-        IsInstalling = False
     End Sub
     Private Structure VBNetXcopyReturn
         Public CopyOK As Boolean
