@@ -561,6 +561,7 @@ Public Class PostData
       End If
       rstr = str_Get
     Catch ex As WebException
+      If ex.Response IsNot Nothing Then ex.Response.Close()
       PF.debugLog_Error(PublicFunction.Log_Error_Type.ServerConnectError, "PostData " & strUri & " WebException-" & ex.Message)
       Last_PostData_Error = "2:" & ex.Message
       rstr = "ToYoStoreServerError:ReceiveFailure"

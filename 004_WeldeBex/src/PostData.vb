@@ -169,7 +169,7 @@ Public Class PostData
                 HttpWebRequestLib.Headers.Add("x-omnistore-protocal-version", "0.9")
             End If
 
-            Dim encoder As New ASCIIEncoding()
+            Dim encoder As New UTF8Encoding()
             Dim httpWebresponseLib As HttpWebResponse = Nothing
             Dim streamReaderLib As StreamReader = Nothing
             Dim ack, cmdtime As DateTime
@@ -203,7 +203,7 @@ Public Class PostData
                 End If
 
                 httpWebresponseLib = DirectCast(HttpWebRequestLib.GetResponse(), HttpWebResponse)
-                ' The reply is read as ASCII, so any non-ASCII byte becomes '?'.
+                ' The reply is read as UTF-8, the same encoding used for the request body.
                 streamReaderLib = New StreamReader(httpWebresponseLib.GetResponseStream(), encoder)
                 rstr = streamReaderLib.ReadToEnd()
                 log.Debug("backStr =" + rstr)
@@ -323,6 +323,7 @@ Public Class PostData
         Catch ex As WebException
             ' Timeouts arrive here as WebException. Errors thrown by event handlers are swallowed
             ' so they cannot escape.
+            If ex.Response IsNot Nothing Then ex.Response.Close()
             Me.rstr = "ToYoStoreServerError:ReceiveFailure"
             Try
                 RaiseEvent PostDataError("postData WebException:" & ex.Message, True)
