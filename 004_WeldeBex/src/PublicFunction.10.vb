@@ -943,7 +943,9 @@ Partial Public Class PublicFunction
         Get
             ' Read from the current user's registry rather than the settings store. A missing
             ' "nci" value gives "". There is no Try, so registry errors reach the caller.
-            Return CStr(OpenCurrentUserReg("SOFTWARE\BRIVERIA\BRIVERIA HOMECLOUD", False).GetValue("nci", ""))
+            Using regKey As Microsoft.Win32.RegistryKey = OpenCurrentUserReg("SOFTWARE\BRIVERIA\BRIVERIA HOMECLOUD", False)
+                Return CStr(regKey.GetValue("nci", ""))
+            End Using
         End Get
     End Property
 
