@@ -196,7 +196,7 @@ Partial Public Class PublicFunction
                 ' failure reads as False.
                 Dim RK As RegistryKey = Registry.CurrentUser.CreateSubKey(GetRealProductCurrentUserRegPath("SOFTWARE\OBSAZA\OmniStore\YoStore\") & GetUID & "\DriveSetting", RegistryKeyPermissionCheck.ReadWriteSubTree)
                 Drive_LockUpMyDrive = (RK.GetValue("EWP", "") = "1")
-                RK = Nothing
+                RK.Close()
             Catch ex As Exception
                 Return False
             End Try
@@ -210,7 +210,7 @@ Partial Public Class PublicFunction
                     ' Off is stored as an empty string, not removed; only "1" reads as True.
                     RK.SetValue("EWP", "")
                 End If
-                RK = Nothing
+                RK.Close()
             Catch ex As Exception
             End Try
         End Set
@@ -222,7 +222,7 @@ Partial Public Class PublicFunction
                 Dim RK As RegistryKey = Registry.CurrentUser.CreateSubKey(GetRealProductCurrentUserRegPath("SOFTWARE\OBSAZA\OmniStore\YoStore\") & GetUID & "\DriveSetting", RegistryKeyPermissionCheck.ReadWriteSubTree)
                 ' A missing value or any registry failure gives "".
                 Dim tmpRV As String = CStr(RK.GetValue("MySyncFolderID", ""))
-                RK = Nothing
+                RK.Close()
                 Return tmpRV
             Catch ex As Exception
                 Return ""
@@ -234,7 +234,7 @@ Partial Public Class PublicFunction
                 ' old ID with no error.
                 Dim RK As RegistryKey = Registry.CurrentUser.CreateSubKey(GetRealProductCurrentUserRegPath("SOFTWARE\OBSAZA\OmniStore\YoStore\") & GetUID & "\DriveSetting", RegistryKeyPermissionCheck.ReadWriteSubTree)
                 RK.SetValue("MySyncFolderID", value)
-                RK = Nothing
+                RK.Close()
             Catch ex As Exception
             End Try
         End Set
@@ -451,7 +451,10 @@ Partial Public Class PublicFunction
             ' repeats across the width. A button height of 0 makes the Bitmap constructor
             ' throw into the catch.
             Dim newBM As New Bitmap(originalBM, 1, bt1.Height)
+            originalBM.Dispose()
+            Dim oldBM As Image = bt1.BackgroundImage
             bt1.BackgroundImage = newBM
+            If oldBM IsNot Nothing Then oldBM.Dispose()
             ' Set the background layout to Tile.
             bt1.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Tile
             bt1.FlatStyle = System.Windows.Forms.FlatStyle.Standard
@@ -474,7 +477,10 @@ Partial Public Class PublicFunction
             ' Makes a bitmap 1 width by bt1.Height.
             Dim originalBM As New Bitmap(My.Resources.bg_not)
             Dim newBM As New Bitmap(originalBM, 1, bt1.Height)
+            originalBM.Dispose()
+            Dim oldBM As Image = bt1.BackgroundImage
             bt1.BackgroundImage = newBM
+            If oldBM IsNot Nothing Then oldBM.Dispose()
             ' Set the background layout to Tile.
             bt1.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Tile
 
@@ -876,7 +882,7 @@ Partial Public Class PublicFunction
             ' The file path is the value name and the data is empty, so sending the same path
             ' twice for one GUID keeps a single entry.
             RK.SetValue(FilePath, "")
-            RK = Nothing
+            RK.Close()
         Catch ex As Exception
 
         End Try
@@ -888,9 +894,9 @@ Partial Public Class PublicFunction
     ''' </summary>
     Public ReadOnly Property BookMarkSyncFolderState_RecentSyncFiles() As String()
         Get
+            Dim RK_1 As RegistryKey = Nothing
+            Dim RK_2 As RegistryKey = Nothing
             Try
-                Dim RK_1 As RegistryKey = Nothing
-                Dim RK_2 As RegistryKey = Nothing
                 RK_1 = OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore\" & GetUID & "\RecentSyncBookmark", False)
                 If RK_1 Is Nothing Then
                     ' A missing key returns a one-element array holding "", not five slots, so
@@ -918,6 +924,9 @@ Partial Public Class PublicFunction
                 Return tmpRV1
             Catch ex As Exception
                 Return "".Split(","c)
+            Finally
+                If RK_2 IsNot Nothing Then RK_2.Close()
+                If RK_1 IsNot Nothing Then RK_1.Close()
             End Try
         End Get
 
