@@ -15,6 +15,7 @@ Partial Public Class PublicFunction
             getKeyStr = ""
             pathPos1 = inPath.IndexOf("%")
             pathPos2 = inPath.IndexOf("%", pathPos1 + 1)
+            If pathPos2 = -1 Then Return inPath
             getKeyStr = inPath.Substring(pathPos1 + 1, pathPos2 - (pathPos1 - 1) - 2)
             ss = Environ(getKeyStr)
             RealPath = inPath.Replace("%" & getKeyStr & "%", ss)
