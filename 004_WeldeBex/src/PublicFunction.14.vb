@@ -490,7 +490,7 @@ Partial Public Class PublicFunction
 
         Catch ex As Exception
             Dim TZI As System.TimeZone = System.TimeZone.CurrentTimeZone
-            ret = TZI.ToUniversalTime(New DateTime(1209600000)).Ticks
+            ret = 1209600000
             TZI = Nothing
         End Try
         Return ret
