@@ -99,7 +99,7 @@ Partial Public Class PublicFunction
         Windows_Path = Environment.GetFolderPath(Environment.SpecialFolder.System)
         Try
             Windows_Path = Windows_Path.ToLower
-            Windows_Path = Windows_Path.Replace("system", "")
+            Windows_Path = Windows_Path.Replace("system32", "").Replace("system", "")
             While Windows_Path.EndsWith("\")
                 Windows_Path = Windows_Path.Substring(0, Windows_Path.Length - 1)
             End While
@@ -148,7 +148,8 @@ Partial Public Class PublicFunction
                 Return True
             ElseIf Des_Value = "Pagefile.sys".ToLower Then
                 Return True
-            ElseIf Path_Value.IndexOf("\recycler") > 0 Then
+            End If
+            If Path_Value.IndexOf("\recycler") > 0 Then
                 Return True
             ElseIf Path_Value.IndexOf("\recycled") > 0 Then
                 Return True
@@ -436,6 +437,8 @@ Partial Public Class PublicFunction
                     Path = DisplayName & IIf(Path = "", "", "\") & Path
                 End If
             Catch ex As Exception
+                Path = ""
+                Exit Do
             End Try
         Loop
         Backup_GetPathByLocalId = Path
