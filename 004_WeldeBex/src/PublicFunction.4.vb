@@ -227,10 +227,13 @@ Partial Public Class PublicFunction
                     ' Registry write failures are ignored here, so a successful start still
                     ' returns True even when these flags were not written.
                     Try
-                        Dim rk As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\OBSAZA\OmniStore\Uploader", True)
-                        rk.SetValue("KEY", "YOUR_UPLOADER_KEY")
-                        Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\OBSAZA\OmniStore\YoStore", True).SetValue("UploaderEnable", "1")
-                        Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\OBSAZA\OmniStore\YoStore", True).SetValue("UploaderStatus", "1")
+                        Using rk As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\OBSAZA\OmniStore\Uploader", True)
+                            rk.SetValue("KEY", "YOUR_UPLOADER_KEY")
+                        End Using
+                        Using rkYo As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\OBSAZA\OmniStore\YoStore", True)
+                            rkYo.SetValue("UploaderEnable", "1")
+                            rkYo.SetValue("UploaderStatus", "1")
+                        End Using
                     Catch ex As Exception
 
                     End Try
@@ -293,7 +296,7 @@ Partial Public Class PublicFunction
                     oDBBack.OpenDB(Backup_DBBack_Path, False)
                 End If
             End If
-            If oDBBack Is Nothing Or oDB Is Nothing Then
+            If oDBBack Is Nothing Or oDB Is Nothing Or Not File.Exists(Backup_DB_Path) Then
                 Exit Try
             End If
             ' The backup tables are emptied before any source rows are read. If reading the source
