@@ -29,7 +29,7 @@ Partial Public Class PublicFunction
         Dim SubUserRegKey, SubUserSubKey As Microsoft.Win32.RegistryKey
         SubUserRegKey = Nothing
         Dim SubUserRegNames() As String
-        Dim BetweenUploadBpsArrList As New ArrayList
+        Static BetweenUploadBpsArrList As New ArrayList
         Dim BetweenCount As Integer = 0
         Dim AvgUploadBps As String = ""
         'Backup
@@ -68,6 +68,7 @@ Partial Public Class PublicFunction
             End If
             SubUserRegNames = SubUserRegKey.GetValueNames
         Catch ex As Exception
+            If SubUserRegKey IsNot Nothing Then SubUserRegKey.Close()
             Exit Sub '尚未執行
         End Try
         Try
@@ -97,7 +98,7 @@ Partial Public Class PublicFunction
                     End Try
                     'BetweenUploadBpsArrList
                     Try
-                        ' The list is created anew on each call and receives one sample here and
+                        ' The list is kept across calls and receives one sample here and
                         ' one before the sync totals. The cap keeps at most eleven entries,
                         ' dropping the oldest first.
                         If BetweenUploadBpsArrList.Count > 10 Then
@@ -159,6 +160,8 @@ Partial Public Class PublicFunction
                                     ProcessedSize = ProcessedSize + GetNumericFromXXX(SubUserItemKey.GetValue("ProcessedSize", "0"))
                                     WaitSize = TotalSize - ProcessedSize
                                 Catch ex As Exception
+                                Finally
+                                    If SubUserItemKey IsNot Nothing Then SubUserItemKey.Close()
 
                                 End Try
                             Next
@@ -184,6 +187,8 @@ Partial Public Class PublicFunction
                                 End If
                                 ProcessedSize = ProcessedSize + GetNumericFromXXX(SubUserItemKey.GetValue("ProcessedSize", "0"))
                             Catch ex As Exception
+                            Finally
+                                If SubUserItemKey IsNot Nothing Then SubUserItemKey.Close()
                             End Try
 
                             Try
@@ -260,7 +265,7 @@ Partial Public Class PublicFunction
                                 Info_BackupWaitSize = 0
                                 Info_BackupFinishSize = 0
                                 Info_BackupWaitFiles = 0 '剩餘檔案數
-                                Info_BackupWaitSize = 0
+                                Info_BackupFinishFiles = 0
                                 Info_BackupPercent = 0
                             Catch ex As Exception
                             End Try
@@ -356,6 +361,8 @@ Partial Public Class PublicFunction
                                     '等待大小
                                     SyncWaitSize = SyncTotalSize - SyncProcessedSize
                                 Catch ex As Exception
+                                Finally
+                                    If SubUserItemKey IsNot Nothing Then SubUserItemKey.Close()
 
                                 End Try
                             Next
@@ -375,6 +382,8 @@ Partial Public Class PublicFunction
                                     SyncProcessedSize = SyncProcessedSize + GetNumericFromXXX(SubUserItemKey.GetValue("ProcessedSize", "0"))
                                 End If
                             Catch ex As Exception
+                            Finally
+                                If SubUserItemKey IsNot Nothing Then SubUserItemKey.Close()
                             End Try
 
 
@@ -448,6 +457,9 @@ Partial Public Class PublicFunction
                 End Try
             End If
         Catch ex As Exception
+        Finally
+            If SubUserSubKey IsNot Nothing Then SubUserSubKey.Close()
+            If SubUserRegKey IsNot Nothing Then SubUserRegKey.Close()
         End Try
     End Sub
 
