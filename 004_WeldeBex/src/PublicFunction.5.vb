@@ -28,7 +28,7 @@ Partial Public Class PublicFunction
 
                     If strWorkFolder = "" Or strWorkFolder = "\" Then
 
-                        If Environment.OSVersion.Platform = PlatformID.Win32NT Then
+                        If String.IsNullOrEmpty(Environment.GetEnvironmentVariable("ProgramFiles(x86)")) Then
                             strWorkFolder = Registry.LocalMachine.OpenSubKey("SOFTWARE\OBSAZA\OmniStore\YoStore").GetValue("PATH", "C:\Program Files\BRIVERIA\" & RootPath & "\")
                         Else
                             strWorkFolder = Registry.LocalMachine.OpenSubKey("SOFTWARE\OBSAZA\OmniStore\YoStore").GetValue("PATH", "C:\Program Files (x86)\BRIVERIA\" & RootPath & "\")
@@ -637,7 +637,7 @@ Partial Public Class PublicFunction
                     '/* no
                 Case Else
                     'mapping ori language with country
-                    LanguageSet = LanguageSet & "-" & LanguageSet
+                    LanguageSet = CheckLanguage & "-" & CheckLanguage
 
 
                     '/* ensure lower case on the filename or VB6 crashes trying to refer to it/reading messages about it
@@ -764,6 +764,8 @@ Partial Public Class PublicFunction
             End If
         Catch ex As Exception
             LogEvent("PublicFunction", "CheckRegVer Error:" & ex.Message, LogLevel.isError)
+            If Not rKey Is Nothing Then rKey.Close()
+            If Not wKey Is Nothing Then wKey.Close()
         End Try
     End Sub
 
