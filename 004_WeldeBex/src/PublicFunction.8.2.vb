@@ -31,6 +31,7 @@ Partial Public Class PublicFunction
         Catch ex As Exception
 
         End Try
+        If user_reg IsNot Nothing Then user_reg.Close()
         user_reg = Nothing
 
         Return result
@@ -65,6 +66,7 @@ Partial Public Class PublicFunction
             If RuleString.Count = 0 Then
                 result = True
                 '代表全部移除完成
+                user_reg.Close()
                 Return result
             End If
             For i = 0 To RuleString.Count - 1
@@ -86,6 +88,7 @@ Partial Public Class PublicFunction
         Catch ex As Exception
 
         End Try
+        user_reg.Close()
         user_reg = Nothing
         Return result
     End Function
@@ -102,9 +105,11 @@ Partial Public Class PublicFunction
         Try
             ' A rule that does not exist is ignored.
             user_reg.DeleteValue(tmp_string)
+            result = True
         Catch ex As Exception
 
         End Try
+        If user_reg IsNot Nothing Then user_reg.Close()
         user_reg = Nothing
         Return result
     End Function
@@ -472,6 +477,7 @@ Partial Public Class PublicFunction
                 Result = False
             End Try
 
+            If user_reg IsNot Nothing Then user_reg.Close()
             user_reg = Nothing
 
             Return Result
@@ -481,6 +487,7 @@ Partial Public Class PublicFunction
                 Try
                     Dim user_reg As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(GetRealProductCurrentUserRegPath("SOFTWARE\OBSAZA\OmniStore\YoStore\") & GetUID & "\BackupSetting\SyncRule\Misc", Microsoft.Win32.RegistryKeyPermissionCheck.ReadWriteSubTree)
                     user_reg.SetValue("IE_FAVORITES", "IE_FAVORITES")
+                    user_reg.Close()
                     user_reg = Nothing
                 Catch ex As Exception
 
@@ -488,7 +495,8 @@ Partial Public Class PublicFunction
             Else
                 Try
                     Dim user_reg As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(GetRealProductCurrentUserRegPath("SOFTWARE\OBSAZA\OmniStore\YoStore\") & GetUID & "\BackupSetting\SyncRule\Misc", Microsoft.Win32.RegistryKeyPermissionCheck.ReadWriteSubTree)
-                    user_reg.DeleteValue("IE_FAVORITES")
+                    user_reg.DeleteValue("IE_FAVORITES", False)
+                    user_reg.Close()
                     user_reg = Nothing
                 Catch ex As Exception
 

@@ -410,8 +410,7 @@ Partial Public Class PublicFunction
     End Function
     ''' <summary>
     ''' The key is normalised the same way Sync_SelectiveSync_AddRule stores it, so the lookup
-    ''' matches. A missing value is ignored. The result is always False and says nothing about
-    ''' whether a value was removed.
+    ''' matches. A missing value is ignored and gives False; True means the value was removed.
     ''' </summary>
     Public Function Sync_SelectiveSync_DeleteRule(ByRef RuleString As String) As Boolean
         Dim rValue As Boolean = False
@@ -423,7 +422,7 @@ Partial Public Class PublicFunction
         key = RuleString.ToLower(System.Globalization.CultureInfo.InvariantCulture).Trim
         Try
             BackupRuleRegistry.DeleteValue(key)
-
+            rValue = True
         Catch ex As Exception
 
         End Try
