@@ -314,7 +314,7 @@ Partial Public Class PublicFunction
     Public Sub SetTextboxTipText(ByRef txb As TextBox, ByVal Tip As String)
         ' EM_SETCUEBANNER sets the grey hint shown while the box is empty. Reading Handle creates
         ' the control's window if it does not exist yet.
-        SendMessage(txb.Handle, EM_SETCUEBANNER, IntPtr.Zero, System.Text.Encoding.Unicode.GetBytes(Tip))
+        SendMessage(txb.Handle, EM_SETCUEBANNER, IntPtr.Zero, System.Text.Encoding.Unicode.GetBytes(Tip & vbNullChar))
     End Sub
 
 
@@ -494,12 +494,12 @@ Partial Public Class PublicFunction
         Dim RetBool As Boolean = False
         Try
             Dim sVersion As String = ""
-            ' Cuts "sg/" or "sg" from the end and keeps the slash before it, so "host/sg/" and
-            ' "host/sg" both become "host/".
+            ' Cuts "/sg/" or "/sg" from the end, so "host/sg/" and "host/sg" both become
+            ' "host".
             If inSG.ToLower.EndsWith("/sg/") Then
-                inSG = inSG.Substring(0, inSG.Length - 3)
+                inSG = inSG.Substring(0, inSG.Length - 4)
             ElseIf inSG.ToLower.EndsWith("/sg") Then
-                inSG = inSG.Substring(0, inSG.Length - 2)
+                inSG = inSG.Substring(0, inSG.Length - 3)
             End If
             ' Any address not starting with "http" is fetched over plain http. The call blocks
             ' until the server answers or the request fails.

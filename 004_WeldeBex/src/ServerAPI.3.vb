@@ -566,10 +566,10 @@ Partial Public Class ServerAPI
                     i = inWebURL
                 End If
             Else
-                If inSG.ToLower.EndsWith("sg/") Then
-                    i = inSG.Substring(0, inSG.Length - 3) & "/navigate"
+                If inSG.ToLower.EndsWith("/sg/") Then
+                    i = inSG.Substring(0, inSG.Length - 4) & "/navigate"
                 ElseIf inSG.ToLower.EndsWith("/sg") Then
-                    i = inSG.Substring(0, inSG.Length - 2) & "/navigate"
+                    i = inSG.Substring(0, inSG.Length - 3) & "/navigate"
                 Else
                     i = inSG & "/navigate"
                 End If
