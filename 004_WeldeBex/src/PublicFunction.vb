@@ -43,6 +43,7 @@ Partial Public Class PublicFunction
     Private WithEvents DBTimer As New System.Timers.Timer
     Private inDB_IS_OPEN As Boolean = False
     Private WaitForCHeck As Boolean = False
+    Private Shared ReadOnly DBLock As New Object
 #End Region
 
 #Region "Public Variable"
@@ -106,6 +107,7 @@ Partial Public Class PublicFunction
     ''' from the backup copy. Any other caller waits while that check is running.
     ''' </summary>
     Public Sub NewClientDB()
+        SyncLock DBLock
         While WaitForCHeck
             System.Threading.Thread.Sleep(1000)
         End While
@@ -126,9 +128,10 @@ Partial Public Class PublicFunction
                 End If
             End If
         Catch e As Exception
-
+            ClientDB = Nothing
+            ClientDBI = Nothing
         Finally
-            ' The handle is Nothing only when the main file was missing. That case schedules a
+            ' The handle is Nothing when the main file was missing or failed to open. That case schedules a
             ' retry in one second instead of failing.
             If ClientDBI Is Nothing Then
                 If DBTimer Is Nothing Then DBTimer = New System.Timers.Timer
@@ -173,10 +176,11 @@ Partial Public Class PublicFunction
                 NewClientDB()
             End If
         End If
+        End SyncLock
     End Sub
 
     ''' <summary>
-    ''' Returns True right away when SQLite reports "ok". Otherwise it closes the main handle and
+    ''' Returns True right away when SQLite reports "ok", and False when the backup file is missing. Otherwise it closes the main handle and
     ''' keeps a timestamped copy of the damaged file. It then deletes the main file and copies the
     ''' backup file over it.
     ''' </summary>
@@ -188,6 +192,7 @@ Partial Public Class PublicFunction
         If IntegrityCheckRS = "ok" Then
             Return Result
         End If
+        If Not System.IO.File.Exists(Backup_DBBack_Path) Then Return False
         
         ' The main file has to be closed before it can be copied and deleted.
         Try
@@ -241,7 +246,7 @@ Partial Public Class PublicFunction
             ' file.
             System.IO.File.Copy(Backup_DBBack_Path, Backup_DB_Path, True)
         Catch e As Exception
-
+            Result = False
         End Try
         Return Result
     End Function
@@ -321,6 +326,7 @@ Partial Public Class PublicFunction
                 End If
             End If
         End If
+        Return Result
     End Function
 
 #End Region
@@ -430,6 +436,7 @@ Partial Public Class PublicFunction
     ''' the database ids as keys and upper-case paths as values, and the caller's keys are dropped.
     ''' </summary>
     Public Function Backup_SetRule(ByRef RuleList As SortedList) As Boolean
+        Dim Result As Boolean = True
         Dim psr As String = ""
         Dim BackupRuleTable As DataTable = Nothing
         Dim RuleStringExits As Boolean
@@ -483,11 +490,12 @@ Partial Public Class PublicFunction
 
             End Try
             If Not RuleStringExits Then
-                Backup_FixPath(RuleList.GetByIndex(i))
+                psr = RuleList.GetByIndex(i)
+                Backup_FixPath(psr)
                 Try
-                    ExecuteNonQuery("Insert Into RuleTable(FullPath) Values('" & RuleList.GetByIndex(i).Replace("'", "''") & "')")
+                    If ExecuteNonQuery("Insert Into RuleTable(FullPath) Values('" & psr.Replace("'", "''") & "')") = -1 Then Result = False
                 Catch e As Exception
-
+                    Result = False
                 End Try
 
             End If
@@ -519,6 +527,7 @@ Partial Public Class PublicFunction
             BackupRuleTable.Dispose()
             BackupRuleTable = Nothing
         End If
+        Return Result
     End Function
 
     ''' <summary>
@@ -528,11 +537,11 @@ Partial Public Class PublicFunction
         Backup_FixPath(RuleString)
         Backup_DelEngineRule(RuleString)
         ExecuteNonQuery("Delete from ExcludeRuleTable Where BelongToRuleId In (Select Id From RuleTable Where LOWER(FullPath) = '" & RuleString.ToLower.Replace("'", "''") & "')")
-        ' SQLite LIKE ignores ASCII case and treats % and _ in the path as wildcards, so it can
-        ' match more than the exact delete above.
-        ExecuteNonQuery("Delete from ExcludeRuleTable Where BelongToRuleId In (Select Id From RuleTable Where FullPath Like '" & RuleString.Replace("'", "''") & "')")
+        ' SQLite LIKE ignores ASCII case. % and _ in the path are escaped, so they match only
+        ' themselves.
+        ExecuteNonQuery("Delete from ExcludeRuleTable Where BelongToRuleId In (Select Id From RuleTable Where FullPath Like '" & LikeEscape(RuleString) & "' ESCAPE '|')")
         ExecuteNonQuery("Delete from RuleTable Where LOWER(FullPath) = '" & RuleString.ToLower.Replace("'", "''") & "'")
-        ExecuteNonQuery("Delete from RuleTable Where FullPath Like '" & RuleString.Replace("'", "''") & "'")
+        ExecuteNonQuery("Delete from RuleTable Where FullPath Like '" & LikeEscape(RuleString) & "' ESCAPE '|'")
     End Function
 
     ''' <summary>
@@ -542,7 +551,11 @@ Partial Public Class PublicFunction
     Public Function Backup_ExcludeRule(ByRef RuleString As String) As Boolean
         Backup_FixPath(RuleString)
         ExecuteNonQuery("Delete from ExcludeRuleTable Where LOWER(FullPath) = '" & RuleString.ToLower.Replace("'", "''") & "'")
-        ExecuteNonQuery("Delete from ExcludeRuleTable Where FullPath Like '" & RuleString.Replace("'", "''") & "'")
+        ExecuteNonQuery("Delete from ExcludeRuleTable Where FullPath Like '" & LikeEscape(RuleString) & "' ESCAPE '|'")
+    End Function
+
+    Private Function LikeEscape(ByVal s As String) As String
+        Return s.Replace("|", "||").Replace("%", "|%").Replace("_", "|_").Replace("'", "''")
     End Function
 
 #End Region
