@@ -89,6 +89,7 @@ Partial Public Class PublicFunction
                     End Try
                 End While
                 OpenSI = Nothing
+                If OpenProcess IsNot Nothing Then OpenProcess.Dispose()
             Catch ex As Exception
 
             End Try
@@ -237,6 +238,7 @@ Partial Public Class PublicFunction
         Catch ex As Exception
 
         End Try
+        If BackupRuleRegistry IsNot Nothing Then BackupRuleRegistry.Close()
         BackupRuleRegistry = Nothing
         Return RuleString
     End Function
@@ -298,6 +300,7 @@ Partial Public Class PublicFunction
         Catch ex As Exception
 
         End Try
+        If BackupRuleRegistry IsNot Nothing Then BackupRuleRegistry.Close()
         BackupRuleRegistry = Nothing
         Return rValue
     End Function
@@ -357,6 +360,7 @@ Partial Public Class PublicFunction
         Catch ex As Exception
 
         End Try
+        If BackupRuleRegistry IsNot Nothing Then BackupRuleRegistry.Close()
         BackupRuleRegistry = Nothing
         Return RuleString
     End Function
@@ -405,6 +409,7 @@ Partial Public Class PublicFunction
         Catch ex As Exception
 
         End Try
+        If BackupRuleRegistry IsNot Nothing Then BackupRuleRegistry.Close()
         BackupRuleRegistry = Nothing
         Return rValue
     End Function
@@ -427,6 +432,7 @@ Partial Public Class PublicFunction
 
         End Try
 
+        If BackupRuleRegistry IsNot Nothing Then BackupRuleRegistry.Close()
         BackupRuleRegistry = Nothing
         Return rValue
     End Function
@@ -597,6 +603,7 @@ Partial Public Class PublicFunction
                 Next
             End If
 
+            If BackupRuleRegistry IsNot Nothing Then BackupRuleRegistry.Close()
             Dim CollFolder As String = Collaboration_MyCollaborationPath
             ' The trailing backslash gives the same folder-boundary matching as the rule checks. A
             ' folder equal to CollFolder sets both collaboration flags.
