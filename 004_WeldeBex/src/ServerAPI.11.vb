@@ -95,11 +95,13 @@ Partial Public Class ServerAPI
             System.Threading.Thread.Sleep(100)
             System.Windows.Forms.Application.DoEvents()
         Next
-        If UdpBroadcast_ServerList.Count > 0 Then
-            ops = UdpBroadcast_ServerList
-        Else
-            ops = New ArrayList()
-        End If
+        SyncLock UdpBroadcast_ServerList
+            If UdpBroadcast_ServerList.Count > 0 Then
+                ops = New ArrayList(UdpBroadcast_ServerList)
+            Else
+                ops = New ArrayList()
+            End If
+        End SyncLock
 
         Try
             Dim sFilepath As String = PF.GetRealPath("%programdata%/BRIVERIA/HomeCloud/HomeBox.cfg")
@@ -109,7 +111,7 @@ Partial Public Class ServerAPI
                     Using g_oStream As New StreamReader(sFilepath)
                         Dim s As String
                         s = g_oStream.ReadLine
-                        While Not String.IsNullOrEmpty(s)
+                        While s IsNot Nothing
                             If s.IndexOf("areaguid=") >= 0 Then
                                 s = s.Replace("areaguid=", "")
                                 If s = aregGuid Then
@@ -289,6 +291,7 @@ Partial Public Class ServerAPI
 
                 UDs.BeginReceive(AddressOf UdpBroadcast_recv, state)
                 recvstr = System.Text.Encoding.ASCII.GetString(recv)
+                SyncLock Me.UdpBroadcast_ServerList
                 If Me.SendData = recvstr Then
                     Me.UdpBroadcast_GetInfo &= vbNewLine & "Send"
                 Else
@@ -298,6 +301,7 @@ Partial Public Class ServerAPI
                     End If
 
                 End If
+                End SyncLock
 
 
             Catch ex As Exception
@@ -627,8 +631,9 @@ Partial Public Class ServerAPI
         End If
 
         If ResetIt Or BriveriaHomeCloudAPI.ConnectState = 2 Or BriveriaHomeCloudAPI.ConnectState = 4 Or BriveriaHomeCloudAPI.ConnectState = 5 Then
-            If LastBriveriaHomeCloudAPI_Reset_status <> BriveriaHomeCloudAPI.ConnectState Or DateDiff(DateInterval.Second, LastBriveriaHomeCloudAPI_Reset_time, Now) > 600 Then
+            If ResetIt Or LastBriveriaHomeCloudAPI_Reset_status <> BriveriaHomeCloudAPI.ConnectState Or DateDiff(DateInterval.Second, LastBriveriaHomeCloudAPI_Reset_time, Now) > 600 Then
                 LastBriveriaHomeCloudAPI_Reset_time = Now
+                LastBriveriaHomeCloudAPI_Reset_status = BriveriaHomeCloudAPI.ConnectState
                 PF.debugLog(PublicFunction.debugType.Log_Info, "BriveriaHomeCloudAPI Reset")
                 BriveriaHomeCloudAPI.reset()
                 PF.HomeCloud_NAT_Status = "0"
