@@ -327,7 +327,7 @@ Partial Public Class ServerAPI
         Try
             doc = New XmlDocument
             doc.XmlResolver = Nothing
-            If inRequestTokenXML.Length > 0 Then
+            If Not String.IsNullOrEmpty(inRequestTokenXML) Then
                 If PF.DebugShowAll Then
                     PF.debugLog2("ServerAPI", "RequestToken_4 inRequestTokenXML length:" & inRequestTokenXML.Length, PublicFunction.LogLevel.Msg)
                 End If
@@ -348,12 +348,12 @@ Partial Public Class ServerAPI
 
             request_LastAAAReturn = request_returnXML
         Catch objException As Exception
-            request_returnXML = inRequestTokenXML
+            If Not String.IsNullOrEmpty(inRequestTokenXML) Then request_returnXML = inRequestTokenXML
             request_LastAAAReturn = request_returnXML
             PF.debugLog2("ServerAPI", "RequestToken_4 LoadXml:" & objException.Message, PublicFunction.LogLevel.isError)
         End Try
 
-        If request_returnXML.Length > 0 Or inRequestTokenXML.Length > 0 Then
+        If request_returnXML.Length > 0 Or Not String.IsNullOrEmpty(inRequestTokenXML) Then
             If request_returnXML.IndexOf("ToYoStoreServerError:") = 0 Then
                 current.RequestToken_Status = RequestTokenStatus.No_Network
             Else
@@ -411,7 +411,7 @@ Partial Public Class ServerAPI
                         tokenString = RequestToken_Response_Xml.Item(0).SelectNodes("token").Item(0).InnerText
 
                         PF.LoginFlag = True
-                        If inRequestTokenXML.Length > 0 Then
+                        If Not String.IsNullOrEmpty(inRequestTokenXML) Then
                             currentUserID = RequestToken_Response_Xml.Item(0).SelectNodes("userid").Item(0).InnerText
                         End If
                         current.token = tokenString
