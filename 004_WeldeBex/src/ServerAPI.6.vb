@@ -514,6 +514,8 @@ Partial Public Class ServerAPI
                 ' function returns the initial myReturn.
                 For i = 1 To ConnToServerReTryMaxTime
                     status = ""
+                    myReturn = False
+                    XML_ReturnString = ""
                     Try
                         ' The request is rebuilt on every attempt because it carries etagString,
                         ' which each response may replace below.
