@@ -17,10 +17,10 @@ Partial Public Class ServerAPI
     ''' Fills FolderNodes with the folder nodes of a reply whose status is "0".
     ''' </summary>
     Public Function API_GetSharedFolderList(ByRef FolderNodes As XmlNodeList) As Boolean
-        ' result starts True and is set False only by a non-"0" status or an outer exception. An
-        ' empty, unparsable or rootless reply therefore still returns True, and FolderNodes is
-        ' assigned only when the status is "0".
-        Dim result As Boolean = True
+        ' result starts False and is set True only by a "0" status. An empty, unparsable or
+        ' rootless reply therefore returns False, and FolderNodes is assigned only when the
+        ' status is "0".
+        Dim result As Boolean = False
         ' With no token the call fails at once, and no request or retry is made.
         If Token(10) = "" Then
             Return False
