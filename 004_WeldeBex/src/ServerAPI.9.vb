@@ -532,9 +532,8 @@ Partial Public Class ServerAPI
 
     Public Function API_RemoveFolder(folderID As String, Optional OnlyKillChild As Boolean = False, Optional isBackup As Boolean = False) As Boolean
 
-        ' Starts True and is never set True again. Status "0" leaves it unchanged, any other
-        ' parsed status sets it False, and an unreadable or rootless reply keeps the value from
-        ' earlier passes.
+        ' Starts True. Status "0" sets it True, any other parsed status sets it False, and an
+        ' unreadable or rootless reply keeps the value from earlier passes.
         API_RemoveFolder = True
 
 
@@ -610,6 +609,7 @@ Partial Public Class ServerAPI
                     Else
                         LastStatus = nodeReturn.Item(0).SelectNodes("status").Item(0).InnerText
                         If LastStatus = "0" Then
+                            API_RemoveFolder = True
                         Else
                             API_RemoveFolder = False
                         End If
