@@ -207,7 +207,8 @@ Partial Public Class ServerAPI
                 End If
 
             Catch ex As Exception
-
+                PF.debugLog(PublicFunction.debugType.Log_Error, DebugThisName & " SSO token decrypt ERR:" & ex.Message)
+                regkeytoken = ""
             End Try
 
 
@@ -454,7 +455,11 @@ Partial Public Class ServerAPI
                         ' available for a later attempt.
                         If NowUserID = "User_Name_Decrypt_Fail" And NowUserPassword = "User_Password_Decrypt_Fail" Then
 
-                            If DateDiff(DateInterval.Second, Now, FirstAESDecodeFail_Time) > 5 * 60 Then
+                            If DateDiff(DateInterval.Second, FirstAESDecodeFail_Time, Now) > 3600 Then
+                                FirstAESDecodeFail_Time = Now
+                            End If
+
+                            If DateDiff(DateInterval.Second, FirstAESDecodeFail_Time, Now) > 5 * 60 Then
 
                                 If NowUserID = "User_Name_Decrypt_Fail" Then
                                     PF.debugLog(PublicFunction.debugType.Log_Error, DebugThisName & " Both-User_Name_Decrypt_Fail over 300sec,clear UID !")
@@ -476,10 +481,6 @@ Partial Public Class ServerAPI
                             Else
                                 NowUserID = ""
                                 NowUserPassword = ""
-                            End If
-
-                            If DateDiff(DateInterval.Second, Now, FirstAESDecodeFail_Time) > 3600 Then
-                                FirstAESDecodeFail_Time = Now
                             End If
 
                         Else
