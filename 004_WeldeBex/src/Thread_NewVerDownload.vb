@@ -34,18 +34,19 @@ Public Class Thread_NewVerDownload
 
     Private Sub BkWorker_ToDo()
         Try
-            Dim Req As New System.Net.WebClient()
+            Using Req As New System.Net.WebClient()
             ' UseProxy "N" means a direct connection, while "A" (also used when the value is
             ' missing) means automatic detection. Any other value uses the manual settings below.
-            If PF.OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore", False).GetValue("UseProxy", "A") = "N" Then
+            Using RegKey As Microsoft.Win32.RegistryKey = PF.OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore", False)
+            If RegKey.GetValue("UseProxy", "A") = "N" Then
                 Req.Proxy = Nothing
-            ElseIf PF.OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore", False).GetValue("UseProxy", "A") = "A" Then
+            ElseIf RegKey.GetValue("UseProxy", "A") = "A" Then
                 PF.AutoProxy(Req)
             Else
-                Dim strProxy As String = CStr(PF.OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore", False).GetValue("ProxyUrl", ""))
-                Dim PortNumer As String = CStr(PF.OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore", False).GetValue("ProxyPort", ""))
-                Dim ProxyUID As String = CStr(PF.OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore", False).GetValue("ProxyUID", ""))
-                Dim ProxyPassword As String = CStr(PF.OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore", False).GetValue("ProxyPassword", ""))
+                Dim strProxy As String = CStr(RegKey.GetValue("ProxyUrl", ""))
+                Dim PortNumer As String = CStr(RegKey.GetValue("ProxyPort", ""))
+                Dim ProxyUID As String = CStr(RegKey.GetValue("ProxyUID", ""))
+                Dim ProxyPassword As String = CStr(RegKey.GetValue("ProxyPassword", ""))
                 ' An empty proxy address falls back to a direct connection even in manual mode.
                 If strProxy = "" Then
                     Req.Proxy = Nothing
@@ -75,9 +76,11 @@ Public Class Thread_NewVerDownload
             End If
 
 
+            End Using
+
             Req.DownloadFile(NewVerUrl, downPath)
 
-            Req = Nothing
+            End Using
         Catch ex As Exception
 
         End Try
