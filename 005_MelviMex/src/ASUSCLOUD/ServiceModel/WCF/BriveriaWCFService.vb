@@ -29,11 +29,12 @@ Public Class BriveriaWCFService
             WCFC = Nothing
         End If
         WCFC = New WCFClass
-        ' Start errors are logged, not rethrown, so the service still reports running.
+        ' Start errors are logged and rethrown, so the service does not report running.
         Try
             WCFC.StartIt()
         Catch ex As Exception
             My.Application.Log.WriteEntry(ex.Message)
+            Throw
         End Try
 
     End Sub
