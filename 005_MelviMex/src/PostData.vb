@@ -223,7 +223,7 @@ Public Class PostData
             WebReq.Timeout = (TimeOut * 1000)
             WebReq.Headers.Add("Cookie", newheaders.ToString())
 
-            Dim encoding As New System.Text.ASCIIEncoding()
+            Dim encoding As New System.Text.UTF8Encoding()
             Dim postByteArray() As Byte
             Dim myhttpWebResponse As HttpWebResponse = Nothing
             Dim sr As StreamReader = Nothing
@@ -231,7 +231,11 @@ Public Class PostData
 
             WebReq.Method = "POST"
 
-            WebReq.Proxy = iwebp
+            If tUseProxy = "A" Then
+                AutoProxy(WebReq)
+            Else
+                WebReq.Proxy = iwebp
+            End If
 
             postByteArray = System.Text.Encoding.UTF8.GetBytes(postData)
 
@@ -253,9 +257,15 @@ Public Class PostData
             postStream = Nothing
 
             myhttpWebResponse = CType(WebReq.GetResponse(), HttpWebResponse)
-            sr = New StreamReader(myhttpWebResponse.GetResponseStream, encoding)
-            rstr = sr.ReadToEnd()
+            Try
+                sr = New StreamReader(myhttpWebResponse.GetResponseStream, encoding)
+                rstr = sr.ReadToEnd()
+            Finally
+                If sr IsNot Nothing Then sr.Close()
+                myhttpWebResponse.Close()
+            End Try
         Catch webex As WebException
+            If webex.Response IsNot Nothing Then webex.Response.Close()
             rstr = "ToYoStoreServerError:ReceiveFailure=>" & webex.Message
             Try
                 RaiseEvent PostDataError("postData WebException:" & webex.Message, True)
@@ -321,7 +331,7 @@ Public Class PostData
             Dim starttimeClock As DateTime
             Dim endtimeClock As DateTime
             Dim startnowtimeClock As DateTime
-            Dim encoding As System.Text.ASCIIEncoding
+            Dim encoding As System.Text.Encoding
             Dim myhttpWebResponse As HttpWebResponse
             Dim sr As StreamReader
             Dim tuseproxystr As String
@@ -330,7 +340,9 @@ Public Class PostData
             Dim pstream As System.IO.Stream
 
             If UseHttpsConn Then
-                uri = uri.ToLower.Replace("http://", "https://")
+                If uri.StartsWith("http://", StringComparison.OrdinalIgnoreCase) Then
+                    uri = "https://" & uri.Substring(7)
+                End If
             End If
 
             Dim MyPostUri As System.Uri
@@ -469,9 +481,8 @@ Public Class PostData
                 request.Headers.Add("x-omnistore-protocal-version", "0.9")
             End If
 
-            ' The reply is decoded as ASCII, so non-ASCII bytes come out as "?", while the
-            ' request body is sent as UTF-8.
-            encoding = New System.Text.ASCIIEncoding()
+            ' The reply is decoded as UTF-8, the same encoding the request body is sent in.
+            encoding = New System.Text.UTF8Encoding()
             myhttpWebResponse = Nothing
             sr = Nothing
 
@@ -540,10 +551,9 @@ Public Class PostData
                                                 If intNowLoadNo < intNowLoadmaxyes Then
                                                     Try
                                                         ' Percent is truncated. For 2500 bytes the steps are
-                                                        ' 40, 81 and then 100. Above about 21 MB the product
-                                                        ' overflows Integer, and the Try keeps the previous
-                                                        ' percent.
-                                                        inNowPostRequestPercent = CInt(Fix((intNowLoadNo * 100) / intNowLoadmaxyes))
+                                                        ' 40, 81 and then 100. The product is computed as Long
+                                                        ' so large bodies stay within range.
+                                                        inNowPostRequestPercent = CInt(Fix((CLng(intNowLoadNo) * 100) / intNowLoadmaxyes))
                                                     Catch exInPercent As Exception
                                                     End Try
                                                 Else
