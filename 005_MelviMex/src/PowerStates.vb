@@ -18,7 +18,7 @@ Public Class PowerStates
     Public Sub New()
         'Init dictionary power state
         powerValues = New Dictionary(Of String, String)
-        ' Keys are event codes as text because the lookup compares against each property value's
+        ' Keys are event codes as text because the lookup compares against the EventType value's
         ' ToString, so 4 becomes "Entering Suspend".
         powerValues.Add("4", "Entering Suspend")
         powerValues.Add("7", "Resume from Suspend")
@@ -51,9 +51,9 @@ Public Class PowerStates
                 If data Is Nothing Or data.Value Is Nothing Then
                 End If
 
-                ' Every property of the event is checked, not only the event type; values without
+                ' Only the EventType property is looked up; other values and codes without
                 ' a name in the dictionary pass through as their own text.
-                If powerValues.ContainsKey(data.Value.ToString()) Then
+                If data.Name = "EventType" AndAlso powerValues.ContainsKey(data.Value.ToString()) Then
                     output = powerValues(data.Value.ToString())
                 Else
                     output = data.Value.ToString
