@@ -13,7 +13,7 @@ Public Class WCFClass
         ' Closing any earlier host first lets StartIt run again without two hosts claiming the
         ' same address.
         If serviceHost IsNot Nothing Then
-            serviceHost.Close()
+            If serviceHost.State = CommunicationState.Faulted Then serviceHost.Abort() Else serviceHost.Close()
             serviceHost = Nothing
         End If
 
@@ -48,7 +48,7 @@ Public Class WCFClass
     ' Stop WCF
     Public Sub StopIt()
         If serviceHost IsNot Nothing Then
-            serviceHost.Close()
+            If serviceHost.State = CommunicationState.Faulted Then serviceHost.Abort() Else serviceHost.Close()
             serviceHost = Nothing
         End If
 
