@@ -377,7 +377,9 @@ Module WCFModule
 
                 Try
 
-                    gCname = CType(OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore", False).GetValue(SettingKey, IfNullString), String)
+                    Using objKey As Microsoft.Win32.RegistryKey = OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore", False)
+                        gCname = CType(objKey.GetValue(SettingKey, IfNullString), String)
+                    End Using
                 Catch ex As Exception
                     Try
 
@@ -1457,11 +1459,12 @@ Module WCFModule
                 webproxy = Nothing
             End If
 
+            Dim st As System.IO.Stream = Nothing
+            Dim sr As System.IO.StreamReader = Nothing
             Try
-                Dim st As System.IO.Stream
                 st = objWebClient.OpenRead(url)
 
-                Dim sr As New System.IO.StreamReader(st, encoder)
+                sr = New System.IO.StreamReader(st, encoder)
                 Dim sb As New Text.StringBuilder
                 Dim sLine As String = ""
 
@@ -1479,6 +1482,10 @@ Module WCFModule
                 SimplyGet = sb.ToString
             Catch ex As Exception
                 SimplyGet = ""
+            Finally
+                If sr IsNot Nothing Then sr.Close()
+                If st IsNot Nothing Then st.Close()
+                objWebClient.Dispose()
             End Try
 
         End Function
@@ -1500,6 +1507,7 @@ Module WCFModule
                 proxyEnable = 0
                 proxyServer = ""
             End Try
+            Key.Close()
             If proxyEnable = 1 Then
                 ' Expect100Continue is a ServicePointManager setting, so it changes every later
                 ' request in this process, not only this client.
@@ -1795,7 +1803,7 @@ Module WCFModule
                         Else
                             If LanguageSet.EndsWith("-tw") Then
                                 LanguageSet = "zh-tw"
-                            ElseIf LanguageSet.EndsWith("-tw") Then
+                            ElseIf LanguageSet.EndsWith("-cn") Then
                                 LanguageSet = "zh-cn"
                             Else
                                 LanguageSet = "zh-tw"
@@ -1856,7 +1864,7 @@ Module WCFModule
                     ElseIf s4a = "vi" Then
                         LanguageSet = "vi-vn"
                     Else
-                        LanguageSet = LanguageSet & "-" & LanguageSet
+                        LanguageSet = s4a & "-" & s4a
                         LanguageSet = LanguageSet.ToLower(Globalization.CultureInfo.InvariantCulture)
                         If File.Exists(WorkFolder & "Language\" & LanguageSet & ".resx") Then
                         Else
@@ -1917,6 +1925,7 @@ Module WCFModule
             Catch ex As Exception
 
             End Try
+            RemoveHandler ActionTimer.Elapsed, AddressOf TimerAction
             AddHandler ActionTimer.Elapsed, AddressOf TimerAction
             ActionTimer.Interval = 100
             ActionTimer.Enabled = True
@@ -2224,7 +2233,7 @@ Module WCFModule
                 objRijndael = Nothing
             Catch ex As Exception
                 If Logit Then EventLog.WriteEntry("AWS", "NewRegisterString Err: " & ex.Message, EventLogEntryType.Error)
-                NewRegisterString_Out = "ERR:" & ex.Message
+                NewRegisterString_midout = "ERR:" & ex.Message
             End Try
 
             Return NewRegisterString_midout
