@@ -299,6 +299,7 @@ Public Class GoToMoblieWizard
                     MyCRijndael = Nothing
                     ' Creates the registry key under the current user if it does not exist yet.
                     Dim objCurrentUserRunOnce As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\ECAREME\OmniStore\YoStore\", Microsoft.Win32.RegistryKeyPermissionCheck.ReadWriteSubTree)
+                    objCurrentUserRunOnce.Close()
                     objCurrentUserRunOnce = Nothing
                     ' From here on the session uses the user's own credentials instead of the auto
                     ' account.
