@@ -275,6 +275,20 @@ Namespace Client
             Assert.False(SelectiveBusinessChangeFlag)
         End Sub
 
+        ''' <summary>With no shared folder chosen yet, the Shared tab's dialog offers every shared folder ticked, so its OK keeps them all.</summary>
+        <Fact>
+        Public Sub SelectiveCollaboration_WithNoSavedChoice_OKKeepsEverySharedFolder()
+            SignIn()
+            Server.Reply("/groupawareentry/listacls/", "<listacls><status>0</status><entry><userid>bob</userid><entryid>601</entryid><isfolder>1</isfolder>" &
+                         "<rawentryname>Plans</rawentryname><ispasswordaccess>0</ispasswordaccess><nonmemberprivilege>0</nonmemberprivilege><rootfolderid>601</rootfolderid><isbulletin>0</isbulletin></entry></listacls>")
+            Dim f As AWSNPSetting = OpenSettings()
+            AnswerDialogs(Sub(d) Click(d, "Button_SelectiveSyncOK_Click"))
+
+            Click(f, "Button_Sel_Collaboration_Click")
+
+            Assert.Equal({"601"}, PF.Collaboration_SelectiveCollaboration_GetRule().Select(Function(r) r.EntryID).ToArray())
+        End Sub
+
         ''' <summary>The engine lists problem files under PF's root; codes it names are counted with a link to the details, others only counted.</summary>
         <Fact>
         Public Sub StatusTab_CountsTheProblemFilesTheEngineListedUnderPFsRoot()

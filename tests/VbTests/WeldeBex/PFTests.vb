@@ -127,4 +127,24 @@ Public Class PFTests
             back.CloseDB()
         End Try
     End Sub
+
+    ''' <summary>A path with one lone % is no environment variable: it is kept as it is.</summary>
+    <Fact>
+    Public Sub GetRealPath_OneLonePercentSignKeepsThePath()
+        Assert.Equal("C:\Reports\100% done", F.PF.GetRealPath("C:\Reports\100% done"))
+    End Sub
+
+    ''' <summary>With no backup rule, the count of backed-up files starts again from 0.</summary>
+    <Fact>
+    Public Sub CountBackupAndSync_NoBackupRuleClearsTheFinishedFiles()
+        Dim userKey As String = "SOFTWARE\OBSAZA\OmniStore\YoStore\" & F.PF.GetUID
+        F.PF.OpenCurrentUserReg(userKey & "\BackupRule", True).SetValue("C:\PFTest\Sync", "1")
+        Try
+            F.PF.Info_BackupFinishFiles = 7
+            F.PF.CountBackupAndSync()
+            Assert.Equal(0L, F.PF.Info_BackupFinishFiles)
+        Finally
+            F.PF.OpenCurrentUserReg(userKey, True).DeleteSubKeyTree("BackupRule", False)
+        End Try
+    End Sub
 End Class
