@@ -91,4 +91,24 @@ Public Class ClientMembersTests
             silent.Stop()
         End Try
     End Sub
+    ''' <summary>In a rule's path, _ is a letter: deleting A_B leaves AxB's rule standing.</summary>
+    <Fact>
+    Public Sub BackupRules_DeletingAPathWithAnUnderscore_KeepsTheRuleItsPatternWouldMatch()
+        F.PF.TempUID = "clienttest-" & Guid.NewGuid().ToString("N")
+        Dim keep As String = "C:\ClientTest\AxB", gone As String = "C:\ClientTest\A_B"
+        Try
+            Assert.True(F.PF.Backup_AddRule(keep))
+            Assert.True(F.PF.Backup_AddRule(gone))
+
+            F.PF.Backup_DelRule(gone)
+            Dim listed = F.PF.Backup_GetRuleListFromRuletable().GetValueList().Cast(Of String)().Select(Function(x) x.ToUpper).ToList()
+            Assert.Contains(keep.ToUpper, listed)
+            Assert.DoesNotContain(gone.ToUpper, listed)
+        Finally
+            F.PF.Backup_DelRule(keep)
+            F.PF.Backup_DelRule(gone)
+            Registry.CurrentUser.DeleteSubKeyTree("SOFTWARE\OBSAZA\OmniStore\YoStore\" & F.PF.TempUID, False)
+            F.PF.TempUID = ""
+        End Try
+    End Sub
 End Class

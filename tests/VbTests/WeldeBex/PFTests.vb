@@ -147,4 +147,14 @@ Public Class PFTests
             F.PF.OpenCurrentUserReg(userKey, True).DeleteSubKeyTree("BackupRule", False)
         End Try
     End Sub
+    ''' <summary>A new rule is stored as Backup_FixPath leaves it, without its trailing backslash.</summary>
+    <Fact>
+    Public Sub LocalDatabase_StoresANewRuleWithoutItsTrailingBackslash()
+        Dim rules As New SortedList
+        rules.Add(1, "C:\PFTest\Trail\")
+        Assert.True(F.PF.Backup_SetRule(rules))
+        Dim stored = F.PF.Backup_GetRuleListFromRuletable().GetValueList().Cast(Of String)().Select(Function(x) x.ToUpper).ToList()
+        Assert.Contains("C:\PFTEST\TRAIL", stored)
+        Assert.DoesNotContain("C:\PFTEST\TRAIL\", stored)
+    End Sub
 End Class
