@@ -252,6 +252,29 @@ Namespace Client
             WaitFor(Function() Messages.Contains("bad id or password"))
         End Sub
 
+        ''' <summary>While the sign-in waits for the account info to tell whether the mail is confirmed, closing the window ends the wait.</summary>
+        <Fact>
+        Public Sub PasswordSignIn_WaitingForTheAccountInfo_TheWindowCanBeClosed()
+            Server.Reply("/member/requesttoken/", TokenReply("0").Replace("<isemailconfirmed>1</isemailconfirmed>", ""))
+            Server.Reply("/member/getinfo/", "<getinfo><status>0</status><usedcapacity>0</usedcapacity><freecapacity>10</freecapacity></getinfo>")
+            Global.EvbeRen.PublicModule.SAPI.Package_isemailconfirmed = 0
+            ToLogin()
+            Dim closer As New Timer With {.Interval = 1500}
+            AddHandler closer.Tick, Sub()
+                                        closer.Stop()
+                                        If Not Form.IsDisposed Then Form.Close()
+                                    End Sub
+            closer.Start()
+            ' Answered after a while in any case, so the wait ends also where the window cannot close.
+            Dim later As New Threading.Thread(Sub()
+                                                  Threading.Thread.Sleep(5000)
+                                                  Global.EvbeRen.PublicModule.SAPI.Package_isemailconfirmed = 1
+                                              End Sub) With {.IsBackground = True}
+            later.Start()
+            SignIn("alice@example.com", "secret99")
+            WaitFor(Function() ClosedWith <> DialogResult.None)
+            Assert.Equal(DialogResult.Cancel, ClosedWith)
+        End Sub
     End Class
 
 End Namespace

@@ -223,6 +223,19 @@ Namespace Client
             Assert.Contains(rows, Function(r) r.SubItems(0).Text = rule)
         End Sub
 
+        ''' <summary>A stored rule whose folder is missing is listed with a notice; OK in the rule dialog keeps the rule as it was stored.</summary>
+        <Fact>
+        Public Sub BackupRule_MissingFolder_IsKeptAsStoredOnOK()
+            Dim rule As String = Path.Combine(Folder, "Gone")
+            PF.Backup_AddRule(rule)
+            Dim f As AWSNPSetting = OpenSettings()
+            AnswerDialogs(Sub(d) Click(d, "Button_OK_Click"))
+
+            Click(f, "Button_BackupRuleSetting_Click")
+
+            Assert.Equal({rule}, PF.Backup_GetRuleListFromRuletable(PublicFunction.GetRuleList_RuleType.BackupRule).Values.Cast(Of Object)().Select(Function(o) CStr(o).Trim()).Where(Function(o) o <> "").ToArray())
+        End Sub
+
         <Fact>
         Public Sub SelectiveSync_ListsTheServersFolders_AndStoresTheUncheckedOnes()
             SignIn()
