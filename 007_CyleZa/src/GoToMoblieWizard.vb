@@ -17,7 +17,7 @@ Public Class GoToMoblieWizard
 
     Public Sub New()
         InitializeComponent()
-        AddHandler Me.MouseDown, AddressOf Form2_MouseDown
+        AddHandler Me.MouseDown, AddressOf GoToMoblieWizard_MouseDown
         AddHandler PictureBox_Title.MouseDown, AddressOf PictureBox_Title_MouseDown
     End Sub
 
@@ -783,7 +783,7 @@ Public Class GoToMoblieWizard
     ''' <summary>
     ''' While the left button is held, the window follows the cursor shifted by m_o.
     ''' </summary>
-    Private Sub Form2_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
+    Private Sub GoToMoblieWizard_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
         Try
             If e.Button = Windows.Forms.MouseButtons.Left Then
                 Dim MyOffset As Point = Windows.Forms.Control.MousePosition
@@ -822,7 +822,7 @@ Public Class GoToMoblieWizard
     ''' Both set the drag offset: the negated cursor position within the form (the title picture
     ''' box sits at the form's top-left corner).
     ''' </summary>
-    Private Sub Form2_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub GoToMoblieWizard_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         m_o = New Point(-e.X, -e.Y)
     End Sub
     Private Sub PictureBox_Title_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)

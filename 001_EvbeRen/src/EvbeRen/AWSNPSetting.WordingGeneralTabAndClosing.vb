@@ -567,7 +567,7 @@ Partial Public Class AWSNPSetting
 
     '---- , client mode allow user to move the setting window
 
-    Private Sub Form2_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
+    Private Sub AWSNPSetting_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
         ' Stores the negated cursor offset within the form. On move, adding it to the screen
         ' cursor position gives the new top-left corner. For example, a press at (40,10) with the
         ' cursor at (500,300) puts the form at (460,290).
@@ -580,7 +580,7 @@ Partial Public Class AWSNPSetting
     End Sub
 
 
-    Private Sub Form2_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
+    Private Sub AWSNPSetting_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
         Try
             If (e.Button = Windows.Forms.MouseButtons.Left) Then
                 Dim p As Point = System.Windows.Forms.Control.MousePosition

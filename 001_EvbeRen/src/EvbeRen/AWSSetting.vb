@@ -26,7 +26,7 @@ Public Class AWSSetting
         ' Registered before InitializeComponent, which creates the TabControl.
         LidorSystems.IntegralUI.Containers.TabControl.License("XXXX-XXXX-XXXX-XXXX-XXXX-XXXX-XXXX-XXXX")
         InitializeComponent()
-        AddHandler Me.MouseDown, AddressOf Form2_MouseDown
+        AddHandler Me.MouseDown, AddressOf AWSSetting_MouseDown
     End Sub
 
 #Region "Load 身分驗證 2008.10.30"
@@ -404,7 +404,7 @@ Public Class AWSSetting
 #End Region
 
 #Region "調整執行時的位置"
-    Private Sub Form2_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub AWSSetting_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         ' The negated press position within the form; MouseMove adds it to the cursor position.
         m_o = New Point(-e.X, -e.Y)
     End Sub
@@ -412,7 +412,7 @@ Public Class AWSSetting
     ''' <summary>
     ''' While the left button is held, the form follows the cursor, shifted by m_o.
     ''' </summary>
-    Private Sub Form2_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
+    Private Sub AWSSetting_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
         Try
             If e.Button = Windows.Forms.MouseButtons.Left Then
                 Dim p As Drawing.Point = MousePosition

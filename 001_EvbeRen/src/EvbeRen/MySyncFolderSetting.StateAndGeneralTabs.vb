@@ -491,12 +491,12 @@ Partial Public Class MySyncFolderSetting
 
     End Sub
 
-    Private Sub Form2_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseDown
+    Private Sub MySyncFolderSetting_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseDown
         ' The press point within the form, negated, is the offset MouseMove adds to the cursor.
         m_o = New Point(-e.X, -e.Y)
     End Sub
 
-    Private Sub Form2_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
+    Private Sub MySyncFolderSetting_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
         Try
             If (e.Button = MouseButtons.Left) Then
                 Dim loc As Point = Control.MousePosition
