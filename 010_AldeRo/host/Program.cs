@@ -70,11 +70,7 @@ namespace TorviNia
             bp.ComputerSeq = BackupSetting.ComputerSeq ?? "";
             bp.BackupFolderName = BackupSetting.BackupFolderName ?? BackupSetting.ComputerNickname ?? Environment.MachineName;
             bp.PCFolderID = BackupSetting.PCFolderID ?? "";
-            if (bp.PCFolderID == "")
-            {
-                // The engine keeps its mirror only once it knows this PC's folder on the server.
-                bp.PCFolderID = bp.getCurrentFolderID(bp.BackupFolderName, "-3", true, bp.userID);
-            }
+            LookUpPCFolderWhileUnknown();
             bp.lostFileList = new List<string>();
             LoadSpecialFolders();
             LoadBackupRules();
@@ -192,6 +188,18 @@ namespace TorviNia
             }
         }
 
+        /// <summary>
+        /// The engine keeps its mirror only once it knows this PC's folder on the server, so it is
+        /// looked up while unknown: empty, or the marker a failed lookup gives.
+        /// </summary>
+        private static void LookUpPCFolderWhileUnknown()
+        {
+            if (bp.PCFolderID == "" || bp.PCFolderID == "system.notfund" || bp.PCFolderID == "NETWORK_ERROR")
+            {
+                bp.PCFolderID = bp.getCurrentFolderID(bp.BackupFolderName, "-3", true, bp.userID);
+            }
+        }
+
         private static int ticking;
 
         /// <summary>One pass: sync from the server, then scan the sync folders and the backup rules.</summary>
@@ -207,10 +215,7 @@ namespace TorviNia
                 bp.scanSyncFolders(false);
                 if (bp.backupFolderListCount > 0)
                 {
-                    if (bp.PCFolderID == "" || bp.PCFolderID == "system.notfund" || bp.PCFolderID == "NETWORK_ERROR")
-                    {
-                        bp.PCFolderID = bp.getCurrentFolderID(bp.BackupFolderName, "-3", true, bp.userID);
-                    }
+                    LookUpPCFolderWhileUnknown();
                     bp.scanBackupRuleExist();
                     bp.scanBackupFolders();
                 }
