@@ -27,7 +27,10 @@ Partial Public Class PublicFunction
                     End If
 
                     If strWorkFolder = "" Or strWorkFolder = "\" Then
-
+                        ' RootPath reads its wording from the work folder: "\", which this check
+                        ' already takes as no path, stands for it meanwhile, so that read ends
+                        ' instead of coming back here.
+                        strWorkFolder = "\"
                         If String.IsNullOrEmpty(Environment.GetEnvironmentVariable("ProgramFiles(x86)")) Then
                             strWorkFolder = Registry.LocalMachine.OpenSubKey("SOFTWARE\OBSAZA\OmniStore\YoStore").GetValue("PATH", "C:\Program Files\BRIVERIA\" & RootPath & "\")
                         Else

@@ -157,4 +157,26 @@ Public Class PFTests
         Assert.Contains("C:\PFTEST\TRAIL", stored)
         Assert.DoesNotContain("C:\PFTEST\TRAIL\", stored)
     End Sub
+
+    ''' <summary>
+    ''' With no PATH stored and the wording not loaded yet, WorkFolder falls back to the default
+    ''' program folder, whose name RootPath reads from the wording in the work folder itself.
+    ''' </summary>
+    <Fact>
+    Public Sub WorkFolder_NoPathStored_GivesTheDefaultFolderInsteadOfLoopingThroughTheWording()
+        Const Key As String = "SOFTWARE\OBSAZA\OmniStore\YoStore"
+        Dim made As Boolean = Registry.LocalMachine.OpenSubKey(Key) Is Nothing
+        Dim field = GetType(PublicFunction).GetField("strWorkFolder", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Registry.LocalMachine.CreateSubKey(Key).Close()
+        Registry.CurrentUser.CreateSubKey(Key).SetValue("PATH", "")
+        field.SetValue(F.PF, "")
+        SavedSettings.ClearWording()
+        Try
+            Assert.Matches("^C:\\Program Files( \(x86\))?\\BRIVERIA\\\\$", F.PF.WorkFolder)
+        Finally
+            field.SetValue(F.PF, F.Folder & "\")
+            SavedSettings.ClearWording()
+            If made Then Registry.LocalMachine.DeleteSubKeyTree(Key, False)
+        End Try
+    End Sub
 End Class
