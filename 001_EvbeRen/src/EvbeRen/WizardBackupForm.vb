@@ -25,10 +25,14 @@ Public Class WizardBackupForm
 
         'Security : Waiting Data
         While SAPI.Package_id = ""
-            ' This retries until Package_id is filled. Each failed attempt sleeps five seconds on
-            ' the UI thread, so the form does not appear until this loop ends.
+            ' This retries until Package_id is filled. The form does not appear until this loop
+            ' ends, so each failed attempt asks whether to try again: Cancel closes the wizard.
             SAPI.API_GetInfo()
             If SAPI.Package_id = "" Then
+                If MsgBox(PF.GetWording("connection_failed__please_try_again_later", True), MsgBoxStyle.RetryCancel, PF.ProductFullName) = MsgBoxResult.Cancel Then
+                    Me.DialogResult = DialogResult.Cancel
+                    Exit Sub
+                End If
                 Threading.Thread.Sleep("5000")
             End If
         End While

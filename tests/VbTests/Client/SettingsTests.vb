@@ -236,6 +236,24 @@ Namespace Client
             Assert.Equal({rule}, PF.Backup_GetRuleListFromRuletable(PublicFunction.GetRuleList_RuleType.BackupRule).Values.Cast(Of Object)().Select(Function(o) CStr(o).Trim()).Where(Function(o) o <> "").ToArray())
         End Sub
 
+        ''' <summary>The backup wizard that gets no package from getinfo asks whether to try again; Cancel closes it before it opens.</summary>
+        <Fact>
+        Public Sub BackupWizard_WithNoPackageFromTheServer_AsksToRetry_AndCancelClosesIt()
+            Dim f As AWSNPSetting = OpenSettings()
+            Dim asked As Integer = 0
+            AnswerDialogs(Sub(d)
+                              If Not IsMessageBox(d) Then Return
+                              asked += 1
+                              d.DialogResult = DialogResult.Cancel
+                          End Sub)
+
+            Click(f, "Button_BackupPC_Click")
+
+            Assert.Equal(1, asked)
+            Assert.DoesNotContain(Application.OpenForms.Cast(Of Form)(), Function(o) TypeOf o Is WizardBackupForm)
+            Assert.False(PF.CheckFunctionWizardHadRun(RegKey_Name, "Backup", ""))
+        End Sub
+
         <Fact>
         Public Sub SelectiveSync_ListsTheServersFolders_AndStoresTheUncheckedOnes()
             SignIn()
