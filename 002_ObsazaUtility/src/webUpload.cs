@@ -1048,6 +1048,8 @@ namespace Obsaza.Utility
 				}
 				catch (WebException ex5)
 				{
+					// The init or resume reply held until now is no answer to the finish.
+					text = "";
 					this.SURL1.inwebRelayURL_lastConnFail = true;
 					if (ex5.Status == WebExceptionStatus.ProtocolError && ex5.Response != null)
 					{

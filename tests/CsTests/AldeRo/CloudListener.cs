@@ -30,6 +30,8 @@ namespace CsTests.AldeRo
         public readonly Dictionary<string, Entry> Entries = new Dictionary<string, Entry>();
         public readonly Dictionary<string, string> Forced = new Dictionary<string, string>();
         public readonly List<string> Calls = new List<string>();
+        /// <summary>Paths answered with HTTP 500.</summary>
+        public readonly HashSet<string> Failing = new HashSet<string>();
         /// <summary>Bytes to send instead of a file's content on directdownload.</summary>
         public byte[] DownloadOverride;
 
@@ -107,6 +109,7 @@ namespace CsTests.AldeRo
                     }
                     string path = ctx.Request.Url.AbsolutePath;
                     lock (Calls) Calls.Add(path);
+                    lock (Failing) if (Failing.Contains(path)) throw new IOException(path);
                     byte[] reply;
                     string forced;
                     lock (Forced) Forced.TryGetValue(path.StartsWith("/webrelay/directdownload/") ? "/webrelay/directdownload/" : path, out forced);

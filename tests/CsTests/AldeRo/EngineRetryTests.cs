@@ -79,5 +79,17 @@ namespace CsTests.AldeRo
                 Assert.True(found);
             });
         }
+
+        /// <summary>A finish that fails after the data went up is no upload: the transaction is kept for a later resume.</summary>
+        [Fact]
+        public void FailedFinishIsNoUpload()
+        {
+            string file = syncPath + "\\f.txt";
+            File.WriteAllText(file, "finish fails");
+            server.Failing.Add("/webrelay/finishbinaryupload/");
+
+            Assert.Equal(-999, bp.uploadFile(file, CloudListener.SyncRootId, false, false, true, false).Status);
+            Assert.Single(UserKey(@"\UploadTransaction").GetSubKeyNames());
+        }
     }
 }

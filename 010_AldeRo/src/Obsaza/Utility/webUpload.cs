@@ -1216,6 +1216,8 @@ namespace Obsaza.Utility
                 }
                 catch (System.Net.WebException wex)
                 {
+                    // The init or resume reply held until now is no answer to the finish.
+                    stringBuffer = "";
                     this.SURL1.inwebRelayURL_lastConnFail = true;
                     if (wex.Status == System.Net.WebExceptionStatus.ProtocolError && wex.Response != null && ((HttpWebResponse)wex.Response).StatusCode == System.Net.HttpStatusCode.Forbidden)
                     {
