@@ -37,7 +37,7 @@ Partial Public Class MySyncFolderSetting
                 Sel_Co_UID = (ListView_Collaboration.SelectedItem.SubItems(0).Text.Split("-").GetValue(0))
                 Sel_Co_CName = (ListView_Collaboration.SelectedItem.SubItems(0).Text.Split("-").GetValue(1))
                 Sel_Co_PWD = Trim(ListView_Collaboration.SelectedItem.Tag & "").Split("|").GetValue(2)
-                Sel_Co_isStop = IIf(ListView_Collaboration.SelectedItem.SubItems(0).Text.Split("-").GetValue(1) = "1", True, False)
+                Sel_Co_isStop = IIf(Trim(ListView_Collaboration.SelectedItem.Tag & "").Split("|").GetValue(0) = "1", True, False)
             End If
 
         Catch ex As Exception
@@ -184,7 +184,7 @@ Partial Public Class MySyncFolderSetting
                                     Dim strItemTag As String = ""
                                     ' The field order here (stop flag, server ID, then the stored
                                     ' tag value) is what PaserDataOfCollaborationList reads back
-                                    ' by index 1 and 2, so both places must change together.
+                                    ' by index 0, 1 and 2, so both places must change together.
                                     strItemTag = IIf(IsStop, "1", "0") & "|" & EServerID & "|" & strTagValue
                                     newItem.Tag = strItemTag
                                     ListView_Collaboration.Items.Add(newItem)
