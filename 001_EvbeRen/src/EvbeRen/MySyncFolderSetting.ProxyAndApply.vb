@@ -714,10 +714,13 @@ Partial Public Class MySyncFolderSetting
     End Sub
 
     ''' <summary>
-    ''' Losing focus disables all three collaboration buttons. Focus and selection events
-    ''' re-evaluate them.
+    ''' Losing focus disables all three collaboration buttons, but not to a mouse press on one of
+    ''' them, whose click must still fire. Focus and selection events re-evaluate them.
     ''' </summary>
     Private Sub ListView_Collaboration_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListView_Collaboration.LostFocus
+        For Each b As Button In {Button_Co_Remove, Button_Co_StopSync, Button_Co_Sync}
+            If Control.MouseButtons <> Windows.Forms.MouseButtons.None AndAlso b.RectangleToScreen(b.ClientRectangle).Contains(Control.MousePosition) Then Exit Sub
+        Next
         Button_Co_Remove.Enabled = False
         Button_Co_StopSync.Enabled = False
         Button_Co_Sync.Enabled = False
