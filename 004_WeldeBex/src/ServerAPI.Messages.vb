@@ -18,7 +18,7 @@ Partial Public Class ServerAPI
         ' a folder, type 2 gives "abc_1_2".
         Dim EntryKey As String = item.entryId & "_" & IIf(item.isFolder, "1", "0") & "_" & item.type
 
-        Dim qstring = getUpdateEntryStringAsJSon("message_center", schemaName, EntryKey, parentId, True, -1000)
+        Dim qstring = getUpdateEntryStringAsJSon("message_center", schemaName, EntryKey, parentId, HadReaad, -1000)
         Dim Hash00 As Hashtable = New Hashtable
         Hash00.Add("X-Omni-Target", "ChameleonDB.UpdateEntry")
         Hash00.Add("X-Omni-Clientset", "messageservice")

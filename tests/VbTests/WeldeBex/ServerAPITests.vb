@@ -280,6 +280,11 @@ Public Class ServerAPITests
         Dim signed As String = upper("nonce=" & parts("nonce") & "&signature_method=HMAC-SHA1&timestamp=" & parts("timestamp"))
         Dim mac As New HMACSHA1(Encoding.UTF8.GetBytes(PF.ProductKey))
         Assert.Equal(upper(Convert.ToBase64String(mac.ComputeHash(Encoding.UTF8.GetBytes(signed)))), parts("signature"))
+        Assert.Contains("""read"":true", sent.Body)
+
+        ' False marks the message unread again.
+        Assert.True(SAPI.API_Message_changeHadRead("p1", item, False))
+        Assert.Contains("""read"":false", Server.RequestsTo("/chameleon/").Last().Body)
     End Sub
 
     <Fact>
