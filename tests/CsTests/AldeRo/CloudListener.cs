@@ -150,7 +150,7 @@ namespace CsTests.AldeRo
                 case "/find/propfind/":
                     {
                         Entry e = Find(Tag(xml, "parent"), Encoding.UTF8.GetString(Convert.FromBase64String(Tag(xml, "find"))));
-                        string type = e == null ? "system.notfound" : e.IsFolder ? "system.folder" : "system.file";
+                        string type = e == null ? "system.notfund" : e.IsFolder ? "system.folder" : "system.file";
                         r = "<propfind>" + ok + "<type>" + type + "</type><id>" + (e == null ? "" : e.Id) + "</id></propfind>";
                         break;
                     }

@@ -964,7 +964,7 @@ namespace RalvoRio.Yostore
                     xmlResult.LoadXml(result);
 
                     XmlNodeList nodeList = xmlResult.SelectNodes("propfind");
-                    if (nodeList.Item(0).SelectNodes("type").Item(0).InnerText == "system.notfound")
+                    if (nodeList.Item(0).SelectNodes("type").Item(0).InnerText == "system.notfund")
                     {
                         newFileId = string.Empty;
                     }
