@@ -342,7 +342,7 @@ namespace Obsaza.Utility
 				WebResponse response = httpWebRequest.GetResponse();
 				Stream responseStream = response.GetResponseStream();
 				StreamReader streamReader = new StreamReader(responseStream);
-				this.logger.debugLog("INFO", "uploadAFile_Directupload webrequest url" + httpWebRequest.RequestUri.ToString());
+				this.logger.debugLog("INFO", "uploadAFile_Directupload webrequest url" + url);
 				string text8 = streamReader.ReadToEnd();
 				this.logger.debugLog("INFO", "uploadAFile_Directupload rstr len" + text8.Length);
 				if (fileStream != null)
@@ -653,7 +653,7 @@ namespace Obsaza.Utility
 				// The file is hashed with SHA-512 first. The lowercase hex digest is both the sg
 				// parameter and part of the registry key that stores the transaction ID for
 				// resuming.
-				FileStream fileStream = new FileStream(this.filePath, FileMode.Open);
+				FileStream fileStream = new FileStream(this.filePath, FileMode.Open, FileAccess.Read);
 				DateTime now = DateTime.Now;
 				try
 				{
