@@ -104,9 +104,9 @@ Partial Public Class PublicFunction
     ''' <summary>
     ''' Opens the main and the backup database into the Shared handles, which all instances use.
     ''' When the main file is newly opened, its integrity is checked and a damaged file is replaced
-    ''' from the backup copy. Any other caller waits while that check is running.
+    ''' from the backup copy, which is then opened as it is. Any other caller waits while that check is running.
     ''' </summary>
-    Public Sub NewClientDB()
+    Public Sub NewClientDB(Optional ByVal Restored As Boolean = False)
         SyncLock DBLock
         While WaitForCHeck
             System.Threading.Thread.Sleep(1000)
@@ -160,7 +160,7 @@ Partial Public Class PublicFunction
         Finally
 
         End Try
-        If DBC = 2 Then
+        If DBC = 2 And Not Restored Then
             ' Blocks other NewClientDB calls until the check and any restore have finished.
             WaitForCHeck = True
             Try
@@ -170,10 +170,10 @@ Partial Public Class PublicFunction
         End If
         WaitForCHeck = False
         ' After a restore, the pre-work has cleared both handles. Reopening here loads the
-        ' restored file, which is then checked again.
+        ' restored file without restoring it again, since the backup is the same file.
         If DBC = 2 Then
             If (ClientDBI Is Nothing) And (ClientDBI_B Is Nothing) Then
-                NewClientDB()
+                NewClientDB(True)
             End If
         End If
         End SyncLock

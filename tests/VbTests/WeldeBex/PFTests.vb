@@ -128,6 +128,44 @@ Public Class PFTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' With the main database and its backup copy both damaged, opening restores the backup once,
+    ''' keeps one copy of the damaged file, and leaves the restored file open.
+    ''' </summary>
+    <Fact>
+    Public Sub NewClientDB_MainAndBackupBothDamaged_RestoresOnceAndOpensTheRestoredFile()
+        Dim main As String = F.PF.Backup_DB_Path.Replace("\", "/"), back As String = F.PF.Backup_DBBack_Path.Replace("\", "/")
+        Dim closeAll = Sub()
+                           For Each n As String In {"ClientDB", "ClientDBI", "ClientDB_B", "ClientDBI_B"}
+                               Dim fld As Reflection.FieldInfo = GetType(PublicFunction).GetField(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+                               Dim db As ISqlite = CType(fld.GetValue(Nothing), ISqlite)
+                               If db IsNot Nothing Then db.CloseDB()
+                               fld.SetValue(Nothing, Nothing)
+                           Next
+                       End Sub
+        closeAll()
+        File.Copy(main, main & ".keep", True)
+        File.Copy(back, back & ".keep", True)
+        Try
+            ' The first page (header and schema) stays, so the files open; every page after it is
+            ' overwritten, so the integrity check fails.
+            Dim damaged() As Byte = File.ReadAllBytes(main)
+            For i As Integer = 4096 To damaged.Length - 1
+                damaged(i) = &HFF
+            Next
+            File.WriteAllBytes(main, damaged)
+            File.WriteAllBytes(back, damaged)
+            F.PF.NewClientDB()
+            Assert.Single(Directory.GetFiles(Path.GetDirectoryName(main), "ClientDB.2*"))
+            Assert.NotNull(GetType(PublicFunction).GetField("ClientDB", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing))
+        Finally
+            closeAll()
+            File.Copy(main & ".keep", main, True)
+            File.Copy(back & ".keep", back, True)
+            F.PF.NewClientDB()
+        End Try
+    End Sub
+
     ''' <summary>A path with one lone % is no environment variable: it is kept as it is.</summary>
     <Fact>
     Public Sub GetRealPath_OneLonePercentSignKeepsThePath()
