@@ -554,7 +554,7 @@ Partial Public Class PublicFunction
                 Try
                     Dim rijndael As New RijndaelManaged()
                     rijndael.Padding = PaddingMode.Zeros
-                    rijndael.Key = Encoding.ASCII.GetBytes(sKey)
+                    If rijndael.ValidKeySize(sKey.Length * 8) Then rijndael.Key = Encoding.ASCII.GetBytes(sKey)
                     Dim ivStr As String = sKey
                     If sKey.Length = 16 Then
                         rijndael.IV = Encoding.ASCII.GetBytes(ivStr)
@@ -562,12 +562,14 @@ Partial Public Class PublicFunction
                         ivStr = sKey.Substring(sKey.Length - 16)
                         rijndael.IV = Encoding.ASCII.GetBytes(ivStr)
                     ElseIf sKey.Length < 16 Then
-                        While ivStr.Length < 16
+                        While ivStr.Length < 16 AndAlso ivStr <> ""
                             ivStr += ivStr
                         End While
-                        ivStr = sKey.Substring(sKey.Length - 16)
+                        ivStr = ivStr.Substring(ivStr.Length - 16)
                         rijndael.IV = Encoding.ASCII.GetBytes(ivStr)
                     End If
+                    ' A key of another length than 16, 24 or 32 is cut or repeated to 16 characters, as in DecryptString.
+                    If Not rijndael.ValidKeySize(sKey.Length * 8) Then rijndael.Key = Encoding.ASCII.GetBytes(ivStr)
                     Dim ms As New IO.MemoryStream(sInputByteArray)
                     Dim decryptor As ICryptoTransform = rijndael.CreateDecryptor()
                     Dim cs As New CryptoStream(ms, decryptor, CryptoStreamMode.Read)
@@ -602,7 +604,7 @@ Partial Public Class PublicFunction
                     Dim msIn As New IO.MemoryStream(sInputByteArray)
                     Dim msOut As New IO.MemoryStream()
                     Dim rijndael As New RijndaelManaged()
-                    rijndael.Key = Encoding.ASCII.GetBytes(sKey)
+                    If rijndael.ValidKeySize(sKey.Length * 8) Then rijndael.Key = Encoding.ASCII.GetBytes(sKey)
                     rijndael.Padding = PaddingMode.Zeros
                     Dim ivStr As String = sKey
                     If sKey.Length = 16 Then
@@ -611,12 +613,14 @@ Partial Public Class PublicFunction
                         ivStr = sKey.Substring(sKey.Length - 16)
                         rijndael.IV = Encoding.ASCII.GetBytes(ivStr)
                     ElseIf sKey.Length < 16 Then
-                        While ivStr.Length < 16
+                        While ivStr.Length < 16 AndAlso ivStr <> ""
                             ivStr += ivStr
                         End While
-                        ivStr = sKey.Substring(sKey.Length - 16)
+                        ivStr = ivStr.Substring(ivStr.Length - 16)
                         rijndael.IV = Encoding.ASCII.GetBytes(ivStr)
                     End If
+                    ' A key of another length than 16, 24 or 32 is cut or repeated to 16 characters, as in DecryptString.
+                    If Not rijndael.ValidKeySize(sKey.Length * 8) Then rijndael.Key = Encoding.ASCII.GetBytes(ivStr)
                     Dim encryptor As ICryptoTransform = rijndael.CreateEncryptor()
                     Dim cs As New CryptoStream(msOut, encryptor, CryptoStreamMode.Write)
                     Dim buffer(CInt(msIn.Length - 1)) As Byte

@@ -84,10 +84,16 @@ Public Class PFTests
     <Theory>
     <InlineData("short-key")>
     <InlineData("a key longer than sixteen")>
-    Public Sub EncryptString_DecryptsToTheInput(ByVal key As String)
+    Public Sub EncryptStringAndBytes_DecryptToTheInput(ByVal key As String)
         Dim enc As String = F.PF.EncryptString("secret text é", key, False)
         Assert.NotEqual("secret text é", enc)
         Assert.Equal("secret text é", F.PF.DecryptString(enc, key, False))
+        ' Bytes of one AES block, with a key that is no AES key size.
+        Dim data() As Byte = Text.Encoding.ASCII.GetBytes("sixteen bytes ok")
+        Dim encBytes() As Byte = F.PF.EncryptByteArray(data, key, False)
+        Assert.NotNull(encBytes)
+        Assert.NotEqual(data, encBytes)
+        Assert.Equal(data, F.PF.DecryptByteArray(encBytes, key, False))
     End Sub
 
     <Fact>
