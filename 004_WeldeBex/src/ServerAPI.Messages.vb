@@ -485,13 +485,21 @@ Partial Public Class ServerAPI
                 writer.WritePropertyName("Entry")
                 writer.WriteStartObject()
 
-                ' The entry always carries uid_coupontype, wording01 and datetime. The param
-                ' fields appear only when non-empty.
+                ' The entry always carries uid_coupontype, wording01 and datetime. The other
+                ' wording and the param fields appear only when non-empty.
                 writer.WritePropertyName("uid_coupontype")
                 writer.WriteValue(uid_coupontype)
 
                 writer.WritePropertyName("wording01")
                 writer.WriteValue(wording01)
+                If Not String.IsNullOrEmpty(wording02) Then
+                    writer.WritePropertyName("wording02")
+                    writer.WriteValue(wording02)
+                End If
+                If Not String.IsNullOrEmpty(wording03) Then
+                    writer.WritePropertyName("wording03")
+                    writer.WriteValue(wording03)
+                End If
                 If Not String.IsNullOrEmpty(param01) Then
                     writer.WritePropertyName("param01")
                     writer.WriteValue(param01)

@@ -285,6 +285,12 @@ Public Class ServerAPITests
         ' False marks the message unread again.
         Assert.True(SAPI.API_Message_changeHadRead("p1", item, False))
         Assert.Contains("""read"":false", Server.RequestsTo("/chameleon/").Last().Body)
+
+        ' A notification entry carries each wording text it is given.
+        Assert.True(SAPI.API_Message_PutWebNotificationEntry("bob@example.org", "Gift", "w1", "w2", "w3", "", "", "", Now))
+        Dim entry As String = Server.RequestsTo("/chameleon/").Last().Body
+        Assert.Contains("""wording02"": ""w2""", entry)
+        Assert.Contains("""wording03"": ""w3""", entry)
     End Sub
 
     <Fact>
