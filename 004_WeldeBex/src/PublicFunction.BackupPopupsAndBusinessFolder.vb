@@ -294,8 +294,8 @@ Partial Public Class PublicFunction
                     strres &= "\"
                 End If
                 ' Replace works in one pass over non-overlapping pairs, so four backslashes in a
-                ' row become two, not one.
-                strres = strres.Replace("\\", "\")
+                ' row become two, not one. A network path keeps its leading "\\".
+                strres = If(strres.StartsWith("\\"), "\", "") & strres.Replace("\\", "\")
                 Return strres
             Catch ex As Exception
                 Return ""
@@ -305,7 +305,7 @@ Partial Public Class PublicFunction
 
             Try
                 If String.IsNullOrEmpty(GetUID) Then Exit Property
-                OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore\" + GetUID + "\BackupSetting\Business", True).SetValue("MyBusinessFolderPath", value.Replace("\\", "\"))
+                OpenCurrentUserReg("SOFTWARE\OBSAZA\OmniStore\YoStore\" + GetUID + "\BackupSetting\Business", True).SetValue("MyBusinessFolderPath", If(value.StartsWith("\\"), "\", "") & value.Replace("\\", "\"))
             Catch ex As Exception
             End Try
         End Set

@@ -135,7 +135,12 @@ Partial Public Class PublicFunction
         Dim i As Long
         If allFiles IsNot Nothing AndAlso allFiles.Length > 0 Then
             If fileID = "" Then
-                File.Delete(allFiles(i))
+                For i = 0 To allFiles.Length - 1
+                    Try
+                        File.Delete(allFiles(i))
+                    Catch ex As Exception
+                    End Try
+                Next
             Else
                 For i = 0 To allFiles.Length - 1
                     ' The file path is lowercased but fileID is used as given, so fileID must

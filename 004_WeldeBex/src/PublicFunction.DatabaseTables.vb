@@ -261,7 +261,12 @@ Partial Public Class PublicFunction
 
                         newinsertsql.Append(")")
 
+                        ' A locked database is tried again for up to 5 seconds; an insert that keeps
+                        ' failing leaves LID as it was.
+                        Dim tries As Integer = 0
                         While ExecuteNonQuery(newinsertsql.ToString) <> 1
+                            tries += 1
+                            If tries = 50 Then Exit Function
                             Thread.Sleep(100)
                         End While
 
