@@ -224,7 +224,7 @@ namespace Obsaza.Utility
 				string text5 = "";
 				string text6 = "";
 				string domain = "";
-				RegistryKey registryKey = this.Reg_GetCurrentUser("Software\\OBSAZA\\OmniStore\\YoStore");
+				RegistryKey registryKey = this.Reg_GetCurrentUser(this.GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore"));
 				try
 				{
 					// Proxy mode comes from UseProxy: "Y" uses the configured host, port and
@@ -316,7 +316,7 @@ namespace Obsaza.Utility
 				{
 					fileStream = new FileStream(uploadfile, FileMode.Open, FileAccess.Read);
 					num2 = (long)(bytes.Length + bytes2.Length) + fileStream.Length;
-					buffer = new byte[checked((uint)Math.Min(4096, (int)fileStream.Length))];
+					buffer = new byte[checked((uint)Math.Min(4096L, fileStream.Length))];
 				}
 				// The declared length must equal the header bytes plus the file plus the trailer,
 				// or the request fails.
@@ -1396,9 +1396,13 @@ namespace Obsaza.Utility
 				}
 				UTF8Encoding utf8Encoding = new UTF8Encoding();
 				byte[] bytes = utf8Encoding.GetBytes(dataStr);
-				webRequest.ContentLength = (long)bytes.Length;
+				// A GET has no body to send, so it gets no length and no request stream.
+				if (bytes.Length > 0)
+				{
+					webRequest.ContentLength = (long)bytes.Length;
+				}
 				DateTime now = DateTime.Now;
-				Stream requestStream = webRequest.GetRequestStream();
+				Stream requestStream = bytes.Length > 0 ? webRequest.GetRequestStream() : Stream.Null;
 				// A speed limit from 1 to 1999 writes the body in 1 KB chunks with a pause of 1000
 				// / limit ms after each chunk. For example, 100 gives a 10 ms pause.
 				if (num > 0 && num < 2000)
@@ -2492,7 +2496,7 @@ namespace Obsaza.Utility
 				httpWebRequest.ContentLength = num2;
 				Stream requestStream = httpWebRequest.GetRequestStream();
 				requestStream.Write(bytes, 0, bytes.Length);
-				byte[] buffer = new byte[checked((uint)Math.Min(4096, (int)fileStream.Length))];
+				byte[] buffer = new byte[checked((uint)Math.Min(4096L, fileStream.Length))];
 				int num3 = 0;
 				int num4 = 0;
 				int num5 = 0;

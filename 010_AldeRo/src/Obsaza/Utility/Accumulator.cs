@@ -178,12 +178,13 @@ namespace Obsaza.Utility
                     if (new TimeSpan(Time.Ticks - tmpSecItems.Time.Ticks).TotalSeconds <= inlimit)
                     {
                         bool isbad = false;
-                        // A second enters the window only once. Its count is fixed at that moment,
-                        // so later files added for the same time are not reflected.
+                        // A second enters the window only once. Later files added for the same
+                        // time update its count there.
                         foreach (obj_CountInSec window_item in window)
                         {
                             if (tmpSecItems.Time == window_item.Time)
                             {
+                                window_item.Count = tmpSecItems.FItemCount;
                                 isbad = true;
                                 break;
                             }

@@ -286,7 +286,7 @@ namespace Obsaza.Utility
                 string proxyPort = "";
                 string proxyDomain = "";
 
-                Microsoft.Win32.RegistryKey regkeyx = Reg_GetCurrentUser("Software\\OBSAZA\\OmniStore\\YoStore");
+                Microsoft.Win32.RegistryKey regkeyx = Reg_GetCurrentUser(GetRealProductCurrentUserRegPath("Software\\OBSAZA\\OmniStore\\YoStore"));
 
                 try
                 {
@@ -389,7 +389,7 @@ namespace Obsaza.Utility
                     // Length = UTF-8 header bytes + file bytes + closing boundary. For example,
                     // 300 + 1,000,000 + 44 = 1,000,344.
                     contentLength = postHeaderBytes.Length + fileStream.Length + boundaryBytes.Length;
-                    buffer = new byte[Math.Min(4096, (int)fileStream.Length)];
+                    buffer = new byte[(int)Math.Min(4096L, fileStream.Length)];
                 }
 
                 webrequest.ContentLength = contentLength;
@@ -1561,10 +1561,14 @@ namespace Obsaza.Utility
 
                 UTF8Encoding encoding = new UTF8Encoding();
                 byte[] data = encoding.GetBytes(dataStr);
-                webrequest.ContentLength = data.Length;
+                // A GET has no body to send, so it gets no length and no request stream.
+                if (data.Length > 0)
+                {
+                    webrequest.ContentLength = data.Length;
+                }
 
                 DateTime n1 = DateTime.Now;
-                Stream requestStream = webrequest.GetRequestStream();
+                Stream requestStream = data.Length > 0 ? webrequest.GetRequestStream() : Stream.Null;
                 // Throttled body: 1 KiB per write with a sleep of 1000 / limit ms each. For
                 // example, a limit of 100 means 10 ms per KiB. Limits of 1000 or more sleep 0 ms.
                 if (uploadSpeedInKbps > 0 && uploadSpeedInKbps < 2000 && !HomeCloud_isLocalAccess())
@@ -1574,8 +1578,6 @@ namespace Obsaza.Utility
                         logger.debugLog("INFO", "speedUpload limit:" + uploadSpeedInKbps.ToString());
                     }
                     int upls = uploadSpeedInKbps;
-                    // A GET with an empty body still calls GetRequestStream. The loop and write
-                    // then send nothing.
                     for (int i = 0; i < data.Length; i = i + 1024)
                     {
                         if (data.Length - i < 1024)
@@ -2679,7 +2681,7 @@ namespace Obsaza.Utility
 
                 postStream.Write(stringRequestByte, 0, stringRequestByte.Length);
 
-                byte[] buffer = new byte[Math.Min(4096, (int)fileStream.Length)];
+                byte[] buffer = new byte[(int)Math.Min(4096L, fileStream.Length)];
                 int bytesRead = 0;
                 int writeStart = 0;
 
