@@ -46,7 +46,7 @@ namespace LibraryWow
 
         /// <summary>
         /// Event source creation needs administrative rights; any failure is swallowed and leaves
-        /// myLog null, so later WriteEntry calls outside an inner try would throw.
+        /// myLog null, so nothing is logged.
         /// </summary>
         public Wow()
         {
@@ -97,50 +97,49 @@ namespace LibraryWow
                     ret_point = 4;
                     ret.isSupport = true;
                     ret.SupportType = "INTEL";
-                    myLog.WriteEntry("Wow Support Intel");
+                    myLog?.WriteEntry("Wow Support Intel");
                 }
                 else if (type == WoWSupportedNICType.REALTEK)
                 {
                     ret_point = 5;
                     ret.isSupport = true;
                     ret.SupportType = "REALTEK";
-                    myLog.WriteEntry("Wow Support Realtek");
+                    myLog?.WriteEntry("Wow Support Realtek");
                 }
                 else if (type == WoWSupportedNICType.ALL_SUPPORT)
                 {
                     ret_point = 6;
                     ret.isSupport = true;
                     ret.SupportType = "ALL_SUPPORT";
-                    myLog.WriteEntry("Wow All Support");
+                    myLog?.WriteEntry("Wow All Support");
                 }
                 else if (type == WoWSupportedNICType.SUPPORT_REALTEK_AND_INTEL_BUT_ISCT_EXIST)
                 {
                     ret_point = 7;
                     ret.isSupport = false;
-                    myLog.WriteEntry("Wow Support Realtek and Intel, but ISCT exist");
+                    myLog?.WriteEntry("Wow Support Realtek and Intel, but ISCT exist");
                 }
                 else if (type == WoWSupportedNICType.SUPPORT_INTEL_BUT_ISCT_EXIST)
                 {
                     ret_point = 8;
                     ret.isSupport = false;
-                    myLog.WriteEntry("Wow Support Intel, but ISCT exist");
+                    myLog?.WriteEntry("Wow Support Intel, but ISCT exist");
                 }
                 else
                 {
                     ret_point = 9;
                     ret.isSupport = false;
-                    myLog.WriteEntry("Wow No Support");
+                    myLog?.WriteEntry("Wow No Support");
                 }
                 ret_point = 10;
 
             }
             catch (Exception ex)
             {
-                // Logging itself can fail, for example when myLog is null, so it is wrapped to
-                // keep the method from throwing.
+                // Logging itself can fail, so it is wrapped to keep the method from throwing.
                 try
                 {
-                    myLog.WriteEntry("Wow Support err" + ret_point.ToString() + ":" + ex.Message);
+                    myLog?.WriteEntry("Wow Support err" + ret_point.ToString() + ":" + ex.Message);
                 }
                 catch
                 { 
@@ -160,7 +159,7 @@ namespace LibraryWow
             if (type == WoWSupportedNICType.NONE)
             {
                 ret_point = 1;
-                myLog.WriteEntry("Wow No Support,Wow_Register exit!");
+                myLog?.WriteEntry("Wow No Support,Wow_Register exit!");
                 return;
             }
 
@@ -210,11 +209,11 @@ namespace LibraryWow
                     ret_point = 13;
                     if (wowRet == WoWServerReturnCode.Return_OK)
                     {
-                        myLog.WriteEntry("Regist WoW OK!");    
+                        myLog?.WriteEntry("Regist WoW OK!");    
                     }
                     else
                     {
-                        myLog.WriteEntry("Regist WoW fail...");    
+                        myLog?.WriteEntry("Regist WoW fail...");    
                     }
                 }
                 ret_point = 14;
@@ -225,7 +224,7 @@ namespace LibraryWow
 
                 try
                 {
-                    myLog.WriteEntry("Wow RegisterWoWServer intel err" + ret_point.ToString() + ":" + ex.Message);
+                    myLog?.WriteEntry("Wow RegisterWoWServer intel err" + ret_point.ToString() + ":" + ex.Message);
                 }
                 catch
                 {
@@ -249,11 +248,11 @@ namespace LibraryWow
                     ret_point = 18;
                     if (wowRet == WoWServerReturnCode.Return_OK && briveriaRet == BriveriaWoWReturnCode.WoW_OK)
                     {
-                        myLog.WriteEntry("Regist WoW OK!");
+                        myLog?.WriteEntry("Regist WoW OK!");
                     }
                     else
                     {
-                        myLog.WriteEntry("Regist WoW fail...");
+                        myLog?.WriteEntry("Regist WoW fail...");
                     }
                 }
 
@@ -262,7 +261,7 @@ namespace LibraryWow
             {
                 try
                 {
-                    myLog.WriteEntry("Wow RegisterWoWServer realtek err" + ret_point.ToString() + ":" + ex.Message);
+                    myLog?.WriteEntry("Wow RegisterWoWServer realtek err" + ret_point.ToString() + ":" + ex.Message);
                 }
                 catch
                 {
@@ -282,7 +281,7 @@ namespace LibraryWow
             if (type == WoWSupportedNICType.NONE)
             {
                 ret_point = 1;
-                myLog.WriteEntry("Wow No Support,Wow_Enable exit!");
+                myLog?.WriteEntry("Wow No Support,Wow_Enable exit!");
                 return false;
             }
             ret_point = 2;
@@ -306,19 +305,19 @@ namespace LibraryWow
                     IniHelper.writeWakeInfo("Wake Patten", BitConverter.ToString(wakeInfo.wakePatten).ToLower());
 
                     ret_point = 8;
-                    myLog.WriteEntry("Enable ok!");
+                    myLog?.WriteEntry("Enable ok!");
                     ret_point = 9;
                     return true;
                 }
                 ret_point = 10;
-                myLog.WriteEntry("Enable fail...");
+                myLog?.WriteEntry("Enable fail...");
                 return false;
             }
             catch (Exception ex)
             {
                 try
                 {
-                    myLog.WriteEntry("Wow Enable err" + ret_point.ToString() + ":" + ex.Message);
+                    myLog?.WriteEntry("Wow Enable err" + ret_point.ToString() + ":" + ex.Message);
                 }
                 catch
                 { 
@@ -336,7 +335,7 @@ namespace LibraryWow
         {
             if (type == WoWSupportedNICType.NONE)
             {
-                myLog.WriteEntry("Wow No Support,Wow_Disable exit!");
+                myLog?.WriteEntry("Wow No Support,Wow_Disable exit!");
                 return true;
             }
 
@@ -344,17 +343,17 @@ namespace LibraryWow
             {
                 if (CWoWFuncInterface.getInstance().DisableWoW() == BriveriaWoWReturnCode.WoW_OK)
                 {
-                    myLog.WriteEntry("Wow Disable OK!"); 					
+                    myLog?.WriteEntry("Wow Disable OK!"); 					
                     return true;
                 }
-                myLog.WriteEntry("Wow Disable fail...");
+                myLog?.WriteEntry("Wow Disable fail...");
                 return false;
             }
             catch (Exception ex)
             {
                 try
                 {
-                    myLog.WriteEntry("Wow Disable err:" + ex.Message);
+                    myLog?.WriteEntry("Wow Disable err:" + ex.Message);
                 }
                 catch
                 { 
