@@ -1500,7 +1500,7 @@ public class InstallAction : Form
             {
                 try
                 {
-                    var ri = new FileInfo(TmpPath).Name.ToLower();
+                    var ri = new FileInfo(TmpPath).FullName;
                     if (!inNameArray.Contains(ri))
                     {
                         inNameArray.Add(ri);
