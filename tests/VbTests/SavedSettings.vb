@@ -55,6 +55,16 @@ Friend Class SavedSettings
         CType(GetType(PublicFunction).GetField("Language_String", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), Hashtable).Clear()
     End Sub
 
+    ''' <summary>PF keeps one database per process in Shared handles: they are closed and forgotten, as in a fresh process.</summary>
+    Public Shared Sub ForgetDatabase()
+        For Each n As String In {"ClientDB", "ClientDBI", "ClientDB_B", "ClientDBI_B"}
+            Dim fld As FieldInfo = GetType(PublicFunction).GetField(n, BindingFlags.NonPublic Or BindingFlags.Static)
+            Dim db As SqliteShared.ISqlite = CType(fld.GetValue(Nothing), SqliteShared.ISqlite)
+            If db IsNot Nothing Then db.CloseDB()
+            fld.SetValue(Nothing, Nothing)
+        Next
+    End Sub
+
     ''' <summary>A PF working in folder, made there as the programs make theirs, with the wording given as name, text pairs.</summary>
     Public Shared Function NewPF(ByVal folder As String, ParamArray wording As String()) As PublicFunction
         Directory.CreateDirectory(Path.Combine(folder, "Language"))

@@ -33,9 +33,7 @@ Namespace Client
                 ClearValues(k, User)
             End Using
             ' PF keeps one database per process in Shared handles: each test starts from its own.
-            For Each n As String In {"ClientDB", "ClientDBI", "ClientDB_B", "ClientDBI_B"}
-                GetType(PublicFunction).GetField(n, BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
-            Next
+            SavedSettings.ForgetDatabase()
             PublicModule.PF = SavedSettings.NewPF(Folder, "Form_AdvSetting_Label_ProxyUID", "Account:",
                 "Form_status_syncfinish_someunsuccess", "Synced %value1%; %value2% not synced. ", "Form_status_syncfinish_viewdetail", "Details",
                 "File_log_general_sync", "%value% skipped", "selective_sync_setting_finish", "%value% folders not synced")

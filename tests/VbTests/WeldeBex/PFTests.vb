@@ -23,9 +23,7 @@ Public Class PFFixture
         End Using
         ' PF keeps one database per process in Shared handles; other test classes of this process
         ' open theirs in folders they delete. Start as a fresh process would.
-        For Each n As String In {"ClientDB", "ClientDBI", "ClientDB_B", "ClientDBI_B"}
-            GetType(PublicFunction).GetField(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
-        Next
+        SavedSettings.ForgetDatabase()
         SavedSettings.ClearWording()
         PF = PublicFunction.GetPF(CStr(200809170900L), Folder)
     End Sub
@@ -141,15 +139,7 @@ Public Class PFTests
     <Fact>
     Public Sub NewClientDB_MainAndBackupBothDamaged_RestoresOnceAndOpensTheRestoredFile()
         Dim main As String = F.PF.Backup_DB_Path.Replace("\", "/"), back As String = F.PF.Backup_DBBack_Path.Replace("\", "/")
-        Dim closeAll = Sub()
-                           For Each n As String In {"ClientDB", "ClientDBI", "ClientDB_B", "ClientDBI_B"}
-                               Dim fld As Reflection.FieldInfo = GetType(PublicFunction).GetField(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
-                               Dim db As ISqlite = CType(fld.GetValue(Nothing), ISqlite)
-                               If db IsNot Nothing Then db.CloseDB()
-                               fld.SetValue(Nothing, Nothing)
-                           Next
-                       End Sub
-        closeAll()
+        SavedSettings.ForgetDatabase()
         File.Copy(main, main & ".keep", True)
         File.Copy(back, back & ".keep", True)
         Try
@@ -165,7 +155,7 @@ Public Class PFTests
             Assert.Single(Directory.GetFiles(Path.GetDirectoryName(main), "ClientDB.2*"))
             Assert.NotNull(GetType(PublicFunction).GetField("ClientDB", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing))
         Finally
-            closeAll()
+            SavedSettings.ForgetDatabase()
             File.Copy(main & ".keep", main, True)
             File.Copy(back & ".keep", back, True)
             F.PF.NewClientDB()
